@@ -1,0 +1,16 @@
+Namespace Dashboard
+''' <summary>
+''' Shows _errorMessage read-only. The text changes only on RefreshGadget.
+''' </summary>
+Public Class ErrorGadget
+    Inherits UCGadget
+    Public _errorMessage As String
+    Public Sub New()
+        MyBase.New()
+        InitializeComponent()
+    End Sub
+    Public Overrides Sub RefreshGadget()
+        Me.TextBox2.Text = _errorMessage
+    End Sub
+End Class
+End Namespace

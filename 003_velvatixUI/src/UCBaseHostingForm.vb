@@ -1,0 +1,150 @@
+Imports DevExpress.XtraBars.Docking2010.Views.WindowsUI
+Imports velvatix.helper
+Imports DevExpress.XtraBars
+''' <summary>
+''' Window hosting one module part with a toolbar of its actions; alerts and part lookups go to the
+''' start form.
+''' </summary>
+Public Class UCBaseHostingForm : Inherits DevExpress.XtraEditors.XtraForm : Implements IContainerHost
+    Public _retObject As Object
+    Public _dialogMode As Boolean
+
+    Public Sub New()
+        MyBase.New()
+
+        'This call is required by the Windows Form Designer.
+        InitializeComponent()
+
+    End Sub
+
+    Private Shared Sub ShowPartFormWithoutActionBar(ByVal part As UCBase, _
+                                         Optional ByVal pCmd As String = "", _
+                                         Optional ByVal FormClosingHandler As FormClosingEventHandler = Nothing, _
+                                         Optional ByVal pUpdateUIDelegate As CallBackDelegate = Nothing)
+
+        If part Is Nothing Then Exit Sub
+        ' Checked before logging, so refused openings are not written as activity.
+        If part.isPermited = False Then
+            GetStartForm.Alert(velvatixCmdArgs.NewTextAlert(SatResourceProxy.ResStr("Function : {0} is not accessible."), part.PartTitle))
+            Exit Sub
+        End If
+
+        BO.PS.UTR.WriteActivityEvent(Context.velvatixContext.CurrentUserCode(), part.PartTitle, "", "")
+        ShowPart(part, False, Nothing, pCmd, FormClosingHandler, pUpdateUIDelegate)
+    End Sub
+
+
+    Private _callBackDelegate As CallBackDelegate = Nothing
+    Public Shared Sub LaunchDialog(ByVal args As velvatixCmdArgs, ByVal handler As FormClosingEventHandler)
+        Try
+            Dim ucpart As UCBase = UCPartFactory.GetPart(args)
+            If ucpart Is Nothing Then Exit Sub
+            ' Modal only when the "dialog" value is exactly "Y"; a missing key counts as "N".
+            ShowPart(ucpart, args.GetValueByKey("dialog", "N") = "Y", Nothing, "", handler)
+        Catch ex As Exception
+            GetStartForm.Alert(ex.CreateVelvatixCmdArg())
+        End Try
+    End Sub
+
+    Private Shared Sub ShowPart(ByVal part As UCBase, _
+                         ByVal DialogMode As Boolean, _
+                         ByVal location As Point, _
+                         Optional ByVal pCmd As String = "", _
+                         Optional ByVal FormClosingHandler As FormClosingEventHandler = Nothing, _
+                         Optional ByVal pUpdateUIDelegate As CallBackDelegate = Nothing)
+
+        With New UCBaseHostingForm
+            ._callBackDelegate = pUpdateUIDelegate
+            ' Attached before showing, so the handler also sees the closing of a modal window.
+            If Not FormClosingHandler Is Nothing Then AddHandler .FormClosing, FormClosingHandler
+
+            .Cursor = Cursors.WaitCursor
+            ._dialogMode = DialogMode
+            ' Adds 20 pixels each way around the part, e.g. a 600 x 400 part gives a 620 x 420
+            ' window.
+            .Width = part.Width + 20
+            .Height = part.Height + 20
+            .AddUIPart(part)
+
+            .Text = part.PartTitle
+            If DialogMode Then
+                ._dialogMode = True
+                ' ShowDialog blocks until the window closes while Show returns at once, so the
+                ' cursor reset below runs at different times.
+                .ShowDialog()
+            Else
+                .Show()
+            End If
+
+            .Cursor = Cursors.Arrow
+        End With
+    End Sub
+
+    Private Sub AddUIPart(ByVal part As UCBase)
+        Try
+            If part Is Nothing Then Exit Sub
+            part.WireUpTo(Me)
+            part.Dock = DockStyle.Fill
+            PanelControl1.Controls.Add(part)
+
+            For Each a As DocumentAction In part.MyActions
+                Dim obj As New BarButtonItem(BarManager1, a.Caption)
+                obj.Glyph = a.Image
+
+                ' Only actions that can execute at load time get a click handler; the button is
+                ' added either way and CanExecute is not checked again.
+                If a.Command.CanExecute(Nothing) Then
+                    AddHandler obj.ItemClick, Sub(sender As System.Object, e As ItemClickEventArgs) _
+                                                       a.Command.Execute(Nothing)
+                End If
+                Me.Bar1.AddItem(obj)
+            Next
+        Catch ex As Exception
+            ' An exception here stops adding the remaining action buttons.
+            Me.Alert(ex.CreateVelvatixCmdArg())
+        End Try
+
+    End Sub
+
+    Private Shared Function GetStartForm() As IContainerHost
+        ' Returns Nothing when no start form is stored under "theStartForm"; alerts are then
+        ' dropped.
+        Return CType(Csla.ApplicationContext.LocalContext.Item("theStartForm"), IContainerHost)
+    End Function
+    Public Sub Alert(ByVal Args As velvatixCmdArgs) Implements IContainerHost.Alert
+        Dim h As IContainerHost = GetStartForm()
+        If Not h Is Nothing Then h.Alert(Args)
+    End Sub
+
+    Public Sub Alert(ByVal msg As String, ByVal ParamArray params() As Object)
+        Dim h As IContainerHost = GetStartForm()
+        If Not h Is Nothing Then h.Alert(velvatixCmdArgs.NewTextAlert(msg, params))
+    End Sub
+
+    Public Function FindPart(ByVal CmdArgs As velvatixCmdArgs) As UCBase Implements IContainerHost.FindPart
+        Dim h As IContainerHost = GetStartForm()
+        If Not h Is Nothing Then
+            Return h.FindPart(CmdArgs)
+        Else
+            Me.Alert(velvatixCmdArgs.NewTextAlert("The startform is not initiated"))
+            Return Nothing
+        End If
+
+    End Function
+
+    Public Sub LaunchCmd(ByVal pActivator As Docking2010.Views.WindowsUI.BaseTile) Implements IContainerHost.LaunchCmd
+
+    End Sub
+
+    Sub LaunchCmd(ByVal CmdArgs As velvatixCmdArgs, Optional ByVal FormClosingHandler As FormClosingEventHandler = Nothing) Implements IContainerHost.LaunchCmd
+
+    End Sub
+
+    Sub PartClose(ByVal part As Docking2010.Views.WindowsUI.IContentContainer) Implements IContainerHost.PartClose
+
+    End Sub
+
+    Private Sub BarButtonItem1_ItemClick(ByVal sender As Object, ByVal e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItem1.ItemClick
+
+    End Sub
+End Class
