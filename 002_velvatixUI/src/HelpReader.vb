@@ -62,7 +62,7 @@ Public Class HelpReader
     Private Function ReadLastUpdate() As String
         Dim _sts As New BO.Azure.Repository(String.Empty)
         Dim _lastUpdateAsText As String = _sts.LoadFromRepository("HelpUpdateUntill", False)
-        Return SmartDate.Parse(_lastUpdateAsText).DBValue.ToString()
+        Return SmartDate.Parse(_lastUpdateAsText).Date.ToSunDate()
     End Function
 
     Public Sub BroadCastLatestUpdateOfDocument()

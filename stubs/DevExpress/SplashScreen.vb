@@ -7,9 +7,8 @@ Namespace DevExpress.XtraSplashScreen
     Public Class SplashScreenManager
         Private Shared _default As SplashScreenManager
         Private _form As Form
-        Private ReadOnly _caption As New Label With {.Dock = DockStyle.Top, .Height = 28,
-            .Font = New System.Drawing.Font(SystemFonts.DefaultFont.FontFamily, 11, System.Drawing.FontStyle.Bold)}
-        Private ReadOnly _description As New Label With {.Dock = DockStyle.Fill}
+        Private _caption As Label
+        Private _description As Label
 
         ''' <summary>The manager of the default wait form; Nothing until a wait form was first shown.</summary>
         Public Shared ReadOnly Property [Default] As SplashScreenManager
@@ -38,11 +37,13 @@ Namespace DevExpress.XtraSplashScreen
         End Sub
 
         Public Sub SetWaitFormCaption(caption As String)
+            If _caption Is Nothing Then Exit Sub
             _caption.Text = caption
             _form?.Refresh()
         End Sub
 
         Public Sub SetWaitFormDescription(description As String)
+            If _description Is Nothing Then Exit Sub
             _description.Text = description
             _form?.Refresh()
         End Sub
@@ -52,6 +53,9 @@ Namespace DevExpress.XtraSplashScreen
                 _form = New Form With {.FormBorderStyle = FormBorderStyle.FixedToolWindow, .Text = "Please wait",
                     .StartPosition = FormStartPosition.CenterScreen, .Size = New System.Drawing.Size(320, 110),
                     .TopMost = True, .ShowInTaskbar = False, .Padding = New Padding(10)}
+                _caption = New Label With {.Dock = DockStyle.Top, .Height = 28,
+                    .Font = New System.Drawing.Font(SystemFonts.DefaultFont.FontFamily, 11, System.Drawing.FontStyle.Bold)}
+                _description = New Label With {.Dock = DockStyle.Fill}
                 _form.Controls.Add(_description)
                 _form.Controls.Add(_caption)
                 _form.Show()

@@ -1,0 +1,46 @@
+#!/usr/bin/env bash
+# Builds every part and runs the tests under Mono, with Xvfb for the forms and Azurite for Azure storage.
+# Needs: dotnet, mono, xvfb (Debian: mono-complete xvfb) and azurite (npm); .ci/run installs them.
+set -euo pipefail
+cd "$(dirname "$0")"
+export MONO_IOMAP=all
+AZURITE_DIR=${AZURITE_DIR:-$HOME/.cache/velvatix/azurite}
+
+projects=(
+  002_velvatixUI/src/velvatixUI.vbproj
+  tests/velvatix.Publisher.Tests/velvatix.Publisher.Tests.vbproj
+)
+for p in "${projects[@]}"; do
+  dotnet build -nologo -v quiet -clp:ErrorsOnly "$p"
+done
+
+pids=()
+cleanup() { for pid in "${pids[@]}"; do kill "$pid" 2>/dev/null || true; done; }
+trap cleanup EXIT
+
+# Azurite on 127.0.0.1 (blob 10000, queue 10001, table 10002), unless one already listens there.
+if ! (echo > /dev/tcp/127.0.0.1/10000) 2>/dev/null; then
+  data=$(mktemp -d)
+  "$AZURITE_DIR/node_modules/.bin/azurite" --silent --location "$data" --blobHost 127.0.0.1 --queueHost 127.0.0.1 --tableHost 127.0.0.1 &
+  pids+=($!)
+  for _ in $(seq 60); do (echo > /dev/tcp/127.0.0.1/10000) 2>/dev/null && break; sleep 0.5; done
+fi
+# A screen for the forms, unless one is given.
+if [ -z "${DISPLAY:-}" ]; then
+  export DISPLAY=:97
+  Xvfb "$DISPLAY" -screen 0 1280x900x24 -nolisten tcp &
+  pids+=($!)
+  sleep 1
+fi
+
+runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
+status=0
+passed=0; failed=0
+for dll in tests/*/bin/Debug/net48/*.Tests.dll; do
+  xml=$(mktemp)
+  mono "$runner" "$dll" -noshadow -parallel none -xml "$xml" || status=1
+  passed=$((passed + $(grep -o '<assembly [^>]*' "$xml" | sed -n 's/.* passed="\([0-9]*\)".*/\1/p' | head -1)))
+  failed=$((failed + $(grep -o '<assembly [^>]*' "$xml" | sed -n 's/.* failed="\([0-9]*\)".*/\1/p' | head -1)))
+done
+echo "$passed passed, $failed failed"
+exit $status
