@@ -1,6 +1,8 @@
 #!/usr/bin/env bash
 # Builds every part and runs the tests under Mono, with Xvfb for the forms and Azurite for Azure storage.
 # Needs: dotnet, mono, xvfb (Debian: mono-complete xvfb) and azurite (npm); .ci/run installs them.
+#   ./build.sh            build all, run the tests
+#   ./build.sh publisher  build and start the help-topics publisher (002)
 set -euo pipefail
 cd "$(dirname "$0")"
 export MONO_IOMAP=all
@@ -10,6 +12,7 @@ projects=(
   002_velvatixUI/src/velvatixUI.vbproj
   tests/velvatix.Publisher.Tests/velvatix.Publisher.Tests.vbproj
 )
+[ "${1:-}" = publisher ] && projects=(002_velvatixUI/src/velvatixUI.vbproj)
 for p in "${projects[@]}"; do
   dotnet build -nologo -v quiet -clp:ErrorsOnly "$p"
 done
@@ -31,6 +34,11 @@ if [ -z "${DISPLAY:-}" ]; then
   Xvfb "$DISPLAY" -screen 0 1280x900x24 -nolisten tcp &
   pids+=($!)
   sleep 1
+fi
+
+if [ "${1:-}" = publisher ]; then
+  mono 002_velvatixUI/src/bin/Debug/net48/velvatixUI.exe
+  exit
 fi
 
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
