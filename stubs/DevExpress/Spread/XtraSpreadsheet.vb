@@ -1,0 +1,271 @@
+' Stand-in for DevExpress.XtraSpreadsheet: a SpreadsheetControl shows the active worksheet of its Document in a
+' DataGridView (values as displayed, formulas evaluated), takes edits and raises the spreadsheet events.
+Imports System.IO
+Imports DevExpress.Spreadsheet
+
+Namespace DevExpress.XtraSpreadsheet
+
+    Public Enum SpreadsheetScrollbarVisibility
+        Auto = 0
+        Visible = 1
+        Hidden = 2
+    End Enum
+
+    Public Enum SpreadsheetElementVisibility
+        [Default] = 0
+        Visible = 1
+        Hidden = 2
+    End Enum
+
+    Public Enum SpreadsheetMenuType
+        Cell
+        Row
+        Column
+        SheetTab
+        AutoFilter
+        PictureSelection
+    End Enum
+
+    Public Class SpreadsheetCellEventArgs
+        Inherits EventArgs
+        Public Property Cell As Cell
+        Public Property OldValue As CellValue
+        Public ReadOnly Property Value As CellValue
+            Get
+                Return Cell.Value
+            End Get
+        End Property
+    End Class
+
+    Public Class SpreadsheetCellCancelEventArgs
+        Inherits ComponentModel.CancelEventArgs
+        Public Property Cell As Cell
+    End Class
+
+    Public Class HyperlinkClickEventArgs
+        Inherits EventArgs
+        Public Property TargetUri As String
+        ''' <summary>The range an internal link points to; Nothing for a link outside the workbook.</summary>
+        Public Property TargetRange As Range
+        Public Property Handled As Boolean
+    End Class
+
+    Public Class PopupMenuShowingEventArgs
+        Inherits EventArgs
+        Public Property MenuType As SpreadsheetMenuType
+        ''' <summary>The menu to show; this stand-in offers none (Nothing).</summary>
+        Public Property Menu As Object
+    End Class
+
+    Public Delegate Sub PopupMenuShowingEventHandler(sender As Object, e As PopupMenuShowingEventArgs)
+
+    Public Class ScrollbarOptions
+        Public Property Visibility As SpreadsheetScrollbarVisibility
+    End Class
+
+    Public Class ElementOptions
+        Public Property Visibility As SpreadsheetElementVisibility
+    End Class
+
+    Public Class ViewOptions
+        Friend Owner As SpreadsheetControl
+        Private _colHeaders As Boolean = True, _rowHeaders As Boolean = True
+        Public Property ShowColumnHeaders As Boolean
+            Get
+                Return _colHeaders
+            End Get
+            Set(value As Boolean)
+                _colHeaders = value : Owner?.ApplyOptions()
+            End Set
+        End Property
+        Public Property ShowRowHeaders As Boolean
+            Get
+                Return _rowHeaders
+            End Get
+            Set(value As Boolean)
+                _rowHeaders = value : Owner?.ApplyOptions()
+            End Set
+        End Property
+    End Class
+
+    Public Class SpreadsheetControlOptions
+        Public ReadOnly Property VerticalScrollbar As New ScrollbarOptions
+        Public ReadOnly Property HorizontalScrollbar As New ScrollbarOptions
+        Public ReadOnly Property TabSelector As New ElementOptions
+        Public ReadOnly Property View As New ViewOptions
+    End Class
+
+    Partial Public Class SpreadsheetControl
+        Inherits Control
+        Private ReadOnly _grid As New DataGridView With {.Dock = DockStyle.Fill, .AllowUserToAddRows = False,
+            .AllowUserToDeleteRows = False, .SelectionMode = DataGridViewSelectionMode.CellSelect, .RowHeadersWidth = 50}
+        Private ReadOnly _tabs As New TabControl With {.Dock = DockStyle.Bottom, .Height = 22}
+        Private WithEvents _document As New Workbook
+        Private _filling As Boolean
+
+        Public Event CellBeginEdit As EventHandler(Of SpreadsheetCellCancelEventArgs)
+        Public Event CellValueChanged As EventHandler(Of SpreadsheetCellEventArgs)
+        Public Event HyperlinkClick As EventHandler(Of HyperlinkClickEventArgs)
+        Public Event DocumentLoaded As EventHandler
+        Public Event PopupMenuShowing As PopupMenuShowingEventHandler
+
+        Public ReadOnly Property Options As New SpreadsheetControlOptions
+        Public Property BorderStyle As XtraEditors.Controls.BorderStyles
+        Public Property [ReadOnly] As Boolean
+
+        Public Sub New()
+            Options.View.Owner = Me
+            Controls.Add(_grid)
+            Controls.Add(_tabs)
+            AddHandler _grid.CellBeginEdit, AddressOf Grid_CellBeginEdit
+            AddHandler _grid.CellEndEdit, AddressOf Grid_CellEndEdit
+            AddHandler _grid.CellDoubleClick, Sub(s, e) OnMouseDoubleClick(New MouseEventArgs(MouseButtons.Left, 2, PointToClient(MousePosition).X, PointToClient(MousePosition).Y, 0))
+            AddHandler _grid.KeyDown, Sub(s, e) OnKeyDown(e)
+            AddHandler _grid.CellClick, AddressOf Grid_CellClick
+            AddHandler _grid.CellMouseClick, Sub(s, e)
+                                                 If e.Button = MouseButtons.Right Then RaiseEvent PopupMenuShowing(Me, New PopupMenuShowingEventArgs With {.MenuType = SpreadsheetMenuType.Cell})
+                                             End Sub
+            AddHandler _tabs.SelectedIndexChanged, Sub(s, e)
+                                                       If _filling OrElse _tabs.SelectedIndex < 0 Then Return
+                                                       Document.Worksheets.ActiveWorksheet = Document.Worksheets(_tabs.SelectedIndex)
+                                                       Fill()
+                                                   End Sub
+            Fill()
+        End Sub
+
+        Public ReadOnly Property Document As IWorkbook
+            Get
+                Return _document
+            End Get
+        End Property
+
+        Public ReadOnly Property ActiveWorksheet As Worksheet
+            Get
+                Return _document.Worksheets.ActiveWorksheet
+            End Get
+        End Property
+
+        Public ReadOnly Property ActiveCell As Cell
+            Get
+                Dim _c = _grid.CurrentCell
+                Return ActiveWorksheet.Cells(If(_c Is Nothing, 0, _c.RowIndex), If(_c Is Nothing, 0, _c.ColumnIndex))
+            End Get
+        End Property
+
+        ''' <summary>The cell under a point of the control, Nothing outside the cells.</summary>
+        Public Function GetCellFromPoint(pPoint As PointF) As Cell
+            Dim _hit = _grid.HitTest(CInt(pPoint.X), CInt(pPoint.Y))
+            If _hit.RowIndex < 0 OrElse _hit.ColumnIndex < 0 Then Return Nothing
+            Return ActiveWorksheet.Cells(_hit.RowIndex, _hit.ColumnIndex)
+        End Function
+
+        Public Function LoadDocument(pStream As Stream, pFormat As Spreadsheet.DocumentFormat) As Boolean
+            _document.LoadDocument(pStream, pFormat)
+            RaiseEvent DocumentLoaded(Me, EventArgs.Empty)
+            Return True
+        End Function
+        Public Function LoadDocument(pFileName As String) As Boolean
+            _document.LoadDocument(pFileName)
+            RaiseEvent DocumentLoaded(Me, EventArgs.Empty)
+            Return True
+        End Function
+        Public Sub SaveDocument(pStream As Stream, pFormat As Spreadsheet.DocumentFormat)
+            _document.SaveDocument(pStream, pFormat)
+        End Sub
+        Public Sub SaveDocument(pFileName As String, Optional pFormat As Spreadsheet.DocumentFormat = Spreadsheet.DocumentFormat.OpenXml)
+            _document.SaveDocument(pFileName, pFormat)
+        End Sub
+
+        Private Sub Document_Changed(sender As Object, e As EventArgs) Handles _document.Changed
+            Fill()
+        End Sub
+
+        Friend Sub ApplyOptions()
+            _grid.ColumnHeadersVisible = Options.View.ShowColumnHeaders
+            _grid.RowHeadersVisible = Options.View.ShowRowHeaders
+            _tabs.Visible = Options.TabSelector.Visibility <> SpreadsheetElementVisibility.Hidden
+        End Sub
+
+        ''' <summary>Shows the used part of the active sheet (at least 26 columns by 50 rows).</summary>
+        Private Sub Fill()
+            _filling = True
+            _tabs.TabPages.Clear()
+            For Each _ws In _document.Worksheets
+                _tabs.TabPages.Add(_ws.Name)
+            Next
+            Dim _sheet = ActiveWorksheet
+            _tabs.SelectedIndex = _document.Worksheets.IndexOf(_sheet)
+            Dim _used = _sheet.XLSheet.RangeUsed()
+            Dim _rows = Math.Max(50, If(_used Is Nothing, 0, _used.RangeAddress.LastAddress.RowNumber))
+            Dim _cols = Math.Max(26, If(_used Is Nothing, 0, _used.RangeAddress.LastAddress.ColumnNumber))
+            _grid.Rows.Clear()
+            _grid.Columns.Clear()
+            For _c = 1 To _cols
+                _grid.Columns.Add("C" & _c, ClosedXML.Excel.XLHelper.GetColumnLetterFromNumber(_c))
+                _grid.Columns(_c - 1).SortMode = DataGridViewColumnSortMode.NotSortable
+            Next
+            _grid.Rows.Add(_rows)
+            For _r = 0 To _rows - 1
+                _grid.Rows(_r).HeaderCell.Value = (_r + 1).ToString()
+            Next
+            If _used IsNot Nothing Then
+                For Each _xc In _sheet.XLSheet.CellsUsed()
+                    Dim _cell = New Cell(_sheet, _xc)
+                    _grid(_cell.ColumnIndex, _cell.RowIndex).Value = _cell.DisplayText
+                Next
+            End If
+            ApplyOptions()
+            _filling = False
+        End Sub
+
+        Private Sub Grid_CellBeginEdit(sender As Object, e As DataGridViewCellCancelEventArgs)
+            Dim _cell = ActiveWorksheet.Cells(e.RowIndex, e.ColumnIndex)
+            Dim _args As New SpreadsheetCellCancelEventArgs With {.Cell = _cell, .Cancel = [ReadOnly]}
+            RaiseEvent CellBeginEdit(Me, _args)
+            e.Cancel = _args.Cancel
+            If Not e.Cancel AndAlso _cell.HasFormula Then _grid(e.ColumnIndex, e.RowIndex).Value = _cell.Formula
+        End Sub
+
+        Private Sub Grid_CellEndEdit(sender As Object, e As DataGridViewCellEventArgs)
+            Dim _cell = ActiveWorksheet.Cells(e.RowIndex, e.ColumnIndex)
+            Dim _old = _cell.Value
+            Dim _text = Convert.ToString(_grid(e.ColumnIndex, e.RowIndex).Value)
+            Dim _num As Double
+            If _text.StartsWith("=") Then
+                _cell.Formula = _text
+            ElseIf Double.TryParse(_text, _num) Then
+                _cell.SetValue(_num)
+            Else
+                _cell.SetValue(_text)
+            End If
+            RaiseEvent CellValueChanged(Me, New SpreadsheetCellEventArgs With {.Cell = _cell, .OldValue = _old})
+            BeginInvokeFill()
+        End Sub
+
+        Private Sub BeginInvokeFill()
+            If IsHandleCreated Then BeginInvoke(New MethodInvoker(AddressOf Fill)) Else Fill()
+        End Sub
+
+        Private Sub Grid_CellClick(sender As Object, e As DataGridViewCellEventArgs)
+            If e.RowIndex < 0 OrElse e.ColumnIndex < 0 Then Return
+            Dim _link = ActiveWorksheet.Cells(e.RowIndex, e.ColumnIndex).Hyperlink
+            If String.IsNullOrEmpty(_link) Then Return
+            Dim _args As New HyperlinkClickEventArgs With {.TargetUri = _link}
+            If Not _link.Contains("://") Then
+                Try
+                    Dim _parts = _link.Split("!"c)
+                    Dim _ws = If(_parts.Length > 1, _document.Worksheets(_parts(0).Trim("'"c)), ActiveWorksheet)
+                    _args.TargetRange = _ws.Range(_parts.Last())
+                Catch
+                End Try
+            End If
+            RaiseEvent HyperlinkClick(Me, _args)
+            If Not _args.Handled AndAlso _args.TargetRange IsNot Nothing Then
+                _document.Worksheets.ActiveWorksheet = _args.TargetRange.Worksheet
+                Fill()
+                _grid.CurrentCell = _grid(_args.TargetRange.LeftColumnIndex, _args.TargetRange.TopRowIndex)
+            End If
+        End Sub
+    End Class
+
+End Namespace
