@@ -24,13 +24,13 @@ Public Class BaseCustomFunction
     Protected functionParameters() As ParameterInfo
 
     ''' <summary>
-    ''' The numeric check runs before the Boolean check, so a numeric string such as "12" becomes a
-    ''' number. Nothing becomes empty text, and anything else is converted to text.
+    ''' Only a number becomes a number: a Boolean stays a Boolean and a text such as "0012" stays text.
+    ''' Nothing becomes empty text, and anything else is converted to text.
     ''' </summary>
     Public Function Evaluate(parameters As IList(Of ParameterValue), context As EvaluationContext) As ParameterValue Implements ICustomFunction.Evaluate
         Dim res As Object = Evaluate(parameters.ToArray)
         Dim pv As ParameterValue
-        If IsNumeric(res) Then
+        If IsNumeric(res) AndAlso Not TypeOf res Is String AndAlso Not TypeOf res Is Boolean Then
             pv = New ParameterValue
             pv.NumericValue = CType(res, Double)
             Return pv

@@ -143,12 +143,18 @@ Namespace DevExpress.Spreadsheet
         ''' formula by ClosedXML; an error gives its error text.</summary>
         Friend Function CellObject(pCell As IXLCell) As Object
             If Not pCell.HasFormula Then Return pCell.Value
+            Dim _res As Object
             Try
-                Dim _res = CallCustom(pCell.FormulaA1, pCell.Worksheet, pCell)
-                If _res IsNot NoCall Then Return _res
-                Return pCell.Value
+                _res = CallCustom(pCell.FormulaA1, pCell.Worksheet, pCell)
             Catch ex As Exception
                 Return "#VALUE!"
+            End Try
+            If _res IsNot NoCall Then Return _res
+            Try
+                Return pCell.Value
+            Catch ex As Exception
+                ' a function ClosedXML does not know: the value last saved with the file, if any
+                Return If(String.IsNullOrEmpty(Convert.ToString(pCell.CachedValue)), "#NAME?", pCell.CachedValue)
             End Try
         End Function
 
