@@ -54,7 +54,11 @@ Namespace FlexCel.XlsAdapter
         End Sub
 
         Public Sub Open(pStream As Stream)
-            _xl = New XLWorkbook(pStream)
+            ' ClosedXML reads the source stream again when saving: keep a copy of its own
+            Dim _copy As New MemoryStream
+            pStream.CopyTo(_copy)
+            _copy.Position = 0
+            _xl = New XLWorkbook(_copy)
             If _xl.Worksheets.Count = 0 Then _xl.AddWorksheet("Sheet1")
             _active = 1
             FileFormatWhenOpened = TFileFormats.Xlsx

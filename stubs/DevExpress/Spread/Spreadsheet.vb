@@ -113,7 +113,11 @@ Namespace DevExpress.Spreadsheet
                 End Using
                 Init(_wb)
             Else
-                Init(New XLWorkbook(pStream))
+                ' ClosedXML reads the source stream again when saving: keep a copy of its own
+                Dim _copy As New MemoryStream
+                pStream.CopyTo(_copy)
+                _copy.Position = 0
+                Init(New XLWorkbook(_copy))
             End If
             OnChanged()
         End Sub
@@ -472,6 +476,7 @@ Namespace DevExpress.Spreadsheet
             Get
                 Dim _v = Worksheet.Workbook.CellObject(XLCell)
                 If _v Is Nothing Then Return String.Empty
+                If TypeOf _v Is Date AndAlso String.IsNullOrEmpty(XLCell.Style.NumberFormat.Format) Then Return CDate(_v).ToString("yyyy-MM-dd", CultureInfo.InvariantCulture)
                 If TypeOf _v Is String OrElse Not XLCell.HasFormula Then
                     Try
                         If Not XLCell.HasFormula Then Return XLCell.GetFormattedString()

@@ -59,15 +59,15 @@ Namespace DevExpress.XtraSpreadsheet
 
     Public Delegate Sub PopupMenuShowingEventHandler(sender As Object, e As PopupMenuShowingEventArgs)
 
-    Public Class ScrollbarOptions
+    Public Class SpreadsheetScrollbarOptions
         Public Property Visibility As SpreadsheetScrollbarVisibility
     End Class
 
-    Public Class ElementOptions
+    Public Class SpreadsheetTabSelectorOptions
         Public Property Visibility As SpreadsheetElementVisibility
     End Class
 
-    Public Class ViewOptions
+    Public Class SpreadsheetViewOptions
         Friend Owner As SpreadsheetControl
         Private _colHeaders As Boolean = True, _rowHeaders As Boolean = True
         Public Property ShowColumnHeaders As Boolean
@@ -89,10 +89,10 @@ Namespace DevExpress.XtraSpreadsheet
     End Class
 
     Public Class SpreadsheetControlOptions
-        Public ReadOnly Property VerticalScrollbar As New ScrollbarOptions
-        Public ReadOnly Property HorizontalScrollbar As New ScrollbarOptions
-        Public ReadOnly Property TabSelector As New ElementOptions
-        Public ReadOnly Property View As New ViewOptions
+        Public ReadOnly Property VerticalScrollbar As New SpreadsheetScrollbarOptions
+        Public ReadOnly Property HorizontalScrollbar As New SpreadsheetScrollbarOptions
+        Public ReadOnly Property TabSelector As New SpreadsheetTabSelectorOptions
+        Public ReadOnly Property View As New SpreadsheetViewOptions
     End Class
 
     Partial Public Class SpreadsheetControl
@@ -184,6 +184,8 @@ Namespace DevExpress.XtraSpreadsheet
             _grid.ColumnHeadersVisible = Options.View.ShowColumnHeaders
             _grid.RowHeadersVisible = Options.View.ShowRowHeaders
             _tabs.Visible = Options.TabSelector.Visibility <> SpreadsheetElementVisibility.Hidden
+            _grid.ScrollBars = If(Options.VerticalScrollbar.Visibility = SpreadsheetScrollbarVisibility.Hidden, ScrollBars.None, ScrollBars.Vertical) Or
+                               If(Options.HorizontalScrollbar.Visibility = SpreadsheetScrollbarVisibility.Hidden, ScrollBars.None, ScrollBars.Horizontal)
         End Sub
 
         ''' <summary>Shows the used part of the active sheet (at least 26 columns by 50 rows).</summary>
