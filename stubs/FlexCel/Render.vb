@@ -1,5 +1,5 @@
-' Stand-in for FlexCel.Render.FlexCelPrintDocument: prints the used cells of the workbook's active sheet as a
-' plain grid of their values, page after page.
+' Stand-in for FlexCel.Render.FlexCelPrintDocument: prints the used cells of the workbook's active sheet (or of
+' every sheet) as a plain grid of their values, page after page.
 Imports System.Drawing.Printing
 Imports FlexCel.Core
 Imports FlexCel.XlsAdapter
@@ -8,9 +8,11 @@ Namespace FlexCel.Render
 
     Partial Public Class FlexCelPrintDocument
         Inherits PrintDocument
-        Private _row As Integer
+        Private _row As Integer, _sheet As Integer, _lastSheet As Integer
 
         Public Property Workbook As XlsFile
+        ''' <summary>True prints every sheet, False only the active one.</summary>
+        Public Property AllVisibleSheets As Boolean = True
 
         Public Sub New()
         End Sub
@@ -21,12 +23,18 @@ Namespace FlexCel.Render
 
         Protected Overrides Sub OnBeginPrint(e As PrintEventArgs)
             _row = 1
+            If Workbook IsNot Nothing Then
+                _sheet = If(AllVisibleSheets, 1, Workbook.ActiveSheet)
+                _lastSheet = If(AllVisibleSheets, Workbook.SheetCount, Workbook.ActiveSheet)
+            End If
             MyBase.OnBeginPrint(e)
         End Sub
 
         Protected Overrides Sub OnPrintPage(e As PrintPageEventArgs)
             MyBase.OnPrintPage(e)
             If Workbook Is Nothing Then Return
+            Dim _active = Workbook.ActiveSheet
+            Workbook.ActiveSheet = _sheet
             Dim _cols = Workbook.ColCount, _rows = Workbook.RowCount
             Using _font As New Font("Arial", 8)
                 Dim _h = _font.GetHeight(e.Graphics) + 4
@@ -44,7 +52,10 @@ Namespace FlexCel.Render
                     _row += 1
                 Loop
             End Using
-            e.HasMorePages = _row <= _rows
+            Workbook.ActiveSheet = _active
+            Dim _more = _row <= _rows
+            If Not _more AndAlso _sheet < _lastSheet Then _sheet += 1 : _row = 1 : _more = True
+            e.HasMorePages = _more
         End Sub
     End Class
 
