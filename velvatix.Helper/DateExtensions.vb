@@ -9,4 +9,10 @@ Public Module DateExtensions
         Return pDate.ToString("s", CultureInfo.InvariantCulture)
     End Function
 
+    ''' <summary>The accounting period of the date as SmartPeriod writes it: "003/2024" for a day in March 2024.</summary>
+    <Extension()>
+    Public Function ToSunPeriod(pDate As Date) As String
+        Return SmartPeriod.OfDate(pDate).Text
+    End Function
+
 End Module

@@ -270,7 +270,12 @@ Public Class velvatixCmdArgs
     ''' <summary>The command as text: "SHORTCUT?k=v&amp;..." preceded by lanletec:// when pWithScheme.</summary>
     Public Function ToUrlCommandString(pWithScheme As Boolean) As String
         Dim _dic = GetNonEmptyDictionary()
-        If Not String.IsNullOrEmpty(_ID) AndAlso Not _dic.ContainsValue(_ID) Then _dic("id") = _ID
+        If Not String.IsNullOrEmpty(_ID) AndAlso Not _dic.ContainsValue(_ID) Then
+            ' The id goes first: it is the default parameter of the command read back from the text.
+            Dim _withId As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase) From {{"id", _ID}}
+            _withId.Merge(_dic, False)
+            _dic = _withId
+        End If
         Dim _text = If(pWithScheme, UrlScheme, String.Empty) & _shortCut
         Dim _args = _dic.ToParametersString()
         If Not String.IsNullOrEmpty(_args) Then _text &= "?" & _args
