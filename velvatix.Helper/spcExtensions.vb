@@ -215,6 +215,18 @@ Public Module spcExtensions
         pDictionary(pKey) = pValue
     End Sub
 
+    ''' <summary>The row as column name to value text (DBNull gives ""), for the columns pColumns or, when Nothing, all columns.</summary>
+    <Extension()>
+    Public Function DataRow2Dic(pRow As DataRow, Optional pColumns As IEnumerable(Of String) = Nothing) As Dictionary(Of String, String)
+        Dim _dic As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
+        If pRow Is Nothing Then Return _dic
+        For Each _col As DataColumn In pRow.Table.Columns
+            If pColumns IsNot Nothing AndAlso Not pColumns.Contains(_col.ColumnName, StringComparer.OrdinalIgnoreCase) Then Continue For
+            _dic(_col.ColumnName) = If(pRow.IsNull(_col), String.Empty, pRow(_col).ToString())
+        Next
+        Return _dic
+    End Function
+
     ''' <summary>A copy of the arguments (same key comparer) that the caller may change.</summary>
     <Extension()>
     Public Function CloneDic(pDictionary As Dictionary(Of String, String)) As Dictionary(Of String, String)
@@ -265,6 +277,18 @@ Public Module spcExtensions
             Dim _formatter As New BinaryFormatter
             _formatter.Serialize(_stream, pObject)
             Return Convert.ToBase64String(_stream.ToArray())
+        End Using
+    End Function
+
+    ''' <summary>A deep copy of a serializable object.</summary>
+    <Extension()>
+    Public Function CloneObject(Of T)(pObject As T) As T
+        If pObject Is Nothing Then Return pObject
+        Using _stream As New MemoryStream
+            Dim _formatter As New BinaryFormatter
+            _formatter.Serialize(_stream, pObject)
+            _stream.Position = 0
+            Return DirectCast(_formatter.Deserialize(_stream), T)
         End Using
     End Function
 
