@@ -134,7 +134,7 @@ Namespace BO
     End Class
 
     ''' <summary>STime(date, [method]): the time unit holding a date, by method: D day yyyy-MM-dd (default),
-    ''' W week yyyy-Www, M month yyyy-MM, Q quarter yyyy-Qn, Y year yyyy, P fiscal period YYYYPPP.</summary>
+    ''' W week yyyy-Www, M month yyyy-MM, Q quarter yyyy-Qn, Y year yyyy, P fiscal period PPP/YYYY.</summary>
     Public Class STime_Imp
         Inherits SpreadImpBase
         Public Overrides Function Evaluate(args As Object()) As Object

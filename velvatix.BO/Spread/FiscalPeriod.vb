@@ -5,8 +5,8 @@ Namespace BO
 
     ''' <summary>
     ''' A monthly fiscal period: 12 periods a year, the fiscal year starting in month FYStartMonth (setting, default 1)
-    ''' and named by the calendar year it starts in. Written as YYYYPPP (e.g. 2024005); read also as PPP/YYYY,
-    ''' YYYY/PPP, YYYYPP, T, T+n / T-n (the current period and periods from it), or any date.
+    ''' and named by the calendar year it starts in. Written as PPP/YYYY like SmartPeriod (e.g. 005/2024); read also
+    ''' as YYYYPPP, YYYY/PPP, YYYYPP, T / C (current), P (previous), N (next), T+n / T-n, or any date.
     ''' </summary>
     Friend Structure FiscalPeriod
         Friend Year As Integer
@@ -39,8 +39,8 @@ Namespace BO
             End If
             If TypeOf pValue Is Date Then Return OfDate(CDate(pValue))
             Dim _s = CStr(pValue).Trim()
-            Dim _m = Regex.Match(_s, "^T\s*([+-]\s*\d+)?$", RegexOptions.IgnoreCase)
-            If _m.Success Then Return OfDate(Date.Today).Add(If(_m.Groups(1).Success, CInt(_m.Groups(1).Value.Replace(" ", "")), 0))
+            Dim _m = Regex.Match(_s, "^[TC.]\s*([+-]\s*\d+)?$|^([PN])$", RegexOptions.IgnoreCase)
+            If _m.Success Then Return OfDate(Date.Today).Add(If(_m.Groups(1).Success, CInt(_m.Groups(1).Value.Replace(" ", "")), If(_m.Groups(2).Value.ToUpperInvariant() = "P", -1, If(_m.Groups(2).Success, 1, 0))))
             _m = Regex.Match(_s, "^(\d{4})(\d{3})$|^(\d{4})(\d{2})$")
             If _m.Success Then Return If(_m.Groups(1).Success, Make(CInt(_m.Groups(1).Value), CInt(_m.Groups(2).Value)), Make(CInt(_m.Groups(3).Value), CInt(_m.Groups(4).Value)))
             _m = Regex.Match(_s, "^(\d{1,3})\s*[/.\-]\s*(\d{4})$")
@@ -80,9 +80,9 @@ Namespace BO
             End Get
         End Property
 
-        ''' <summary>The code in a format of YYYY, YY, PPP, PP, P (default YYYYPPP).</summary>
+        ''' <summary>The code in a format of YYYY, YY, PPP, PP, P (default PPP/YYYY).</summary>
         Friend Function Format(Optional pFormat As String = "") As String
-            If String.IsNullOrEmpty(pFormat) Then pFormat = "YYYYPPP"
+            If String.IsNullOrEmpty(pFormat) Then pFormat = "PPP/YYYY"
             Dim _year = Year, _number = Number
             Return Regex.Replace(pFormat, "YYYY|YY|PPP|PP|P", Function(m)
                                                                 Select Case m.Value

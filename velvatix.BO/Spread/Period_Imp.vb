@@ -41,7 +41,7 @@ Namespace BO
     End Class
 
     ''' <summary>SPeriod(period, [format]): a period written in any accepted form (T, T-1, 5/2024, a date...) in a
-    ''' format of YYYY, YY, PPP, PP, P (default YYYYPPP).</summary>
+    ''' format of YYYY, YY, PPP, PP, P (default PPP/YYYY).</summary>
     Public Class SPeriod_Imp
         Inherits SpreadImpBase
         Public Overrides Function Evaluate(args As Object()) As Object
@@ -84,7 +84,7 @@ Namespace BO
         End Function
     End Class
 
-    ''' <summary>PA([date]): the actual period, the one holding the date (YYYYPPP).</summary>
+    ''' <summary>PA([date]): the actual period, the one holding the date (PPP/YYYY).</summary>
     Public Class PA_Imp
         Inherits FiscalImpBase
         Public Overrides Function Evaluate(args As Object()) As Object

@@ -130,7 +130,7 @@ Namespace BO
     End Class
 
     ''' <summary>SConv(value, type): the value converted to a type: N number, I integer, D date (yyyy-MM-dd),
-    ''' P period (YYYYPPP), B Boolean, T or S text (a number in invariant form).</summary>
+    ''' P period (PPP/YYYY), B Boolean, T or S text (a number in invariant form).</summary>
     Public Class SConv_Imp
         Inherits SpreadImpBase
         Public Overrides Function Evaluate(args As Object()) As Object

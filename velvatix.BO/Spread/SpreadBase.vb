@@ -116,10 +116,8 @@ Namespace BO
             Return If(_s = String.Empty, pDefault, _s)
         End Function
 
-        ''' <summary>The signed-in user: "CurrentUserCode" of the application context, else the Windows user.</summary>
         Friend Function CurrentUser() As String
-            Dim _u = Convert.ToString(Csla.ApplicationContext.LocalContext("CurrentUserCode"))
-            Return If(String.IsNullOrEmpty(_u), Environment.UserName, _u)
+            Return Context.velvatixContext.CurrentUserCode
         End Function
 #End Region
 
