@@ -1,33 +1,111 @@
-' Stand-in for DevExpress.XtraGrid: a GridControl shows its DataSource's rows in a DataGridView; its GridView
-' keeps the view options and refreshes the rows on LayoutChanged.
+' Stand-in for DevExpress.XtraGrid (GridControl, views, columns, bands, hit info, event args): a GridControl shows its
+' main view's rows in a DataGridView; a view returns the bound rows by handle (focused/selected) and raises its events.
 Imports System.ComponentModel
+Imports System.Drawing
+Imports System.IO
 Imports System.Windows.Forms
+Imports DevExpress.Utils
+Imports DevExpress.XtraEditors.Repository
+Imports DevExpress.XtraGrid.Columns
+Imports DevExpress.XtraGrid.Views.Base
 
 Namespace DevExpress.XtraGrid
 
-    Public Class ViewCollection
+    Partial Public Class ViewCollection
         Inherits List(Of Views.Base.BaseView)
         Public Overloads Sub AddRange(views As Views.Base.BaseView())
             MyBase.AddRange(views)
         End Sub
     End Class
 
-    Public Class GridControl
+    Partial Public Class GridLevelNode
+        Public Property RelationName As String
+        Public Property LevelTemplate As BaseView
+        Public ReadOnly Property Nodes As New List(Of GridLevelNode)
+    End Class
+
+    ''' <summary>Shows the rows of DataSource through its MainView in a DataGridView.</summary>
+    Partial Public Class GridControl
         Inherits Control
-        Implements ISupportInitialize
+        Implements ISupportInitialize, DevExpress.XtraPrinting.IPrintable
 
         Friend ReadOnly Table As New DataGridView With {.Dock = DockStyle.Fill, .AllowUserToAddRows = False,
             .AllowUserToDeleteRows = False, .ReadOnly = True, .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.AllCells,
-            .SelectionMode = DataGridViewSelectionMode.FullRowSelect}
+            .SelectionMode = DataGridViewSelectionMode.FullRowSelect, .AutoGenerateColumns = False, .RowHeadersVisible = False,
+            .BackgroundColor = SystemColors.Window, .BorderStyle = Windows.Forms.BorderStyle.None}
         Private _dataSource As Object
+        Private _mainView As BaseView
+        Private _binding As Boolean
 
         Public Sub New()
             Controls.Add(Table)
+            AddHandler Table.SelectionChanged, Sub() If Not _binding Then _mainView?.OnTableSelectionChanged()
+            AddHandler Table.CurrentCellChanged, Sub() If Not _binding Then _mainView?.OnTableCurrentChanged()
+            AddHandler Table.CellDoubleClick, Sub(s, e) _mainView?.RaiseDoubleClick(New DXMouseEventArgs(MouseButtons.Left, 2, 0, 0, 0))
+            AddHandler Table.CellClick, Sub(s, e) _mainView?.RaiseClick(New DXMouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+            AddHandler Table.CellValueChanged, Sub(s, e) If Not _binding Then _mainView?.OnTableCellValueChanged(e.RowIndex, e.ColumnIndex)
+            AddHandler Table.KeyDown, Sub(s, e)
+                                          _mainView?.RaiseKeyDown(e)
+                                          OnKeyDown(e)
+                                      End Sub
+            AddHandler Table.MouseUp, AddressOf Table_MouseUp
+            AddHandler Table.MouseDown, Sub(s, e) _mainView?.RaiseMouseDown(e)
+            AddHandler Table.CellFormatting, Sub(s, e) _mainView?.OnTableCellFormatting(e)
+            AddHandler Table.DataError, Sub(s, e) e.ThrowException = False
+            AddHandler Table.ColumnDisplayIndexChanged, Sub(s, e) If Not _binding Then _mainView?.OnTableColumnMoved(e.Column)
+            AddHandler Table.ColumnWidthChanged, Sub(s, e) If Not _binding Then _mainView?.OnTableColumnWidth(e.Column)
         End Sub
 
-        Public Property MainView As Views.Base.BaseView
+        Private Sub Table_MouseUp(sender As Object, e As MouseEventArgs)
+            _mainView?.RaiseMouseUp(e)
+            If e.Button = MouseButtons.Right Then _mainView?.ShowContextMenu(e.Location)
+        End Sub
+
         Public Property MenuManager As Object
+        Public Property UseEmbeddedNavigator As Boolean
+        Public Property ShowOnlyPredefinedDetails As Boolean
+        Public Property ToolTipController As ToolTipController
         Public ReadOnly Property ViewCollection As New ViewCollection
+        Public ReadOnly Property RepositoryItems As New RepositoryItemCollection
+        Public Property ExternalRepository As PersistentRepository
+        Public ReadOnly Property LevelTree As New GridLevelNode
+        Public ReadOnly Property EmbeddedNavigator As New Object
+        Public ReadOnly Property LookAndFeel As New LookAndFeel.UserLookAndFeel(Me)
+
+        Public Property MainView As BaseView
+            Get
+                If _mainView Is Nothing Then MainView = New Views.Grid.GridView
+                Return _mainView
+            End Get
+            Set(value As BaseView)
+                _mainView = value
+                If value IsNot Nothing Then
+                    value.GridControl = Me
+                    If Not ViewCollection.Contains(value) Then ViewCollection.Add(value)
+                    value.RefreshData()
+                End If
+            End Set
+        End Property
+
+        Public ReadOnly Property DefaultView As BaseView
+            Get
+                Return MainView
+            End Get
+        End Property
+
+        Public ReadOnly Property FocusedView As BaseView
+            Get
+                Return MainView
+            End Get
+        End Property
+
+        Public ReadOnly Property Views As ViewCollection
+            Get
+                Return ViewCollection
+            End Get
+        End Property
+
+        Public Property DataMember As String
 
         Public Property DataSource As Object
             Get
@@ -35,59 +113,2013 @@ Namespace DevExpress.XtraGrid
             End Get
             Set(value As Object)
                 _dataSource = value
-                Table.DataSource = value
+                MainView.OnDataSourceChanged()
             End Set
         End Property
 
         ''' <summary>Shows the current rows of the data source again.</summary>
         Public Sub RefreshDataSource()
-            Table.DataSource = Nothing
-            Table.DataSource = _dataSource
+            MainView.RefreshData()
         End Sub
 
+        Friend Sub Bind(rows As IList, cols As IEnumerable(Of GridColumn), view As ColumnView)
+            _binding = True
+            Try
+                Table.DataSource = Nothing
+                Table.Columns.Clear()
+                For Each c In cols
+                    Dim dc As DataGridViewColumn
+                    If TypeOf c.ColumnEdit Is RepositoryItemCheckEdit Then
+                        dc = New DataGridViewCheckBoxColumn
+                    ElseIf TypeOf c.ColumnEdit Is RepositoryItemPictureEdit Then
+                        dc = New DataGridViewImageColumn With {.ImageLayout = DataGridViewImageCellLayout.Zoom}
+                    Else
+                        dc = New DataGridViewTextBoxColumn
+                    End If
+                    dc.Name = If(String.IsNullOrEmpty(c.Name), c.FieldName, c.Name)
+                    dc.DataPropertyName = c.FieldName
+                    dc.HeaderText = c.GetCaption()
+                    dc.Tag = c
+                    dc.ReadOnly = Not c.OptionsColumn.AllowEdit OrElse c.OptionsColumn.ReadOnly
+                    If c.Width > 0 Then dc.Width = c.Width : dc.AutoSizeMode = DataGridViewAutoSizeColumnMode.None
+                    dc.Frozen = c.Fixed = FixedStyle.Left
+                    If c.ColumnEdit IsNot Nothing AndAlso TypeOf dc Is DataGridViewTextBoxColumn Then dc.ValueType = GetType(Object)
+                    Table.Columns.Add(dc)
+                Next
+                Table.ReadOnly = Not view.Editable
+                Table.MultiSelect = view.MultiSelectEnabled
+                Table.ColumnHeadersVisible = view.ShowColumnHeadersCore
+                Table.DataSource = rows
+            Finally
+                _binding = False
+            End Try
+        End Sub
+
+        Public Sub ForceInitialize()
+            MainView.RefreshData()
+        End Sub
+
+        Public Sub BeginUpdate()
+        End Sub
+        Public Sub EndUpdate()
+        End Sub
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit
         End Sub
-
         Public Sub EndInit() Implements ISupportInitialize.EndInit
+            MainView.RefreshData()
+        End Sub
+
+        Public Function IsPrintingAvailable() As Boolean
+            Return True
+        End Function
+
+        Public Sub ShowPrintPreview()
+            MainView.ShowPrintPreview()
+        End Sub
+
+        Public Sub ShowRibbonPrintPreview()
+            MainView.ShowPrintPreview()
+        End Sub
+
+        Public Sub Print()
+            MainView.Print()
+        End Sub
+
+        ''' <summary>Writes the shown rows as a CSV-like text file (the xls/xlsx exports write the same rows).</summary>
+        Public Sub ExportToXlsx(path As String)
+            MainView.ExportToText(path, vbTab)
+        End Sub
+        Public Sub ExportToXls(path As String)
+            MainView.ExportToText(path, vbTab)
+        End Sub
+        Public Sub ExportToCsv(path As String)
+            MainView.ExportToText(path, ",")
+        End Sub
+        Public Sub ExportToHtml(path As String)
+            MainView.ExportToHtml(path)
+        End Sub
+        Public Sub ExportToPdf(path As String)
+            MainView.ExportToText(path, vbTab)
+        End Sub
+
+        ''' <summary>Draws the rows as text lines for printing.</summary>
+        Public Function GetPrintLines() As List(Of String) Implements DevExpress.XtraPrinting.IPrintable.GetPrintLines
+            Return MainView.GetTextLines(vbTab)
+        End Function
+    End Class
+
+    ''' <summary>Splits a grid into two panes sharing one view (here the second pane stays hidden).</summary>
+    Partial Public Class GridSplitContainer
+        Inherits Control
+        Public Property Grid As GridControl
+        Public Property Horizontal As Boolean
+        Public ReadOnly Property IsSplitViewVisible As Boolean
+            Get
+                Return _split
+            End Get
+        End Property
+        Private _split As Boolean
+        Public Sub Initialize()
+            If Grid IsNot Nothing AndAlso Not Controls.Contains(Grid) Then Grid.Dock = DockStyle.Fill : Controls.Add(Grid)
+        End Sub
+        Public Sub ShowSplitView()
+            _split = True
+        End Sub
+        Public Sub HideSplitView()
+            _split = False
+        End Sub
+        Public Property SynchronizeFocusedRow As DefaultBoolean
+        Public Property SynchronizeScrolling As DefaultBoolean
+    End Class
+
+    Public Enum ColumnFilterMode
+        Value = 0
+        DisplayText = 1
+    End Enum
+
+    Public Enum FormatRuleApplyTo
+        Column = 0
+        Row = 1
+    End Enum
+
+    Partial Public Class GridFormatRule
+        Public Property Column As GridColumn
+        Public Property ColumnApplyTo As GridColumn
+        Public Property ApplyToRow As Boolean
+        Public Property Name As String
+        Public Property Rule As Object
+        Public Property Enabled As Boolean = True
+    End Class
+
+    Partial Public Class GridFormatRuleCollection
+        Inherits List(Of GridFormatRule)
+    End Class
+
+    Partial Public Class StyleFormatCondition
+        Public Property Column As GridColumn
+        Public Property Condition As Integer
+        Public Property Value1 As Object
+        Public Property Value2 As Object
+        Public Property Expression As String
+        Public Property ApplyToRow As Boolean
+        Public ReadOnly Property Appearance As New AppearanceObject
+    End Class
+
+    Partial Public Class StyleFormatConditionCollection
+        Inherits List(Of StyleFormatCondition)
+    End Class
+
+    Partial Public Class GridSummaryItem
+        Public Property FieldName As String
+        Public Property SummaryType As Data.SummaryItemType = Data.SummaryItemType.None
+        Public Property DisplayFormat As String = String.Empty
+        Public Property Tag As Object
+        Public Property ShowInGroupColumnFooter As GridColumn
+        Public Sub New()
+        End Sub
+        Public Sub New(type As Data.SummaryItemType, fieldName As String, displayFormat As String)
+            SummaryType = type : Me.FieldName = fieldName : Me.DisplayFormat = displayFormat
+        End Sub
+        Public Sub Assign(source As GridSummaryItem)
+            FieldName = source.FieldName : SummaryType = source.SummaryType : DisplayFormat = source.DisplayFormat
         End Sub
     End Class
 
+    Partial Public Class GridColumnSummaryItem
+        Inherits GridSummaryItem
+        Public Sub New()
+        End Sub
+        Public Sub New(type As Data.SummaryItemType, fieldName As String, displayFormat As String)
+            MyBase.New(type, fieldName, displayFormat)
+        End Sub
+    End Class
+
+    Partial Public Class GridGroupSummaryItem
+        Inherits GridSummaryItem
+        Public Sub New()
+        End Sub
+        Public Sub New(type As Data.SummaryItemType, fieldName As String, showInColumn As GridColumn, displayFormat As String)
+            MyBase.New(type, fieldName, displayFormat)
+            ShowInGroupColumnFooter = showInColumn
+        End Sub
+    End Class
+
+    Partial Public Class GridGroupSummaryItemCollection
+        Inherits List(Of GridSummaryItem)
+        Public Overloads Function Add(type As Data.SummaryItemType, fieldName As String, showInColumn As GridColumn, displayFormat As String) As GridGroupSummaryItem
+            Dim s As New GridGroupSummaryItem(type, fieldName, showInColumn, displayFormat)
+            Add(s)
+            Return s
+        End Function
+        Public Overloads Function Add(type As Data.SummaryItemType, fieldName As String, showInColumn As GridColumn) As GridGroupSummaryItem
+            Return Add(type, fieldName, showInColumn, "")
+        End Function
+    End Class
+
+    Partial Public Class GridColumnSummaryItemCollection
+        Inherits List(Of GridSummaryItem)
+        Public Overloads Function Add(type As Data.SummaryItemType, fieldName As String, displayFormat As String) As GridColumnSummaryItem
+            Dim s As New GridColumnSummaryItem(type, fieldName, displayFormat)
+            Add(s)
+            Return s
+        End Function
+        Public Overloads Function Add(type As Data.SummaryItemType) As GridColumnSummaryItem
+            Return Add(type, "", "")
+        End Function
+    End Class
+End Namespace
+
+Namespace DevExpress.Data
+    Public Enum SummaryItemType
+        Sum = 0
+        Min = 1
+        Max = 2
+        Count = 3
+        Average = 4
+        Custom = 5
+        None = 6
+    End Enum
+
+    Public Enum ColumnSortOrder
+        None = 0
+        Ascending = 1
+        Descending = 2
+    End Enum
+
+    Public Enum UnboundColumnType
+        Bound = 0
+        [Integer] = 1
+        [Decimal] = 2
+        DateTime = 3
+        [String] = 4
+        [Boolean] = 5
+        [Object] = 6
+    End Enum
+
+    Public Enum SelectionChangedAction
+        Add = 0
+        Remove = 1
+        Refresh = 2
+    End Enum
+
+    Public Class SelectionChangedEventArgs
+        Inherits EventArgs
+        Public Sub New()
+            Action = CollectionChangeAction.Refresh
+            ControllerRow = Integer.MinValue
+        End Sub
+        Public Sub New(action As CollectionChangeAction, controllerRow As Integer)
+            Me.Action = action
+            Me.ControllerRow = controllerRow
+        End Sub
+        Public ReadOnly Property Action As CollectionChangeAction
+        Public ReadOnly Property ControllerRow As Integer
+    End Class
+
+    Public Delegate Sub SelectionChangedEventHandler(sender As Object, e As SelectionChangedEventArgs)
+
+    Public Class CustomSummaryEventArgs
+        Inherits EventArgs
+        Public Property Item As Object
+        Public Property TotalValue As Object
+        Public Property FieldValue As Object
+        Public Property SummaryProcess As Integer
+        Public Property RowHandle As Integer
+    End Class
+End Namespace
+
+Namespace DevExpress.XtraGrid.Columns
+
+    Public Enum FixedStyle
+        None = 0
+        Left = 1
+        Right = 2
+    End Enum
+
+    Partial Public Class OptionsColumn
+        Public Property AllowEdit As Boolean = True
+        Public Property [ReadOnly] As Boolean
+        Public Property AllowFocus As Boolean = True
+        Public Property AllowMerge As DefaultBoolean = DefaultBoolean.Default
+        Public Property AllowSort As DefaultBoolean = DefaultBoolean.Default
+        Public Property AllowGroup As DefaultBoolean = DefaultBoolean.Default
+        Public Property AllowMove As Boolean = True
+        Public Property AllowSize As Boolean = True
+        Public Property AllowShowHide As Boolean = True
+        Public Property ShowCaption As Boolean = True
+        Public Property ShowInCustomizationForm As Boolean = True
+        Public Property FixedWidth As Boolean
+        Public Property TabStop As Boolean = True
+        Public Property ShowInExpressionEditor As Boolean = True
+        Public Property Printable As DefaultBoolean = DefaultBoolean.Default
+        Public Property AllowCellMerge As DefaultBoolean = DefaultBoolean.Default
+    End Class
+
+    Partial Public Class OptionsColumnFilter
+        Public Property AllowFilter As Boolean = True
+        Public Property AllowAutoFilter As Boolean = True
+        Public Property FilterPopupMode As Integer
+        Public Property AutoFilterCondition As Integer
+    End Class
+
+    ''' <summary>A column of a grid view: the field it shows, caption, visibility, order, width and cell editor.</summary>
+    Partial Public Class GridColumn
+        Inherits Component
+        Private _visible As Boolean = True
+        Private _visibleIndex As Integer = -1
+        Private _caption As String = String.Empty
+        Private _columnEdit As RepositoryItem
+        Private _fieldName As String = String.Empty
+
+        Public Sub New()
+        End Sub
+
+        Public Property Name As String = String.Empty
+        Public Property View As ColumnView
+        Public Property Tag As Object
+        Public Property CustomizationCaption As String = String.Empty
+        Public Property ToolTip As String
+        Public Property Width As Integer
+        Public Property MinWidth As Integer
+        Public Property MaxWidth As Integer
+        Public Property Fixed As FixedStyle
+        Public Property GroupIndex As Integer = -1
+        Public Property SortIndex As Integer = -1
+        Public Property SortOrder As Data.ColumnSortOrder
+        Public Property SortMode As Integer
+        Public Property GroupInterval As Integer
+        Public Property FilterMode As ColumnFilterMode
+        Public Property UnboundType As Data.UnboundColumnType
+        Public Property UnboundExpression As String
+        Public Property ShowUnboundExpressionMenu As Boolean
+        Public Property ImageIndex As Integer = -1
+        Public Property Image As Image
+        Public Property ImageAlignment As StringAlignment
+        Public Property FilterInfo As Object
+        Public Property ColVIndex As Integer
+        Public ReadOnly Property OptionsColumn As New OptionsColumn
+        Public ReadOnly Property OptionsFilter As New OptionsColumnFilter
+        Public ReadOnly Property AppearanceCell As New AppearanceObject
+        Public ReadOnly Property AppearanceHeader As New AppearanceObject
+        Public ReadOnly Property DisplayFormat As New FormatInfo
+        Public ReadOnly Property SummaryItem As New GridColumnSummaryItem
+        Public ReadOnly Property Summary As New GridColumnSummaryItemCollection
+        Public ReadOnly Property ImageOptions As New EditorsImageOptions
+
+        Public Property FieldName As String
+            Get
+                Return _fieldName
+            End Get
+            Set(value As String)
+                _fieldName = If(value, String.Empty)
+                SummaryItem.FieldName = _fieldName
+            End Set
+        End Property
+
+        Public Property Caption As String
+            Get
+                Return _caption
+            End Get
+            Set(value As String)
+                _caption = If(value, String.Empty)
+                View?.LayoutChanged()
+            End Set
+        End Property
+
+        Public Property Visible As Boolean
+            Get
+                Return _visible
+            End Get
+            Set(value As Boolean)
+                If _visible = value Then Return
+                _visible = value
+                If value AndAlso _visibleIndex < 0 AndAlso View IsNot Nothing Then _visibleIndex = View.Columns.Where(Function(c) c.Visible).Count() - 1
+                If Not value Then _visibleIndex = -1
+                View?.LayoutChanged()
+            End Set
+        End Property
+
+        Public Property VisibleIndex As Integer
+            Get
+                Return If(_visible, _visibleIndex, -1)
+            End Get
+            Set(value As Integer)
+                _visibleIndex = value
+                _visible = value >= 0
+                View?.LayoutChanged()
+            End Set
+        End Property
+
+        Public Property ColumnEdit As RepositoryItem
+            Get
+                Return _columnEdit
+            End Get
+            Set(value As RepositoryItem)
+                _columnEdit = value
+                View?.LayoutChanged()
+            End Set
+        End Property
+
+        Public Property ColumnEditName As String
+            Get
+                Return If(_columnEdit?.Name, String.Empty)
+            End Get
+            Set(value As String)
+                Dim item = View?.GridControl?.RepositoryItems.FirstOrDefault(Function(r) r.Name = value)
+                If item IsNot Nothing Then ColumnEdit = item
+            End Set
+        End Property
+
+        Public ReadOnly Property RealColumnEdit As RepositoryItem
+            Get
+                Return If(_columnEdit, New RepositoryItemTextEdit)
+            End Get
+        End Property
+
+        Public Property ColumnType As Type = GetType(Object)
+
+        Public ReadOnly Property AbsoluteIndex As Integer
+            Get
+                Return If(View Is Nothing, -1, View.Columns.IndexOf(Me))
+            End Get
+        End Property
+
+        Public ReadOnly Property IsVisible As Boolean
+            Get
+                Return Visible
+            End Get
+        End Property
+
+        Public Function GetCaption() As String
+            If Not String.IsNullOrEmpty(_caption) Then Return _caption
+            Return SplitName(_fieldName)
+        End Function
+
+        Public Function GetTextCaption() As String
+            Return GetCaption()
+        End Function
+
+        ''' <summary>"OrderDate" shows as "Order Date".</summary>
+        Friend Shared Function SplitName(name As String) As String
+            If String.IsNullOrEmpty(name) Then Return String.Empty
+            Return System.Text.RegularExpressions.Regex.Replace(name, "(?<=[a-z])(?=[A-Z])", " ")
+        End Function
+
+        Public Function GetBestWidth() As Integer
+            Dim w = TextRenderer.MeasureText(GetCaption(), Control.DefaultFont).Width + 16
+            If View IsNot Nothing Then
+                For i = 0 To Math.Min(View.DataRowCount, 200) - 1
+                    w = Math.Max(w, TextRenderer.MeasureText(View.GetRowCellDisplayText(i, Me), Control.DefaultFont).Width + 8)
+                Next
+            End If
+            Return w
+        End Function
+
+        Public Sub BestFit()
+            Width = GetBestWidth()
+        End Sub
+
+        Public Sub ClearFilter()
+            FilterInfo = Nothing
+        End Sub
+
+        Public Overrides Function ToString() As String
+            Return GetCaption()
+        End Function
+    End Class
+
+    Partial Public Class EditorsImageOptions
+        Public Property Image As Image
+        Public Property Alignment As StringAlignment
+        Public Property ImageIndex As Integer = -1
+    End Class
+
+    Partial Public Class GridColumnCollection
+        Inherits System.Collections.ObjectModel.Collection(Of GridColumn)
+        Private ReadOnly _view As ColumnView
+
+        Public Sub New(view As ColumnView)
+            _view = view
+        End Sub
+
+        Default Public Overloads ReadOnly Property Item(fieldName As String) As GridColumn
+            Get
+                Return ColumnByFieldName(fieldName)
+            End Get
+        End Property
+
+        Public Function ColumnByFieldName(fieldName As String) As GridColumn
+            Return Me.FirstOrDefault(Function(c) String.Equals(c.FieldName, fieldName, StringComparison.OrdinalIgnoreCase))
+        End Function
+
+        Public Function ColumnByName(name As String) As GridColumn
+            Return Me.FirstOrDefault(Function(c) c.Name = name)
+        End Function
+
+        Public Overloads Function Add() As GridColumn
+            Dim c = _view.CreateColumn()
+            Add(c)
+            Return c
+        End Function
+
+        Public Function AddField(fieldName As String) As GridColumn
+            Dim c = _view.CreateColumn()
+            c.FieldName = fieldName
+            c.Name = "col" & fieldName
+            Add(c)
+            Return c
+        End Function
+
+        Public Function AddVisible(fieldName As String) As GridColumn
+            Return AddVisible(fieldName, "")
+        End Function
+
+        Public Function AddVisible(fieldName As String, caption As String) As GridColumn
+            Dim c = AddField(fieldName)
+            c.Caption = caption
+            c.VisibleIndex = Me.Where(Function(x) x.Visible).Count() - 1
+            Return c
+        End Function
+
+        Public Sub AddRange(columns As GridColumn())
+            For Each c In columns
+                Add(c)
+            Next
+        End Sub
+
+        Protected Overrides Sub InsertItem(index As Integer, item As GridColumn)
+            item.View = _view
+            If item.Visible AndAlso item.VisibleIndex < 0 Then item.VisibleIndex = Me.Where(Function(x) x.Visible).Count()
+            MyBase.InsertItem(index, item)
+            _view?.LayoutChanged()
+        End Sub
+
+        Protected Overrides Sub RemoveItem(index As Integer)
+            MyBase.RemoveItem(index)
+            _view?.LayoutChanged()
+        End Sub
+
+        Protected Overrides Sub ClearItems()
+            MyBase.ClearItems()
+            _view?.LayoutChanged()
+        End Sub
+    End Class
+
+    Partial Public Class LayoutViewColumn
+        Inherits GridColumn
+        Public ReadOnly Property LayoutViewField As New Object
+        Public ReadOnly Property OptionsField As New LayoutViewFieldOptions
+    End Class
+
+    Partial Public Class LayoutViewFieldOptions
+        Public Property SortFilterButtonShowMode As Integer
+        Public Property ShowCaption As Boolean = True
+    End Class
+
+    Partial Public Class TileViewColumn
+        Inherits GridColumn
+    End Class
 End Namespace
 
 Namespace DevExpress.XtraGrid.Views.Base
 
-    Public Class BaseView
+    Public Enum ScrollVisibility
+        Never = 0
+        Always = 1
+        Auto = 2
+    End Enum
+
+    Public Enum ShowFilterPanelMode
+        [Default] = 0
+        ShowAlways = 1
+        Never = 2
+    End Enum
+
+    Public Enum ShowButtonModeEnum
+        [Default] = 0
+        ShowAlways = 1
+        ShowForFocusedCell = 2
+        ShowForFocusedRow = 3
+        ShowOnlyInEditor = 4
+    End Enum
+
+    Partial Public Class ColumnViewOptionsBehavior
+        Public Property Editable As Boolean = True
+        Public Property [ReadOnly] As Boolean
+        Public Property AutoPopulateColumns As Boolean = True
+        Public Property AllowAddRows As DefaultBoolean = DefaultBoolean.Default
+        Public Property AllowDeleteRows As DefaultBoolean = DefaultBoolean.Default
+        Public Property AutoSelectAllInEditor As Boolean = True
+        Public Property EditorShowMode As Integer
+        Public Property FocusLeaveOnTab As Boolean
+        Public Property AllowIncrementalSearch As Boolean
+        Public Property CopyToClipboardWithColumnHeaders As Boolean = True
+        Public Property ScrollVisibility As ScrollVisibility = ScrollVisibility.Auto
+        Public Property AutoFocusNewCard As Boolean
+        Public Property AllowPixelScrolling As DefaultBoolean
+        Public Property AllowFixedGroups As DefaultBoolean
+        Public Property AutoExpandAllGroups As Boolean
+        Public Property AllowPartialGroups As DefaultBoolean
+        Public Property AllowValidationErrors As Boolean
+        Public Property AlignGroupSummaryInGroupRow As DefaultBoolean
+        Public Property EditingMode As Grid.GridEditingMode
+        Public Property KeepFocusedRowOnUpdate As Boolean = True
+        Public Property AllowSortAnimation As DefaultBoolean
+        Public Property AllowRuntimeCustomization As Boolean = True
+        Public Property AllowSwitchViewModes As Boolean = True
+        Public Property AllowExpandCollapse As Boolean = True
+        Public Property Sizeable As Boolean = True
+        Public Property AutoHorzWidth As Boolean
+        Public Property AutoCalcPreviewLineCount As Boolean
+        Public Property ImmediateUpdateRowPosition As Boolean = True
+        Public Property SmartVertScrollBar As Boolean = True
+    End Class
+
+    Partial Public Class ColumnViewOptionsSelection
+        Public Property MultiSelect As Boolean
+        Public Property MultiSelectMode As Grid.GridMultiSelectMode
+        Public Property EnableAppearanceFocusedRow As Boolean = True
+        Public Property EnableAppearanceFocusedCell As Boolean = True
+        Public Property EnableAppearanceHideSelection As Boolean = True
+        Public Property ShowCheckBoxSelectorInColumnHeader As DefaultBoolean
+        Public Property ShowCheckBoxSelectorInGroupRow As DefaultBoolean
+        Public Property ShowCheckBoxSelectorInPrintExport As DefaultBoolean
+        Public Property CheckBoxSelectorColumnWidth As Integer
+        Public Property CheckBoxSelectorField As String
+        Public Property UseIndicatorForSelection As Boolean = True
+        Public Property InvertSelection As Boolean
+        Public Property ResetSelectionClickOutsideCheckboxSelector As Boolean
+    End Class
+
+    Partial Public Class ColumnViewOptionsFind
+        Public Property AlwaysVisible As Boolean
+        Public Property AllowFindPanel As Boolean = True
+        Public Property ClearFindOnClose As Boolean = True
+        Public Property FindMode As XtraEditors.FindMode
+        Public Property FindFilterColumns As String = "*"
+        Public Property HighlightFindResults As Boolean = True
+        Public Property ShowCloseButton As Boolean = True
+        Public Property ShowFindButton As Boolean = True
+        Public Property ShowClearButton As Boolean = True
+        Public Property FindDelay As Integer = 1000
+        Public Property FindNullPrompt As String
+        Public Property SearchInPreview As Boolean
+        Public Property Behavior As Integer
+        Public Property Condition As Integer
+    End Class
+
+    Partial Public Class ColumnViewOptionsView
+        Public Property ShowFilterPanelMode As ShowFilterPanelMode
+        Public Property ShowButtonMode As ShowButtonModeEnum
+        Public Property ShowViewCaption As Boolean
+        Public Property AnimationType As Integer
+    End Class
+
+    Partial Public Class ColumnViewOptionsFilter
+        Public Property AllowFilterEditor As Boolean = True
+        Public Property AllowMRUFilterList As Boolean = True
+        Public Property AllowColumnMRUFilterList As Boolean = True
+        Public Property ShowAllTableValuesInFilterPopup As Boolean
+        Public Property DefaultFilterEditorView As Integer
+    End Class
+
+    Partial Public Class ColumnViewOptionsMenu
+        Public Property EnableColumnMenu As Boolean = True
+        Public Property EnableFooterMenu As Boolean = True
+        Public Property EnableGroupPanelMenu As Boolean = True
+        Public Property ShowAutoFilterRowItem As Boolean = True
+        Public Property ShowGroupSortSummaryItems As Boolean = True
+        Public Property ShowGroupSummaryEditorItem As Boolean
+        Public Property ShowDateTimeGroupIntervalItems As Boolean = True
+        Public Property ShowAddNewSummaryItem As DefaultBoolean
+        Public Property ShowSplitItem As Boolean = True
+        Public Property ShowConditionalFormattingItem As Boolean
+    End Class
+
+    Partial Public Class ViewPrintOptionsBase
+        Public Property UsePrintStyles As Boolean = True
+        Public Property AutoWidth As Boolean = True
+        Public Property PrintHeader As Boolean = True
+        Public Property PrintFooter As Boolean = True
+        Public Property PrintGroupFooter As Boolean = True
+        Public Property PrintHorzLines As Boolean = True
+        Public Property PrintVertLines As Boolean = True
+        Public Property PrintSelectedRowsOnly As Boolean
+        Public Property PrintDetails As Boolean
+        Public Property ExpandAllDetails As Boolean
+        Public Property EnableAppearanceEvenRow As Boolean
+        Public Property EnableAppearanceOddRow As Boolean
+        Public Property PrintCardCaption As Boolean = True
+        Public Property PrintBandHeader As Boolean = True
+        Public Property PrintPreview As Boolean
+        Public Property AllowMultilineHeaders As Boolean
+    End Class
+
+    Partial Public Class ViewAppearances
+        Private ReadOnly _items As New Dictionary(Of String, AppearanceObject)
+        Private Function Get_(name As String) As AppearanceObject
+            Dim a As AppearanceObject = Nothing
+            If Not _items.TryGetValue(name, a) Then a = New AppearanceObject With {.Name = name} : _items(name) = a
+            Return a
+        End Function
+        Public ReadOnly Property Row As AppearanceObject
+            Get
+                Return Get_("Row")
+            End Get
+        End Property
+        Public ReadOnly Property HeaderPanel As AppearanceObject
+            Get
+                Return Get_("HeaderPanel")
+            End Get
+        End Property
+        Public ReadOnly Property BandPanel As AppearanceObject
+            Get
+                Return Get_("BandPanel")
+            End Get
+        End Property
+        Public ReadOnly Property GroupRow As AppearanceObject
+            Get
+                Return Get_("GroupRow")
+            End Get
+        End Property
+        Public ReadOnly Property GroupPanel As AppearanceObject
+            Get
+                Return Get_("GroupPanel")
+            End Get
+        End Property
+        Public ReadOnly Property FocusedRow As AppearanceObject
+            Get
+                Return Get_("FocusedRow")
+            End Get
+        End Property
+        Public ReadOnly Property FocusedCell As AppearanceObject
+            Get
+                Return Get_("FocusedCell")
+            End Get
+        End Property
+        Public ReadOnly Property SelectedRow As AppearanceObject
+            Get
+                Return Get_("SelectedRow")
+            End Get
+        End Property
+        Public ReadOnly Property HideSelectionRow As AppearanceObject
+            Get
+                Return Get_("HideSelectionRow")
+            End Get
+        End Property
+        Public ReadOnly Property EvenRow As AppearanceObject
+            Get
+                Return Get_("EvenRow")
+            End Get
+        End Property
+        Public ReadOnly Property OddRow As AppearanceObject
+            Get
+                Return Get_("OddRow")
+            End Get
+        End Property
+        Public ReadOnly Property FooterPanel As AppearanceObject
+            Get
+                Return Get_("FooterPanel")
+            End Get
+        End Property
+        Public ReadOnly Property GroupFooter As AppearanceObject
+            Get
+                Return Get_("GroupFooter")
+            End Get
+        End Property
+        Public ReadOnly Property Empty As AppearanceObject
+            Get
+                Return Get_("Empty")
+            End Get
+        End Property
+        Public ReadOnly Property ViewCaption As AppearanceObject
+            Get
+                Return Get_("ViewCaption")
+            End Get
+        End Property
+        Public ReadOnly Property Preview As AppearanceObject
+            Get
+                Return Get_("Preview")
+            End Get
+        End Property
+        Public ReadOnly Property FieldValue As AppearanceObject
+            Get
+                Return Get_("FieldValue")
+            End Get
+        End Property
+        Public ReadOnly Property FieldCaption As AppearanceObject
+            Get
+                Return Get_("FieldCaption")
+            End Get
+        End Property
+        Public ReadOnly Property Card As AppearanceObject
+            Get
+                Return Get_("Card")
+            End Get
+        End Property
+        Public ReadOnly Property CardCaption As AppearanceObject
+            Get
+                Return Get_("CardCaption")
+            End Get
+        End Property
+        Public ReadOnly Property FocusedCardCaption As AppearanceObject
+            Get
+                Return Get_("FocusedCardCaption")
+            End Get
+        End Property
+        Public ReadOnly Property ItemNormal As AppearanceObject
+            Get
+                Return Get_("ItemNormal")
+            End Get
+        End Property
+        Public ReadOnly Property ItemDescriptionNormal As AppearanceObject
+            Get
+                Return Get_("ItemDescriptionNormal")
+            End Get
+        End Property
+    End Class
+
+    ''' <summary>Base of all views: layout save/restore, update batching, print, events shared by views.</summary>
+    Partial Public Class BaseView
         Inherits Component
         Implements ISupportInitialize
+        Private _updateLevel As Integer
 
-        Public Property Name As String
+        Public Property Name As String = String.Empty
         Public Property GridControl As GridControl
         Public Property BorderStyle As XtraEditors.Controls.BorderStyles
+        Public Property ViewCaption As String
+        Public Property Tag As Object
+        Public Property DetailHeight As Integer
+        Public Property LevelName As String
+        Public Property ParentView As BaseView
+        Public Property SourceRow As Object
+        Public ReadOnly Property OptionsLayout As New OptionsLayoutGrid
+        Public ReadOnly Property Appearance As New ViewAppearances
+        Public ReadOnly Property AppearancePrint As New ViewAppearances
+        Public ReadOnly Property PaintAppearance As New ViewAppearances
+
+        Public Event Click As EventHandler
+        Public Event DoubleClick As EventHandler
+        Public Event KeyDown As KeyEventHandler
+        Public Event KeyUp As KeyEventHandler
+        Public Event MouseDown As MouseEventHandler
+        Public Event MouseUp As MouseEventHandler
+        Public Event MouseMove As MouseEventHandler
+        Public Event DataSourceChanged As EventHandler
+        Public Event Layout As EventHandler
+        Public Event GotFocus As EventHandler
+        Public Event LostFocus As EventHandler
+
+        Public ReadOnly Property IsDetailView As Boolean
+            Get
+                Return ParentView IsNot Nothing
+            End Get
+        End Property
+
+        Public ReadOnly Property IsLoading As Boolean
+            Get
+                Return False
+            End Get
+        End Property
+
+        Public ReadOnly Property IsUpdating As Boolean
+            Get
+                Return _updateLevel > 0
+            End Get
+        End Property
+
+        Public Overridable ReadOnly Property DataSource As Object
+            Get
+                Return GridControl?.DataSource
+            End Get
+        End Property
+
+        Public Overridable ReadOnly Property RowCount As Integer
+            Get
+                Return 0
+            End Get
+        End Property
+
+        Public Overridable Function GetRow(rowHandle As Integer) As Object
+            Return Nothing
+        End Function
 
         ''' <summary>Redraws the view over the current rows of its grid.</summary>
         Public Sub LayoutChanged()
-            GridControl?.RefreshDataSource()
+            If _updateLevel = 0 Then RefreshData()
+        End Sub
+
+        Public Overridable Sub RefreshData()
+        End Sub
+
+        Friend Overridable Sub OnDataSourceChanged()
+            RefreshData()
+            RaiseEvent DataSourceChanged(Me, EventArgs.Empty)
+        End Sub
+
+        Public Sub BeginUpdate()
+            _updateLevel += 1
+        End Sub
+
+        Public Sub EndUpdate()
+            If _updateLevel > 0 Then _updateLevel -= 1
+            If _updateLevel = 0 Then RefreshData()
+        End Sub
+
+        Public Sub CancelUpdate()
+            If _updateLevel > 0 Then _updateLevel -= 1
+        End Sub
+
+        Public Sub BeginDataUpdate()
+            BeginUpdate()
+        End Sub
+
+        Public Sub EndDataUpdate()
+            EndUpdate()
+        End Sub
+
+        Public Sub BeginSort()
+            BeginUpdate()
+        End Sub
+
+        Public Sub EndSort()
+            EndUpdate()
         End Sub
 
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+            _updateLevel += 1
         End Sub
 
         Public Sub EndInit() Implements ISupportInitialize.EndInit
+            If _updateLevel > 0 Then _updateLevel -= 1
+        End Sub
+
+        Public Sub Invalidate()
+            GridControl?.Table.Invalidate()
+        End Sub
+
+        Public Sub InvalidateRows()
+            Invalidate()
+        End Sub
+
+        Public Sub Focus()
+            GridControl?.Focus()
+        End Sub
+
+        Public Sub PopulateColumns()
+            PopulateColumnsCore()
+        End Sub
+
+        Protected Overridable Sub PopulateColumnsCore()
+        End Sub
+
+        ' ---- layout ----
+        ''' <summary>The layout (columns' order, width, visibility, caption, grouping, sorting, filter) as XML.</summary>
+        Public Overridable Function GetLayoutXml() As XElement
+            Return New XElement("XtraSerializer", New XAttribute("version", "1.0"), New XAttribute("application", "View"), New XAttribute("name", Name))
+        End Function
+
+        Public Overridable Sub ApplyLayoutXml(root As XElement)
+        End Sub
+
+        Public Sub SaveLayoutToXml(path As String)
+            GetLayoutXml().Save(path)
+        End Sub
+        Public Sub SaveLayoutToXml(path As String, options As OptionsLayoutBase)
+            SaveLayoutToXml(path)
+        End Sub
+        Public Sub SaveLayoutToStream(stream As Stream)
+            GetLayoutXml().Save(stream)
+        End Sub
+        Public Sub SaveLayoutToStream(stream As Stream, options As OptionsLayoutBase)
+            SaveLayoutToStream(stream)
+        End Sub
+        ''' <summary>Keeps the layout under HKCU\&lt;path&gt; as one XML string value.</summary>
+        Public Sub SaveLayoutToRegistry(path As String)
+            Using k = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(path)
+                k.SetValue("Layout", GetLayoutXml().ToString())
+            End Using
+        End Sub
+        Public Sub SaveLayoutToRegistry(path As String, options As OptionsLayoutBase)
+            SaveLayoutToRegistry(path)
+        End Sub
+        Public Sub RestoreLayoutFromXml(path As String)
+            ApplyLayoutXml(XElement.Load(path))
+        End Sub
+        Public Sub RestoreLayoutFromXml(path As String, options As OptionsLayoutBase)
+            RestoreLayoutFromXml(path)
+        End Sub
+        Public Sub RestoreLayoutFromStream(stream As Stream)
+            ApplyLayoutXml(XElement.Load(stream))
+        End Sub
+        Public Sub RestoreLayoutFromStream(stream As Stream, options As OptionsLayoutBase)
+            RestoreLayoutFromStream(stream)
+        End Sub
+        Public Sub RestoreLayoutFromRegistry(path As String)
+            Using k = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(path)
+                Dim s = TryCast(k?.GetValue("Layout"), String)
+                If Not String.IsNullOrEmpty(s) Then ApplyLayoutXml(XElement.Parse(s))
+            End Using
+        End Sub
+        Public Sub RestoreLayoutFromRegistry(path As String, options As OptionsLayoutBase)
+            RestoreLayoutFromRegistry(path)
+        End Sub
+
+        ' ---- printing / export ----
+        Public Overridable Function GetTextLines(separator As String) As List(Of String)
+            Return New List(Of String)
+        End Function
+
+        Public Sub ExportToText(path As String, separator As String)
+            File.WriteAllLines(path, GetTextLines(separator))
+        End Sub
+
+        Public Sub ExportToXlsx(path As String)
+            ExportToText(path, vbTab)
+        End Sub
+        Public Sub ExportToXls(path As String)
+            ExportToText(path, vbTab)
+        End Sub
+        Public Sub ExportToCsv(path As String)
+            ExportToText(path, ",")
+        End Sub
+        Public Sub ExportToPdf(path As String)
+            ExportToText(path, vbTab)
+        End Sub
+
+        Public Sub ExportToHtml(path As String)
+            Dim sb As New System.Text.StringBuilder("<html><body><table border=""1"">")
+            For Each l In GetTextLines(vbTab)
+                sb.Append("<tr><td>").Append(String.Join("</td><td>", l.Split(CChar(vbTab)).Select(Function(s) Net.WebUtility.HtmlEncode(s)))).Append("</td></tr>")
+            Next
+            sb.Append("</table></body></html>")
+            File.WriteAllText(path, sb.ToString())
+        End Sub
+
+        Public Sub ShowPrintPreview()
+            Dim link As New XtraPrinting.PrintableComponentLink With {.Component = GridControl}
+            link.ShowPreviewDialog()
+        End Sub
+
+        Public Sub ShowRibbonPrintPreview()
+            ShowPrintPreview()
+        End Sub
+
+        Public Sub Print()
+            Dim link As New XtraPrinting.PrintableComponentLink With {.Component = GridControl}
+            link.Print()
+        End Sub
+
+        Public Sub PrintDialog()
+            Dim link As New XtraPrinting.PrintableComponentLink With {.Component = GridControl}
+            link.PrintDlg()
+        End Sub
+
+        ' ---- raised by the grid ----
+        Friend Sub RaiseClick(e As EventArgs)
+            RaiseEvent Click(Me, e)
+        End Sub
+        Friend Sub RaiseDoubleClick(e As EventArgs)
+            RaiseEvent DoubleClick(Me, e)
+        End Sub
+        Friend Sub RaiseKeyDown(e As KeyEventArgs)
+            RaiseEvent KeyDown(Me, e)
+        End Sub
+        Friend Sub RaiseMouseDown(e As MouseEventArgs)
+            RaiseEvent MouseDown(Me, e)
+        End Sub
+        Friend Sub RaiseMouseUp(e As MouseEventArgs)
+            RaiseEvent MouseUp(Me, e)
+        End Sub
+        Friend Overridable Sub OnTableSelectionChanged()
+        End Sub
+        Friend Overridable Sub OnTableCurrentChanged()
+        End Sub
+        Friend Overridable Sub OnTableCellValueChanged(row As Integer, col As Integer)
+        End Sub
+        Friend Overridable Sub OnTableCellFormatting(e As DataGridViewCellFormattingEventArgs)
+        End Sub
+        Friend Overridable Sub OnTableColumnMoved(col As DataGridViewColumn)
+        End Sub
+        Friend Overridable Sub OnTableColumnWidth(col As DataGridViewColumn)
+        End Sub
+        Friend Overridable Sub ShowContextMenu(pt As Point)
         End Sub
     End Class
 
+    Public Class FocusedRowChangedEventArgs
+        Inherits EventArgs
+        Public Sub New(prevFocusedRowHandle As Integer, focusedRowHandle As Integer)
+            Me.PrevFocusedRowHandle = prevFocusedRowHandle
+            Me.FocusedRowHandle = focusedRowHandle
+        End Sub
+        Public ReadOnly Property PrevFocusedRowHandle As Integer
+        Public ReadOnly Property FocusedRowHandle As Integer
+    End Class
+
+    Public Delegate Sub FocusedRowChangedEventHandler(sender As Object, e As FocusedRowChangedEventArgs)
+
+    Public Class FocusedRowObjectChangedEventArgs
+        Inherits FocusedRowChangedEventArgs
+        Public Sub New(prev As Integer, focused As Integer, row As Object)
+            MyBase.New(prev, focused)
+            Me.Row = row
+        End Sub
+        Public ReadOnly Property Row As Object
+    End Class
+
+    Public Class FocusedColumnChangedEventArgs
+        Inherits EventArgs
+        Public Sub New(prev As GridColumn, focused As GridColumn)
+            PrevFocusedColumn = prev
+            FocusedColumn = focused
+        End Sub
+        Public ReadOnly Property PrevFocusedColumn As GridColumn
+        Public ReadOnly Property FocusedColumn As GridColumn
+    End Class
+
+    Public Delegate Sub FocusedColumnChangedEventHandler(sender As Object, e As FocusedColumnChangedEventArgs)
+
+    Public Class RowEventArgs
+        Inherits EventArgs
+        Public Sub New(rowHandle As Integer)
+            Me.RowHandle = rowHandle
+        End Sub
+        Public ReadOnly Property RowHandle As Integer
+    End Class
+
+    Public Class CellValueChangedEventArgs
+        Inherits EventArgs
+        Public Sub New(rowHandle As Integer, column As GridColumn, value As Object)
+            Me.RowHandle = rowHandle
+            Me.Column = column
+            Me.Value = value
+        End Sub
+        Public ReadOnly Property RowHandle As Integer
+        Public ReadOnly Property Column As GridColumn
+        Public ReadOnly Property Value As Object
+    End Class
+
+    Public Delegate Sub CellValueChangedEventHandler(sender As Object, e As CellValueChangedEventArgs)
+
+    Public Class ValidateRowEventArgs
+        Inherits EventArgs
+        Public Sub New(rowHandle As Integer, row As Object)
+            Me.RowHandle = rowHandle
+            Me.Row = row
+        End Sub
+        Public ReadOnly Property RowHandle As Integer
+        Public ReadOnly Property Row As Object
+        Public Property Valid As Boolean = True
+        Public Property ErrorText As String
+    End Class
+
+    Public Class BaseContainerValidateEditorEventArgs
+        Inherits EventArgs
+        Public Property Value As Object
+        Public Property Valid As Boolean = True
+        Public Property ErrorText As String
+    End Class
+
+    Public Class CustomColumnDisplayTextEventArgs
+        Inherits EventArgs
+        Public Property Column As GridColumn
+        Public Property Value As Object
+        Public Property DisplayText As String
+        Public Property ListSourceRowIndex As Integer
+        Public Property GroupRowHandle As Integer
+        Public Property IsForGroupRow As Boolean
+    End Class
+
+    Public Delegate Sub CustomColumnDisplayTextEventHandler(sender As Object, e As CustomColumnDisplayTextEventArgs)
+
+    ''' <summary>Arguments of custom-draw events: the row, its appearance and the drawing surface.</summary>
+    Public Class RowObjectCustomDrawEventArgs
+        Inherits EventArgs
+        Public Sub New(cache As Utils.Drawing.GraphicsCache, rowHandle As Integer, appearance As AppearanceObject, info As Object)
+            Me.Cache = cache : Me.RowHandle = rowHandle : Me.Appearance = appearance : Me.Info = info
+        End Sub
+        Public ReadOnly Property Cache As Utils.Drawing.GraphicsCache
+        Public ReadOnly Property Graphics As Graphics
+            Get
+                Return Cache?.Graphics
+            End Get
+        End Property
+        Public ReadOnly Property RowHandle As Integer
+        Public ReadOnly Property Appearance As AppearanceObject
+        Public ReadOnly Property Info As Object
+        Public Property Handled As Boolean
+        Public Property Bounds As Rectangle
+        Public Sub DefaultDraw()
+        End Sub
+    End Class
+
+    Public Delegate Sub RowObjectCustomDrawEventHandler(sender As Object, e As RowObjectCustomDrawEventArgs)
+
+    Public Class RowCellCustomDrawEventArgs
+        Inherits EventArgs
+        Public Property RowHandle As Integer
+        Public Property Column As GridColumn
+        Public Property CellValue As Object
+        Public Property DisplayText As String
+        Public Property Appearance As AppearanceObject
+        Public Property Bounds As Rectangle
+        Public Property Handled As Boolean
+        Public Property Cache As Utils.Drawing.GraphicsCache
+        Public ReadOnly Property Graphics As Graphics
+            Get
+                Return Cache?.Graphics
+            End Get
+        End Property
+    End Class
+
+    Public Delegate Sub RowCellCustomDrawEventHandler(sender As Object, e As RowCellCustomDrawEventArgs)
+
+    Public Class CustomRowCellEditEventArgs
+        Inherits EventArgs
+        Public Sub New(rowHandle As Integer, column As GridColumn, item As RepositoryItem)
+            Me.RowHandle = rowHandle : Me.Column = column : RepositoryItem = item
+        End Sub
+        Public ReadOnly Property RowHandle As Integer
+        Public ReadOnly Property Column As GridColumn
+        Public Property RepositoryItem As RepositoryItem
+    End Class
+
+    Public Delegate Sub CustomRowCellEditEventHandler(sender As Object, e As CustomRowCellEditEventArgs)
+
+    Public Class BaseHitInfo
+        Public Property HitPoint As Point
+        Public Property RowHandle As Integer = Integer.MinValue
+        Public Property Column As GridColumn
+        Public Property View As BaseView
+        Public Overridable ReadOnly Property IsValid As Boolean
+            Get
+                Return True
+            End Get
+        End Property
+    End Class
+
+    ''' <summary>A column-based view over the grid's rows: columns, focused/selected rows, cell values, find panel.</summary>
+    Partial Public Class ColumnView
+        Inherits BaseView
+        Private _rows As IList = New List(Of Object)
+        Private _focusedRowHandle As Integer = Global.DevExpress.XtraGrid.GridControl.InvalidRowHandle
+        Private _focusedColumn As GridColumn
+        Private _findText As String = String.Empty
+        Private ReadOnly _selected As New List(Of Integer)
+        Private _syncing As Boolean
+
+        Public Sub New()
+            Columns = New GridColumnCollection(Me)
+        End Sub
+
+        Public ReadOnly Property Columns As GridColumnCollection
+        Public ReadOnly Property OptionsBehavior As New ColumnViewOptionsBehavior
+        Public ReadOnly Property OptionsSelection As New ColumnViewOptionsSelection
+        Public ReadOnly Property OptionsFind As New ColumnViewOptionsFind
+        Public ReadOnly Property OptionsFilter As New ColumnViewOptionsFilter
+        Public ReadOnly Property OptionsMenu As New ColumnViewOptionsMenu
+        Public ReadOnly Property OptionsPrint As New ViewPrintOptionsBase
+        Public ReadOnly Property FormatRules As New GridFormatRuleCollection
+        Public ReadOnly Property FormatConditions As New StyleFormatConditionCollection
+        Public ReadOnly Property SortInfo As New List(Of GridColumn)
+        Public Property ActiveFilterString As String = String.Empty
+        Public Property ActiveFilterEnabled As Boolean = True
+        Public Property Images As Object
+        Public Property NewItemRowText As String
+
+        Public Event FocusedRowChanged As FocusedRowChangedEventHandler
+        Public Event FocusedRowObjectChanged As EventHandler(Of FocusedRowObjectChangedEventArgs)
+        Public Event FocusedColumnChanged As FocusedColumnChangedEventHandler
+        Public Event SelectionChanged As Data.SelectionChangedEventHandler
+        Public Event CellValueChanged As CellValueChangedEventHandler
+        Public Event CellValueChanging As CellValueChangedEventHandler
+        Public Event ValidateRow As EventHandler(Of ValidateRowEventArgs)
+        Public Event ValidatingEditor As EventHandler(Of BaseContainerValidateEditorEventArgs)
+        Public Event ShowingEditor As CancelEventHandler
+        Public Event ShownEditor As EventHandler
+        Public Event HiddenEditor As EventHandler
+        Public Event CustomColumnDisplayText As CustomColumnDisplayTextEventHandler
+        Public Event CustomRowCellEdit As CustomRowCellEditEventHandler
+        Public Event CustomRowCellEditForEditing As CustomRowCellEditEventHandler
+        Public Event InitNewRow As EventHandler(Of RowEventArgs)
+        Public Event RowUpdated As EventHandler(Of RowEventArgs)
+        Public Event ColumnFilterChanged As EventHandler
+        Public Event ColumnPositionChanged As EventHandler
+        Public Event ColumnWidthChanged As EventHandler
+        Public Event DataSourceRowsChanged As EventHandler
+
+        Public Overridable ReadOnly Property Editable As Boolean
+            Get
+                Return OptionsBehavior.Editable AndAlso Not OptionsBehavior.ReadOnly
+            End Get
+        End Property
+
+        Friend ReadOnly Property MultiSelectEnabled As Boolean
+            Get
+                Return OptionsSelection.MultiSelect
+            End Get
+        End Property
+
+        Friend Overridable ReadOnly Property ShowColumnHeadersCore As Boolean
+            Get
+                Return True
+            End Get
+        End Property
+
+        ''' <summary>The rows of the data source (DataTable/DataView rows as DataRowView).</summary>
+        Friend Shared Function ListOf(ds As Object, member As String) As IList
+            If ds Is Nothing Then Return New List(Of Object)
+            If TypeOf ds Is DataSet Then
+                Dim set_ = CType(ds, DataSet)
+                If set_.Tables.Count = 0 Then Return New List(Of Object)
+                ds = If(Not String.IsNullOrEmpty(member) AndAlso set_.Tables.Contains(member), set_.Tables(member), set_.Tables(0))
+            End If
+            If TypeOf ds Is DataTable Then Return CType(ds, DataTable).DefaultView
+            If TypeOf ds Is IListSource Then Return CType(ds, IListSource).GetList()
+            If TypeOf ds Is IList Then Return CType(ds, IList)
+            If TypeOf ds Is IEnumerable AndAlso Not TypeOf ds Is String Then Return CType(ds, IEnumerable).Cast(Of Object)().ToList()
+            Return New List(Of Object) From {ds}
+        End Function
+
+        Friend ReadOnly Property Rows As IList
+            Get
+                Return _rows
+            End Get
+        End Property
+
+        ''' <summary>The rows after the find-panel text filter.</summary>
+        Private Function ShownRows() As IList
+            Dim all = ListOf(DataSource, GridControl?.DataMember)
+            If String.IsNullOrEmpty(_findText) Then Return all
+            Dim shown As New List(Of Object)
+            For Each r In all
+                If Columns.Any(Function(c) GetCellValue(r, c.FieldName) IsNot Nothing AndAlso Convert.ToString(GetCellValue(r, c.FieldName)).IndexOf(_findText, StringComparison.OrdinalIgnoreCase) >= 0) Then shown.Add(r)
+            Next
+            Return shown
+        End Function
+
+        Public Overrides Sub RefreshData()
+            If GridControl Is Nothing OrElse IsUpdating Then Return
+            If GridControl.MainView IsNot Me Then Return
+            _rows = ShownRows()
+            If Columns.Count = 0 AndAlso OptionsBehavior.AutoPopulateColumns Then PopulateColumnsCore()
+            Dim shown = Columns.Where(Function(c) c.Visible).OrderBy(Function(c) If(c.Fixed = FixedStyle.Left, 0, If(c.Fixed = FixedStyle.Right, 2, 1))).ThenBy(Function(c) c.VisibleIndex).ToList()
+            GridControl.Bind(_rows, shown, Me)
+            If _focusedRowHandle >= _rows.Count Then _focusedRowHandle = _rows.Count - 1
+            If _focusedRowHandle < 0 AndAlso _rows.Count > 0 Then _focusedRowHandle = 0
+            SyncTableToFocus()
+        End Sub
+
+        Protected Overrides Sub PopulateColumnsCore()
+            Dim props As PropertyDescriptorCollection = Nothing
+            Dim list = ListOf(DataSource, GridControl?.DataMember)
+            If TypeOf list Is ITypedList Then
+                props = CType(list, ITypedList).GetItemProperties(Nothing)
+            ElseIf list.Count > 0 Then
+                props = TypeDescriptor.GetProperties(list(0))
+            Else
+                Dim t = list.GetType()
+                If t.IsGenericType Then props = TypeDescriptor.GetProperties(t.GetGenericArguments()(0))
+            End If
+            If props Is Nothing Then Return
+            BeginUpdate()
+            Try
+                For Each p As PropertyDescriptor In props
+                    If Not p.IsBrowsable Then Continue For
+                    If Columns.ColumnByFieldName(p.Name) IsNot Nothing Then Continue For
+                    Dim c = CreateColumn()
+                    c.FieldName = p.Name
+                    c.Name = "col" & p.Name
+                    c.ColumnType = p.PropertyType
+                    Columns.Add(c)
+                Next
+            Finally
+                CancelUpdate()
+            End Try
+        End Sub
+
+        Public Overridable Function CreateColumn() As GridColumn
+            Return New GridColumn
+        End Function
+
+        Public Overrides ReadOnly Property RowCount As Integer
+            Get
+                Return _rows.Count
+            End Get
+        End Property
+
+        Public ReadOnly Property DataRowCount As Integer
+            Get
+                Return _rows.Count
+            End Get
+        End Property
+
+        Public ReadOnly Property DataController As New DataControllerStandIn(Me)
+
+        Public Overrides Function GetRow(rowHandle As Integer) As Object
+            If rowHandle < 0 OrElse rowHandle >= _rows.Count Then Return Nothing
+            Return _rows(rowHandle)
+        End Function
+
+        Public Function GetDataRow(rowHandle As Integer) As DataRow
+            Dim r = GetRow(rowHandle)
+            If TypeOf r Is DataRowView Then Return CType(r, DataRowView).Row
+            Return TryCast(r, DataRow)
+        End Function
+
+        Public Function GetFocusedRow() As Object
+            Return GetRow(_focusedRowHandle)
+        End Function
+
+        Public Function GetFocusedDataRow() As DataRow
+            Return GetDataRow(_focusedRowHandle)
+        End Function
+
+        Public Function GetRowHandle(dataSourceIndex As Integer) As Integer
+            Return dataSourceIndex
+        End Function
+
+        Public Function GetDataSourceRowIndex(rowHandle As Integer) As Integer
+            Dim r = GetRow(rowHandle)
+            If r Is Nothing Then Return -1
+            Return ListOf(DataSource, GridControl?.DataMember).IndexOf(r)
+        End Function
+
+        Public Function IsValidRowHandle(rowHandle As Integer) As Boolean
+            Return rowHandle >= 0 AndAlso rowHandle < _rows.Count
+        End Function
+
+        Public Function IsDataRow(rowHandle As Integer) As Boolean
+            Return IsValidRowHandle(rowHandle)
+        End Function
+
+        Public Function IsGroupRow(rowHandle As Integer) As Boolean
+            Return rowHandle < 0 AndAlso rowHandle <> Global.DevExpress.XtraGrid.GridControl.InvalidRowHandle AndAlso rowHandle <> Global.DevExpress.XtraGrid.GridControl.NewItemRowHandle
+        End Function
+
+        Public Function IsNewItemRow(rowHandle As Integer) As Boolean
+            Return rowHandle = Global.DevExpress.XtraGrid.GridControl.NewItemRowHandle
+        End Function
+
+        Friend Shared Function GetCellValue(row As Object, fieldName As String) As Object
+            If row Is Nothing OrElse String.IsNullOrEmpty(fieldName) Then Return Nothing
+            If TypeOf row Is DataRowView Then row = CType(row, DataRowView).Row
+            If TypeOf row Is DataRow Then
+                Dim dr = CType(row, DataRow)
+                Return If(dr.Table.Columns.Contains(fieldName), dr(fieldName), Nothing)
+            End If
+            Dim p = TypeDescriptor.GetProperties(row).Find(fieldName, True)
+            Return If(p Is Nothing, Nothing, p.GetValue(row))
+        End Function
+
+        Public Function GetRowCellValue(rowHandle As Integer, column As GridColumn) As Object
+            If column Is Nothing Then Return Nothing
+            Return GetCellValue(GetRow(rowHandle), column.FieldName)
+        End Function
+
+        Public Function GetRowCellValue(rowHandle As Integer, fieldName As String) As Object
+            Return GetCellValue(GetRow(rowHandle), fieldName)
+        End Function
+
+        Public Function GetListSourceRowCellValue(listSourceRowIndex As Integer, fieldName As String) As Object
+            Return GetCellValue(ListOf(DataSource, GridControl?.DataMember)(listSourceRowIndex), fieldName)
+        End Function
+
+        Public Function GetRowCellDisplayText(rowHandle As Integer, column As GridColumn) As String
+            Dim v = GetRowCellValue(rowHandle, column)
+            Dim e As New CustomColumnDisplayTextEventArgs With {.Column = column, .Value = v, .ListSourceRowIndex = rowHandle,
+                .DisplayText = If(column.ColumnEdit IsNot Nothing, column.ColumnEdit.FormatValue(v), column.DisplayFormat.GetDisplayText(v))}
+            RaiseEvent CustomColumnDisplayText(Me, e)
+            Return e.DisplayText
+        End Function
+
+        Public Function GetRowCellDisplayText(rowHandle As Integer, fieldName As String) As String
+            Dim c = Columns.ColumnByFieldName(fieldName)
+            Return If(c Is Nothing, Convert.ToString(GetRowCellValue(rowHandle, fieldName)), GetRowCellDisplayText(rowHandle, c))
+        End Function
+
+        Public Sub SetRowCellValue(rowHandle As Integer, column As GridColumn, value As Object)
+            If column IsNot Nothing Then SetRowCellValue(rowHandle, column.FieldName, value)
+        End Sub
+
+        Public Sub SetRowCellValue(rowHandle As Integer, fieldName As String, value As Object)
+            Dim row = GetRow(rowHandle)
+            If row Is Nothing Then Return
+            If TypeOf row Is DataRowView Then row = CType(row, DataRowView).Row
+            If TypeOf row Is DataRow Then
+                CType(row, DataRow)(fieldName) = If(value, DBNull.Value)
+            Else
+                Dim p = TypeDescriptor.GetProperties(row).Find(fieldName, True)
+                If p IsNot Nothing AndAlso Not p.IsReadOnly Then p.SetValue(row, value)
+            End If
+            RaiseEvent CellValueChanged(Me, New CellValueChangedEventArgs(rowHandle, Columns.ColumnByFieldName(fieldName), value))
+            GridControl?.Table.Invalidate()
+        End Sub
+
+        Public Sub SetFocusedRowCellValue(fieldName As String, value As Object)
+            SetRowCellValue(_focusedRowHandle, fieldName, value)
+        End Sub
+
+        Public Sub SetFocusedRowCellValue(column As GridColumn, value As Object)
+            SetRowCellValue(_focusedRowHandle, column, value)
+        End Sub
+
+        Public Function GetFocusedRowCellValue(fieldName As String) As Object
+            Return GetRowCellValue(_focusedRowHandle, fieldName)
+        End Function
+
+        Public Function GetFocusedRowCellValue(column As GridColumn) As Object
+            Return GetRowCellValue(_focusedRowHandle, column)
+        End Function
+
+        Public Function GetFocusedRowCellDisplayText(column As GridColumn) As String
+            Return GetRowCellDisplayText(_focusedRowHandle, column)
+        End Function
+
+        Public Function GetFocusedDisplayText() As String
+            Return If(_focusedColumn Is Nothing, String.Empty, GetRowCellDisplayText(_focusedRowHandle, _focusedColumn))
+        End Function
+
+        Public Property FocusedValue As Object
+            Get
+                Return GetRowCellValue(_focusedRowHandle, _focusedColumn)
+            End Get
+            Set(value As Object)
+                SetRowCellValue(_focusedRowHandle, _focusedColumn, value)
+            End Set
+        End Property
+
+        Public Property EditingValue As Object
+            Get
+                Return FocusedValue
+            End Get
+            Set(value As Object)
+                FocusedValue = value
+            End Set
+        End Property
+
+        Public Property FocusedRowHandle As Integer
+            Get
+                Return _focusedRowHandle
+            End Get
+            Set(value As Integer)
+                If value = _focusedRowHandle Then Return
+                Dim prev = _focusedRowHandle
+                _focusedRowHandle = value
+                SyncTableToFocus()
+                RaiseEvent FocusedRowChanged(Me, New FocusedRowChangedEventArgs(prev, value))
+                RaiseEvent FocusedRowObjectChanged(Me, New FocusedRowObjectChangedEventArgs(prev, value, GetRow(value)))
+            End Set
+        End Property
+
+        Public Property FocusedColumn As GridColumn
+            Get
+                Return _focusedColumn
+            End Get
+            Set(value As GridColumn)
+                Dim prev = _focusedColumn
+                _focusedColumn = value
+                If prev IsNot value Then RaiseEvent FocusedColumnChanged(Me, New FocusedColumnChangedEventArgs(prev, value))
+            End Set
+        End Property
+
+        Public ReadOnly Property SelectedRowsCount As Integer
+            Get
+                Return GetSelectedRows().Length
+            End Get
+        End Property
+
+        ''' <summary>Handles of the selected rows; with single selection, the focused row.</summary>
+        Public Function GetSelectedRows() As Integer()
+            If Not OptionsSelection.MultiSelect Then
+                Return If(IsValidRowHandle(_focusedRowHandle), {_focusedRowHandle}, New Integer() {})
+            End If
+            Return _selected.Where(Function(h) IsValidRowHandle(h)).OrderBy(Function(h) h).ToArray()
+        End Function
+
+        Public Function IsRowSelected(rowHandle As Integer) As Boolean
+            Return GetSelectedRows().Contains(rowHandle)
+        End Function
+
+        Public Sub SelectRow(rowHandle As Integer)
+            If Not IsValidRowHandle(rowHandle) Then Return
+            If Not OptionsSelection.MultiSelect Then FocusedRowHandle = rowHandle : Return
+            If Not _selected.Contains(rowHandle) Then _selected.Add(rowHandle)
+            SyncTableSelection()
+            RaiseEvent SelectionChanged(Me, New Data.SelectionChangedEventArgs(CollectionChangeAction.Add, rowHandle))
+        End Sub
+
+        Public Sub UnselectRow(rowHandle As Integer)
+            If _selected.Remove(rowHandle) Then
+                SyncTableSelection()
+                RaiseEvent SelectionChanged(Me, New Data.SelectionChangedEventArgs(CollectionChangeAction.Remove, rowHandle))
+            End If
+        End Sub
+
+        Public Sub SelectRange(startRowHandle As Integer, endRowHandle As Integer)
+            For h = Math.Min(startRowHandle, endRowHandle) To Math.Max(startRowHandle, endRowHandle)
+                If IsValidRowHandle(h) AndAlso Not _selected.Contains(h) Then _selected.Add(h)
+            Next
+            SyncTableSelection()
+            RaiseEvent SelectionChanged(Me, New Data.SelectionChangedEventArgs)
+        End Sub
+
+        Public Sub SelectAll()
+            SelectRange(0, RowCount - 1)
+        End Sub
+
+        Public Sub ClearSelection()
+            _selected.Clear()
+            SyncTableSelection()
+            RaiseEvent SelectionChanged(Me, New Data.SelectionChangedEventArgs)
+        End Sub
+
+        Public Sub MoveFirst()
+            If RowCount > 0 Then FocusedRowHandle = 0
+        End Sub
+        Public Sub MoveLast()
+            If RowCount > 0 Then FocusedRowHandle = RowCount - 1
+        End Sub
+        Public Sub MoveNext()
+            If _focusedRowHandle < RowCount - 1 Then FocusedRowHandle = _focusedRowHandle + 1
+        End Sub
+        Public Sub MovePrev()
+            If _focusedRowHandle > 0 Then FocusedRowHandle = _focusedRowHandle - 1
+        End Sub
+
+        Public Sub MakeRowVisible(rowHandle As Integer)
+            SyncTableToFocus()
+        End Sub
+
+        Public Function LocateByValue(fieldName As String, value As Object) As Integer
+            For h = 0 To RowCount - 1
+                If Object.Equals(GetRowCellValue(h, fieldName), value) Then Return h
+            Next
+            Return Global.DevExpress.XtraGrid.GridControl.InvalidRowHandle
+        End Function
+
+        Public Function FindRow(row As Object) As Integer
+            Return _rows.IndexOf(row)
+        End Function
+
+        Public Sub DeleteRow(rowHandle As Integer)
+            Dim r = GetRow(rowHandle)
+            If r Is Nothing Then Return
+            If TypeOf r Is DataRowView Then
+                CType(r, DataRowView).Delete()
+            Else
+                Dim l = ListOf(DataSource, GridControl?.DataMember)
+                If Not l.IsReadOnly AndAlso Not l.IsFixedSize Then l.Remove(r)
+            End If
+            RefreshData()
+        End Sub
+
+        Public Sub DeleteSelectedRows()
+            For Each h In GetSelectedRows().OrderByDescending(Function(x) x)
+                DeleteRow(h)
+            Next
+        End Sub
+
+        Public Sub AddNewRow()
+            Dim l = ListOf(DataSource, GridControl?.DataMember)
+            If TypeOf l Is IBindingList AndAlso CType(l, IBindingList).AllowNew Then
+                CType(l, IBindingList).AddNew()
+                RefreshData()
+                FocusedRowHandle = RowCount - 1
+                RaiseEvent InitNewRow(Me, New RowEventArgs(FocusedRowHandle))
+            End If
+        End Sub
+
+        Public Sub RefreshRow(rowHandle As Integer)
+            GridControl?.Table.InvalidateRow(Math.Max(0, rowHandle))
+        End Sub
+
+        Public Function PostEditor() As Boolean
+            GridControl?.Table.EndEdit()
+            Return True
+        End Function
+
+        Public Function UpdateCurrentRow() As Boolean
+            PostEditor()
+            RaiseEvent RowUpdated(Me, New RowEventArgs(_focusedRowHandle))
+            Return True
+        End Function
+
+        Public Sub CloseEditor()
+            PostEditor()
+        End Sub
+
+        Public Sub ShowEditor()
+            Dim e As New CancelEventArgs
+            RaiseEvent ShowingEditor(Me, e)
+            If Not e.Cancel Then GridControl?.Table.BeginEdit(True) : RaiseEvent ShownEditor(Me, EventArgs.Empty)
+        End Sub
+
+        Public Sub HideEditor()
+            GridControl?.Table.EndEdit()
+            RaiseEvent HiddenEditor(Me, EventArgs.Empty)
+        End Sub
+
+        Public Sub CancelUpdateCurrentRow()
+            GridControl?.Table.CancelEdit()
+        End Sub
+
+        Public ReadOnly Property ActiveEditor As XtraEditors.BaseEdit
+            Get
+                Return Nothing
+            End Get
+        End Property
+
+        Public ReadOnly Property IsEditing As Boolean
+            Get
+                Return GridControl IsNot Nothing AndAlso GridControl.Table.IsCurrentCellInEditMode
+            End Get
+        End Property
+
+        Public Sub ClearColumnsFilter()
+            ActiveFilterString = String.Empty
+            For Each c In Columns
+                c.FilterInfo = Nothing
+            Next
+            RaiseEvent ColumnFilterChanged(Me, EventArgs.Empty)
+            RefreshData()
+        End Sub
+
+        Public Sub ClearSorting()
+            For Each c In Columns
+                c.SortOrder = Data.ColumnSortOrder.None
+            Next
+        End Sub
+
+        Public Sub BestFitColumns()
+            For Each c In Columns
+                c.BestFit()
+            Next
+        End Sub
+
+        ' ---- find panel ----
+        Public Property FindFilterText As String
+            Get
+                Return _findText
+            End Get
+            Set(value As String)
+                _findText = If(value, String.Empty)
+                RefreshData()
+            End Set
+        End Property
+
+        Private _findVisible As Boolean
+        Public ReadOnly Property IsFindPanelVisible As Boolean
+            Get
+                Return _findVisible OrElse OptionsFind.AlwaysVisible
+            End Get
+        End Property
+
+        Public Sub ShowFindPanel()
+            _findVisible = True
+            ShowFindBox()
+        End Sub
+
+        Public Sub HideFindPanel()
+            _findVisible = False
+            If OptionsFind.ClearFindOnClose Then FindFilterText = ""
+            If _findBox IsNot Nothing Then _findBox.Visible = False
+        End Sub
+
+        Public Sub ApplyFindFilter(text As String)
+            FindFilterText = text
+        End Sub
+
+        Private _findBox As TextBox
+        Private Sub ShowFindBox()
+            If GridControl Is Nothing Then Return
+            If _findBox Is Nothing Then
+                _findBox = New TextBox With {.Dock = DockStyle.Top}
+                AddHandler _findBox.TextChanged, Sub() FindFilterText = _findBox.Text
+                GridControl.Controls.Add(_findBox)
+                _findBox.BringToFront()
+                GridControl.Table.BringToFront()
+            End If
+            _findBox.Visible = True
+        End Sub
+
+        ' ---- selection sync with the table ----
+        Private Sub SyncTableToFocus()
+            If GridControl Is Nothing OrElse _syncing Then Return
+            Dim t = GridControl.Table
+            If _focusedRowHandle < 0 OrElse _focusedRowHandle >= t.Rows.Count OrElse t.Columns.Count = 0 Then Return
+            _syncing = True
+            Try
+                Dim col = t.Columns.Cast(Of DataGridViewColumn).FirstOrDefault(Function(c) c.Visible)
+                If col IsNot Nothing Then t.CurrentCell = t.Rows(_focusedRowHandle).Cells(col.Index)
+            Catch ex As InvalidOperationException
+            Finally
+                _syncing = False
+            End Try
+        End Sub
+
+        Private Sub SyncTableSelection()
+            If GridControl Is Nothing OrElse _syncing Then Return
+            _syncing = True
+            Try
+                Dim t = GridControl.Table
+                For Each r As DataGridViewRow In t.Rows
+                    r.Selected = _selected.Contains(r.Index)
+                Next
+            Finally
+                _syncing = False
+            End Try
+        End Sub
+
+        Friend Overrides Sub OnTableSelectionChanged()
+            If _syncing OrElse Not OptionsSelection.MultiSelect Then Return
+            _selected.Clear()
+            For Each r As DataGridViewRow In GridControl.Table.SelectedRows
+                _selected.Add(r.Index)
+            Next
+            RaiseEvent SelectionChanged(Me, New Data.SelectionChangedEventArgs)
+        End Sub
+
+        Friend Overrides Sub OnTableCurrentChanged()
+            If _syncing Then Return
+            Dim t = GridControl.Table
+            If t.CurrentCell Is Nothing Then Return
+            _syncing = True
+            Try
+                FocusedColumn = TryCast(t.Columns(t.CurrentCell.ColumnIndex).Tag, GridColumn)
+                FocusedRowHandle = t.CurrentCell.RowIndex
+            Finally
+                _syncing = False
+            End Try
+        End Sub
+
+        Friend Overrides Sub OnTableCellValueChanged(row As Integer, col As Integer)
+            If row < 0 OrElse col < 0 Then Return
+            Dim c = TryCast(GridControl.Table.Columns(col).Tag, GridColumn)
+            RaiseEvent CellValueChanged(Me, New CellValueChangedEventArgs(row, c, GetRowCellValue(row, c)))
+        End Sub
+
+        Friend Overrides Sub OnTableCellFormatting(e As DataGridViewCellFormattingEventArgs)
+            If e.RowIndex < 0 OrElse e.ColumnIndex < 0 Then Return
+            Dim c = TryCast(GridControl.Table.Columns(e.ColumnIndex).Tag, GridColumn)
+            If c Is Nothing Then Return
+            If TypeOf GridControl.Table.Columns(e.ColumnIndex) Is DataGridViewTextBoxColumn Then
+                e.Value = GetRowCellDisplayText(e.RowIndex, c)
+                e.FormattingApplied = True
+            ElseIf TypeOf GridControl.Table.Columns(e.ColumnIndex) Is DataGridViewImageColumn Then
+                e.Value = RepositoryItemPictureEdit.ToImage(e.Value)
+                e.FormattingApplied = True
+            End If
+            Dim a As New AppearanceObject
+            a.Assign(c.AppearanceCell)
+            StyleRow(e.RowIndex, a)
+            If a.Options.UseBackColor Then e.CellStyle.BackColor = a.BackColor
+            If a.Options.UseForeColor Then e.CellStyle.ForeColor = a.ForeColor
+            If a.Options.UseFont Then e.CellStyle.Font = a.Font
+        End Sub
+
+        ''' <summary>Lets a view's row-style event colour a row.</summary>
+        Friend Overridable Sub StyleRow(rowHandle As Integer, appearance As AppearanceObject)
+        End Sub
+
+        Friend Overrides Sub OnTableColumnMoved(col As DataGridViewColumn)
+            Dim c = TryCast(col.Tag, GridColumn)
+            If c Is Nothing Then Return
+            For Each dc As DataGridViewColumn In GridControl.Table.Columns
+                Dim gc = TryCast(dc.Tag, GridColumn)
+                If gc IsNot Nothing Then gc.VisibleIndexSilent = dc.DisplayIndex
+            Next
+            RaiseEvent ColumnPositionChanged(c, EventArgs.Empty)
+        End Sub
+
+        Friend Overrides Sub OnTableColumnWidth(col As DataGridViewColumn)
+            Dim c = TryCast(col.Tag, GridColumn)
+            If c Is Nothing Then Return
+            c.Width = col.Width
+            RaiseEvent ColumnWidthChanged(c, EventArgs.Empty)
+        End Sub
+
+        Friend Function RaiseCustomRowCellEdit(rowHandle As Integer, column As GridColumn) As RepositoryItem
+            Dim e As New CustomRowCellEditEventArgs(rowHandle, column, column.ColumnEdit)
+            RaiseEvent CustomRowCellEdit(Me, e)
+            RaiseEvent CustomRowCellEditForEditing(Me, e)
+            Return e.RepositoryItem
+        End Function
+
+        ' ---- layout ----
+        Public Overrides Function GetLayoutXml() As XElement
+            Dim root = MyBase.GetLayoutXml()
+            Dim cols As New XElement("Columns")
+            For Each c In Columns
+                cols.Add(New XElement("Column",
+                    New XAttribute("Name", If(c.Name, "")), New XAttribute("FieldName", c.FieldName), New XAttribute("Caption", c.Caption),
+                    New XAttribute("Visible", c.Visible), New XAttribute("VisibleIndex", c.VisibleIndex), New XAttribute("Width", c.Width),
+                    New XAttribute("Fixed", c.Fixed.ToString()), New XAttribute("GroupIndex", c.GroupIndex), New XAttribute("SortOrder", c.SortOrder.ToString()),
+                    New XAttribute("SortIndex", c.SortIndex), New XAttribute("FormatType", c.DisplayFormat.FormatType.ToString()),
+                    New XAttribute("FormatString", c.DisplayFormat.FormatString), New XAttribute("SummaryType", c.SummaryItem.SummaryType.ToString()),
+                    New XAttribute("SummaryFormat", c.SummaryItem.DisplayFormat), New XAttribute("AllowEdit", c.OptionsColumn.AllowEdit),
+                    New XAttribute("AllowMerge", c.OptionsColumn.AllowMerge.ToString()), New XAttribute("ColumnEdit", If(c.ColumnEdit?.Name, ""))))
+            Next
+            root.Add(cols)
+            root.Add(New XElement("ActiveFilterString", ActiveFilterString))
+            root.Add(New XElement("Options", New XAttribute("MultiSelect", OptionsSelection.MultiSelect), New XAttribute("Editable", OptionsBehavior.Editable)))
+            Return root
+        End Function
+
+        Public Overrides Sub ApplyLayoutXml(root As XElement)
+            If root Is Nothing Then Return
+            BeginUpdate()
+            Try
+                Dim cols = root.Element("Columns")
+                If cols IsNot Nothing Then
+                    For Each x In cols.Elements("Column")
+                        Dim fieldName = CStr(x.@FieldName)
+                        Dim name = CStr(x.@Name)
+                        Dim c = If(Columns.FirstOrDefault(Function(k) Not String.IsNullOrEmpty(name) AndAlso k.Name = name), Columns.ColumnByFieldName(fieldName))
+                        If c Is Nothing Then
+                            If Not OptionsLayout.Columns.AddNewColumns Then Continue For
+                            c = CreateColumn()
+                            c.FieldName = fieldName
+                            c.Name = name
+                            Columns.Add(c)
+                        End If
+                        c.Caption = CStr(x.@Caption)
+                        c.Width = CInt(If(x.@Width, "0"))
+                        c.VisibleIndex = CInt(If(x.@VisibleIndex, "-1"))
+                        c.Visible = CBool(If(x.@Visible, "True"))
+                        c.Fixed = ParseEnum(Of FixedStyle)(x.@Fixed)
+                        c.GroupIndex = CInt(If(x.@GroupIndex, "-1"))
+                        c.SortOrder = ParseEnum(Of Data.ColumnSortOrder)(x.@SortOrder)
+                        c.DisplayFormat.FormatType = ParseEnum(Of FormatType)(x.@FormatType)
+                        c.DisplayFormat.FormatString = If(x.@FormatString, "")
+                        If x.@SummaryType IsNot Nothing Then c.SummaryItem.SummaryType = ParseEnum(Of Data.SummaryItemType)(x.@SummaryType)
+                        c.SummaryItem.DisplayFormat = If(x.@SummaryFormat, "")
+                        If x.@AllowEdit IsNot Nothing Then c.OptionsColumn.AllowEdit = CBool(x.@AllowEdit)
+                        If x.@AllowMerge IsNot Nothing Then c.OptionsColumn.AllowMerge = ParseEnum(Of DefaultBoolean)(x.@AllowMerge)
+                        If Not String.IsNullOrEmpty(x.@ColumnEdit) Then c.ColumnEditName = x.@ColumnEdit
+                    Next
+                End If
+                ActiveFilterString = If(root.Element("ActiveFilterString")?.Value, "")
+            Finally
+                EndUpdate()
+            End Try
+        End Sub
+
+        Friend Shared Function ParseEnum(Of T As Structure)(s As String) As T
+            Dim v As T
+            If s IsNot Nothing AndAlso [Enum].TryParse(s, v) Then Return v
+            Return Nothing
+        End Function
+
+        Public Overrides Function GetTextLines(separator As String) As List(Of String)
+            Dim cols = Columns.Where(Function(c) c.Visible).OrderBy(Function(c) c.VisibleIndex).ToList()
+            Dim lines As New List(Of String) From {String.Join(separator, cols.Select(Function(c) c.GetCaption()))}
+            For h = 0 To RowCount - 1
+                Dim hh = h
+                lines.Add(String.Join(separator, cols.Select(Function(c) GetRowCellDisplayText(hh, c))))
+            Next
+            Return lines
+        End Function
+    End Class
+
+    ''' <summary>Answers what DevExpress's data controller is asked for: the list and its row count.</summary>
+    Partial Public Class DataControllerStandIn
+        Private ReadOnly _view As ColumnView
+        Public Sub New(view As ColumnView)
+            _view = view
+        End Sub
+        Public ReadOnly Property ListSourceRowCount As Integer
+            Get
+                Return ColumnView.ListOf(_view.DataSource, _view.GridControl?.DataMember).Count
+            End Get
+        End Property
+        Public ReadOnly Property ListSource As IList
+            Get
+                Return ColumnView.ListOf(_view.DataSource, _view.GridControl?.DataMember)
+            End Get
+        End Property
+        Public Function GetRow(rowHandle As Integer) As Object
+            Return _view.GetRow(rowHandle)
+        End Function
+    End Class
 End Namespace
 
-Namespace DevExpress.XtraGrid.Views.Grid
-
-    Public Class GridOptionsBehavior
-        Public Property Editable As Boolean = True
-        Public Property [ReadOnly] As Boolean
+Namespace DevExpress.XtraGrid.Columns
+    Partial Public Class GridColumn
+        Friend WriteOnly Property VisibleIndexSilent As Integer
+            Set(value As Integer)
+                _visibleIndex = value
+            End Set
+        End Property
     End Class
+End Namespace
 
-    Public Class GridView
-        Inherits Base.BaseView
-        Public ReadOnly Property OptionsBehavior As New GridOptionsBehavior
+Namespace DevExpress.XtraGrid
+    Partial Public Class GridControl
+        Public Const InvalidRowHandle As Integer = Integer.MinValue
+        Public Const NewItemRowHandle As Integer = Integer.MinValue + 1
+        Public Const AutoFilterRowHandle As Integer = Integer.MinValue + 2
     End Class
-
 End Namespace

@@ -1,10 +1,858 @@
-' Stand-in for DevExpress.Utils and DevExpress.XtraEditors.Controls shared enums.
+' Stand-in for DevExpress.Utils (appearance, tool tips, menus, images, flyout panel) and shared editor enums.
+Imports System.ComponentModel
+Imports System.Drawing
+Imports System.Windows.Forms
+
 Namespace DevExpress.Utils
     Public Enum DefaultBoolean
         [True] = 0
         [False] = 1
         [Default] = 2
     End Enum
+
+    Public Enum HorzAlignment
+        [Default] = 0
+        Near = 1
+        Center = 2
+        Far = 3
+    End Enum
+
+    Public Enum VertAlignment
+        [Default] = 0
+        Top = 1
+        Center = 2
+        Bottom = 3
+    End Enum
+
+    Public Enum WordWrap
+        [Default] = 0
+        Wrap = 1
+        NoWrap = 2
+    End Enum
+
+    Public Enum Trimming
+        [Default] = 0
+        None = 1
+        Character = 2
+        Word = 3
+        EllipsisCharacter = 4
+        EllipsisWord = 5
+        EllipsisPath = 6
+    End Enum
+
+    Public Enum FormatType
+        None = 0
+        Numeric = 1
+        DateTime = 2
+        Custom = 3
+    End Enum
+
+    Public Enum Locations
+        [Default] = 0
+        Top = 1
+        Bottom = 2
+        Left = 3
+        Right = 4
+    End Enum
+
+    Public Enum GroupElementLocation
+        [Default] = 0
+        BeforeText = 1
+        AfterText = 2
+    End Enum
+
+    Public Enum ToolTipType
+        [Default] = 0
+        Standard = 1
+        SuperTip = 2
+    End Enum
+
+    Public Enum ToolTipIconType
+        None = 0
+        Information = 1
+        Warning = 2
+        [Error] = 3
+        Question = 4
+    End Enum
+
+    ''' <summary>How text is aligned and wrapped inside an appearance.</summary>
+    Partial Public Class TextOptions
+        Public Property HAlignment As HorzAlignment
+        Public Property VAlignment As VertAlignment
+        Public Property WordWrap As WordWrap
+        Public Property Trimming As Trimming
+        Public Property HotkeyPrefix As Integer
+
+        Public Sub Assign(source As TextOptions)
+            If source Is Nothing Then Return
+            HAlignment = source.HAlignment : VAlignment = source.VAlignment
+            WordWrap = source.WordWrap : Trimming = source.Trimming
+        End Sub
+
+        ''' <summary>The StringFormat that draws text with these options.</summary>
+        Public Function GetStringFormat() As StringFormat
+            Dim sf As New StringFormat
+            sf.Alignment = If(HAlignment = HorzAlignment.Center, StringAlignment.Center, If(HAlignment = HorzAlignment.Far, StringAlignment.Far, StringAlignment.Near))
+            sf.LineAlignment = If(VAlignment = VertAlignment.Top, StringAlignment.Near, If(VAlignment = VertAlignment.Bottom, StringAlignment.Far, StringAlignment.Center))
+            If WordWrap = WordWrap.NoWrap Then sf.FormatFlags = StringFormatFlags.NoWrap
+            Return sf
+        End Function
+    End Class
+
+    Partial Public Class AppearanceOptions
+        Public Property UseBackColor As Boolean
+        Public Property UseForeColor As Boolean
+        Public Property UseFont As Boolean
+        Public Property UseTextOptions As Boolean
+        Public Property UseBorderColor As Boolean
+        Public Property UseImage As Boolean
+        Public Property HighPriority As Boolean
+    End Class
+
+    ''' <summary>Colours, font and text options of an element; setting a colour or font marks it as used.</summary>
+    Partial Public Class AppearanceObject
+        Private _backColor As Color = Color.Empty
+        Private _backColor2 As Color = Color.Empty
+        Private _foreColor As Color = Color.Empty
+        Private _borderColor As Color = Color.Empty
+        Private _font As Font
+        Public Event Changed As EventHandler
+
+        Public Sub New()
+        End Sub
+
+        Public ReadOnly Property Options As New AppearanceOptions
+        Public ReadOnly Property TextOptions As New TextOptions
+        Public Property Name As String
+        Public Property Image As Image
+        Public Property GradientMode As Drawing2D.LinearGradientMode
+
+        Public Property BackColor As Color
+            Get
+                Return _backColor
+            End Get
+            Set(value As Color)
+                _backColor = value : Options.UseBackColor = Not value.IsEmpty : OnChanged()
+            End Set
+        End Property
+
+        Public Property BackColor2 As Color
+            Get
+                Return _backColor2
+            End Get
+            Set(value As Color)
+                _backColor2 = value : OnChanged()
+            End Set
+        End Property
+
+        Public Property ForeColor As Color
+            Get
+                Return _foreColor
+            End Get
+            Set(value As Color)
+                _foreColor = value : Options.UseForeColor = Not value.IsEmpty : OnChanged()
+            End Set
+        End Property
+
+        Public Property BorderColor As Color
+            Get
+                Return _borderColor
+            End Get
+            Set(value As Color)
+                _borderColor = value : Options.UseBorderColor = Not value.IsEmpty : OnChanged()
+            End Set
+        End Property
+
+        Public Property Font As Font
+            Get
+                Return If(_font, Control.DefaultFont)
+            End Get
+            Set(value As Font)
+                _font = value : Options.UseFont = value IsNot Nothing : OnChanged()
+            End Set
+        End Property
+
+        Public ReadOnly Property FontSizeDelta As Integer
+            Get
+                Return 0
+            End Get
+        End Property
+        Public Property FontStyleDelta As FontStyle
+
+        Public Property HAlignment As HorzAlignment
+            Get
+                Return TextOptions.HAlignment
+            End Get
+            Set(value As HorzAlignment)
+                TextOptions.HAlignment = value
+            End Set
+        End Property
+
+        Protected Sub OnChanged()
+            RaiseEvent Changed(Me, EventArgs.Empty)
+        End Sub
+
+        Public Overridable Sub Assign(source As AppearanceObject)
+            If source Is Nothing Then Return
+            _backColor = source._backColor : _backColor2 = source._backColor2 : _foreColor = source._foreColor
+            _borderColor = source._borderColor : _font = source._font : Image = source.Image
+            TextOptions.Assign(source.TextOptions)
+            Options.UseBackColor = source.Options.UseBackColor : Options.UseForeColor = source.Options.UseForeColor
+            Options.UseFont = source.Options.UseFont : Options.UseTextOptions = source.Options.UseTextOptions
+            Options.UseBorderColor = source.Options.UseBorderColor
+            OnChanged()
+        End Sub
+
+        Public Sub AssignInternal(source As AppearanceObject)
+            Assign(source)
+        End Sub
+
+        Public Sub Reset()
+            _backColor = Color.Empty : _backColor2 = Color.Empty : _foreColor = Color.Empty : _borderColor = Color.Empty
+            _font = Nothing : Options.UseBackColor = False : Options.UseForeColor = False : Options.UseFont = False
+            OnChanged()
+        End Sub
+
+        Public Function GetFont() As Font
+            Return Font
+        End Function
+
+        Public Function GetForeColor() As Color
+            Return If(_foreColor.IsEmpty, SystemColors.ControlText, _foreColor)
+        End Function
+
+        Public Function GetBackColor() As Color
+            Return If(_backColor.IsEmpty, SystemColors.Window, _backColor)
+        End Function
+
+        Public Sub DrawString(cache As Drawing.GraphicsCache, text As String, bounds As Rectangle)
+            Using b As New SolidBrush(GetForeColor())
+                cache.Graphics.DrawString(text, Font, b, bounds, TextOptions.GetStringFormat())
+            End Using
+        End Sub
+
+        Public Sub FillRectangle(cache As Drawing.GraphicsCache, bounds As Rectangle)
+            Using b As New SolidBrush(GetBackColor())
+                cache.Graphics.FillRectangle(b, bounds)
+            End Using
+        End Sub
+
+        Public Function CalcTextSize(g As Graphics, text As String, width As Integer) As SizeF
+            Return g.MeasureString(text, Font, width)
+        End Function
+    End Class
+
+    Partial Public Class SerializableAppearanceObject
+        Inherits AppearanceObject
+    End Class
+
+    Partial Public Class AppearanceDefault
+        Public Property ForeColor As Color
+        Public Property BackColor As Color
+    End Class
+
+    Public Class DXMouseEventArgs
+        Inherits MouseEventArgs
+        Public Sub New(buttons As MouseButtons, clicks As Integer, x As Integer, y As Integer, delta As Integer)
+            MyBase.New(buttons, clicks, x, y, delta)
+        End Sub
+        Public Property Handled As Boolean
+        Public Shared Function GetMouseArgs(e As EventArgs) As DXMouseEventArgs
+            Dim m = TryCast(e, MouseEventArgs)
+            If m Is Nothing Then Return New DXMouseEventArgs(MouseButtons.None, 0, 0, 0, 0)
+            Return New DXMouseEventArgs(m.Button, m.Clicks, m.X, m.Y, m.Delta)
+        End Function
+    End Class
+
+    ''' <summary>Layout options of a control: which parts a saved layout carries.</summary>
+    Partial Public Class OptionsLayoutBase
+        Public Shared ReadOnly Property FullLayout As New OptionsLayoutBase
+        Public Property LayoutVersion As String = String.Empty
+    End Class
+
+    Partial Public Class OptionsLayoutGrid
+        Inherits OptionsLayoutBase
+        Public Property StoreAllOptions As Boolean
+        Public Property StoreAppearance As Boolean
+        Public Property StoreDataSettings As Boolean = True
+        Public Property StoreVisualOptions As Boolean = True
+        Public Property StoreFormatRules As Boolean
+        Public ReadOnly Property Columns As New OptionsColumnLayout
+    End Class
+
+    Partial Public Class OptionsColumnLayout
+        Public Property StoreAllOptions As Boolean
+        Public Property StoreAppearance As Boolean
+        Public Property StoreLayout As Boolean = True
+        Public Property AddNewColumns As Boolean = True
+        Public Property RemoveOldColumns As Boolean = True
+    End Class
+
+    Public Class KeyShortcut
+        Public Sub New(key As Keys)
+            Me.Key = key
+        End Sub
+        Public ReadOnly Property Key As Keys
+        Public Shared ReadOnly Property Empty As New KeyShortcut(Keys.None)
+    End Class
+
+    ' ---- tool tips ----
+    Partial Public Class BaseToolTipItem
+        Public Property Appearance As New AppearanceObject
+        Public Property Text As String = String.Empty
+        Public Property AllowHtmlText As DefaultBoolean = DefaultBoolean.Default
+        Public Property Image As Image
+        Public Property LeftIndent As Integer
+        Public Property MaxWidth As Integer
+        Public Property Icon As Icon
+        Public Property ImageToTextDistance As Integer
+    End Class
+
+    Partial Public Class ToolTipItem
+        Inherits BaseToolTipItem
+    End Class
+
+    Partial Public Class ToolTipTitleItem
+        Inherits ToolTipItem
+    End Class
+
+    Partial Public Class ToolTipSeparatorItem
+        Inherits BaseToolTipItem
+    End Class
+
+    Partial Public Class ToolTipItemCollection
+        Inherits List(Of BaseToolTipItem)
+    End Class
+
+    ''' <summary>A tool tip of several items; its text is the items' text joined by line breaks.</summary>
+    Partial Public Class SuperToolTip
+        Public ReadOnly Property Items As New ToolTipItemCollection
+        Public Property AllowHtmlText As DefaultBoolean = DefaultBoolean.Default
+        Public Property MaxWidth As Integer
+        Public Property FixedTooltipWidth As Boolean
+        Public Property Padding As Padding
+
+        Public ReadOnly Property IsEmpty As Boolean
+            Get
+                Return Items.Count = 0
+            End Get
+        End Property
+
+        Public Function ToolTipText() As String
+            Return String.Join(Environment.NewLine, Items.Where(Function(i) Not TypeOf i Is ToolTipSeparatorItem).Select(Function(i) i.Text))
+        End Function
+
+        Public Sub Setup(args As SuperToolTipSetupArgs)
+            Items.Clear()
+            If args.Title IsNot Nothing AndAlso args.Title.Text <> "" Then Items.Add(New ToolTipTitleItem With {.Text = args.Title.Text})
+            If args.Contents IsNot Nothing AndAlso args.Contents.Text <> "" Then Items.Add(New ToolTipItem With {.Text = args.Contents.Text})
+            If args.Footer IsNot Nothing AndAlso args.Footer.Text <> "" Then Items.Add(New ToolTipSeparatorItem) : Items.Add(New ToolTipTitleItem With {.Text = args.Footer.Text})
+        End Sub
+    End Class
+
+    Partial Public Class SuperToolTipSetupArgs
+        Public Property Title As New ToolTipTitleItem
+        Public Property Contents As New ToolTipItem
+        Public Property Footer As New ToolTipTitleItem
+        Public Property ShowFooterSeparator As Boolean
+        Public Property AllowHtmlText As DefaultBoolean
+    End Class
+
+    Public Class HyperlinkClickEventArgs
+        Inherits EventArgs
+        Public Property Link As String
+        Public Property Text As String
+        Public Property MouseArgs As MouseEventArgs
+    End Class
+
+    Public Delegate Sub HyperlinkClickEventHandler(sender As Object, e As HyperlinkClickEventArgs)
+
+    ''' <summary>Shows tool tips; the default one is shared by all controls.</summary>
+    Partial Public Class ToolTipController
+        Inherits Component
+        Private Shared _default As ToolTipController
+        Private ReadOnly _tip As New ToolTip
+
+        Public Shared ReadOnly Property DefaultController As ToolTipController
+            Get
+                If _default Is Nothing Then _default = New ToolTipController
+                Return _default
+            End Get
+        End Property
+
+        Public Property ActiveObject As Object
+        Public Property AllowHtmlText As Boolean
+        Public Property ToolTipType As ToolTipType
+        Public Property AutoPopDelay As Integer = 5000
+        Public Property InitialDelay As Integer = 500
+        Public Property KeepWhileHovered As Boolean
+        Public Property CloseOnClick As DefaultBoolean
+        Public ReadOnly Property Appearance As New AppearanceObject
+        Public Event HyperlinkClick As HyperlinkClickEventHandler
+
+        Public Sub SetSuperTip(ctrl As Control, tip As SuperToolTip)
+            _tip.SetToolTip(ctrl, If(tip Is Nothing, Nothing, tip.ToolTipText()))
+        End Sub
+
+        Public Sub SetToolTip(ctrl As Control, text As String)
+            _tip.SetToolTip(ctrl, text)
+        End Sub
+
+        Public Sub ShowHint(text As String, location As Point)
+            If Form.ActiveForm IsNot Nothing Then _tip.Show(text, Form.ActiveForm, Form.ActiveForm.PointToClient(location), AutoPopDelay)
+        End Sub
+
+        Public Sub HideHint()
+            If Form.ActiveForm IsNot Nothing Then _tip.Hide(Form.ActiveForm)
+        End Sub
+
+        ''' <summary>Raises HyperlinkClick as a click on a link of the shown tip.</summary>
+        Public Sub OnHyperlinkClick(activeObject As Object, e As HyperlinkClickEventArgs)
+            Me.ActiveObject = activeObject
+            RaiseEvent HyperlinkClick(Me, e)
+        End Sub
+    End Class
+
+    ' ---- images ----
+    ''' <summary>A list of images addressed by index or name.</summary>
+    Partial Public Class ImageCollection
+        Inherits Component
+        Private ReadOnly _list As New ImageList With {.ColorDepth = ColorDepth.Depth32Bit}
+
+        Public Sub New()
+        End Sub
+        Public Sub New(container As IContainer)
+        End Sub
+        Public Sub New(useDefault As Boolean)
+        End Sub
+
+        Public Property ImageSize As Size
+            Get
+                Return _list.ImageSize
+            End Get
+            Set(value As Size)
+                _list.ImageSize = value
+            End Set
+        End Property
+
+        Public Property ImageStream As Object
+        Public ReadOnly Property Images As ImageList.ImageCollection
+            Get
+                Return _list.Images
+            End Get
+        End Property
+
+        Public Sub AddImage(img As Image)
+            _list.Images.Add(img)
+        End Sub
+        Public Sub AddImage(img As Image, name As String)
+            _list.Images.Add(name, img)
+        End Sub
+
+        Public Sub InsertGalleryImage(name As String, resource As String, img As Image, index As Integer)
+            _list.Images.Add(name, img)
+        End Sub
+
+        Public Sub BeginInit()
+        End Sub
+        Public Sub EndInit()
+        End Sub
+
+        Public Function ToImageList() As ImageList
+            Return _list
+        End Function
+    End Class
+
+    ' ---- flyout panel ----
+    Public Class FlyoutPanelEventArgs
+        Inherits EventArgs
+    End Class
+
+    Public Class FlyoutPanelHidingEventArgs
+        Inherits System.ComponentModel.CancelEventArgs
+    End Class
+
+    Public Delegate Sub FlyoutPanelEventHandler(sender As Object, e As FlyoutPanelEventArgs)
+
+    Partial Public Class FlyoutPanelOptions
+        Public Property AnchorType As Win.PopupToolWindowAnchor
+        Public Property AnimationType As Win.PopupToolWindowAnimation
+        Public Property CloseOnOuterClick As Boolean
+        Public Property Location As Point
+        Public Property HorzIndent As Integer
+        Public Property VertIndent As Integer
+    End Class
+
+    Public Class ToolFormObjectInfo
+        Public Property Form As Form
+    End Class
+
+    ''' <summary>A panel that shows itself in a borderless tool window beside or over its owner.</summary>
+    Partial Public Class FlyoutPanel
+        Inherits Panel
+        Private _window As Form
+
+        Public Property OwnerControl As Control
+        Public ReadOnly Property Options As New FlyoutPanelOptions
+        Public ReadOnly Property OptionsButtonPanel As New FlyoutPanelButtonOptions
+        Public ReadOnly Property Appearance As New AppearanceObject
+        Public Property AnimationRate As Integer
+        Public Event Shown As FlyoutPanelEventHandler
+        Public Event Showing As FlyoutPanelEventHandler
+        Public Event Hidden As FlyoutPanelEventHandler
+        Public Event Hiding As EventHandler(Of FlyoutPanelHidingEventArgs)
+
+        Public ReadOnly Property IsPopupOpen As Boolean
+            Get
+                Return _window IsNot Nothing AndAlso _window.Visible
+            End Get
+        End Property
+
+        ''' <summary>Opens the panel in its tool window, placed by Options.AnchorType relative to the owner.</summary>
+        Public Sub ShowPopup()
+            If IsPopupOpen Then Return
+            RaiseEvent Showing(Me, New FlyoutPanelEventArgs)
+            _window = New Form With {.FormBorderStyle = FormBorderStyle.None, .ShowInTaskbar = False, .StartPosition = FormStartPosition.Manual, .Size = Size}
+            Dim owner = If(OwnerControl, Parent)
+            Dim ownerForm = owner?.FindForm()
+            If ownerForm IsNot Nothing Then _window.Owner = ownerForm
+            Dim bounds = If(owner IsNot Nothing, owner.RectangleToScreen(owner.ClientRectangle), Screen.PrimaryScreen.WorkingArea)
+            Select Case Options.AnchorType
+                Case Win.PopupToolWindowAnchor.Right
+                    _window.Location = New Point(bounds.Right - Width, bounds.Top)
+                    _window.Height = bounds.Height
+                Case Win.PopupToolWindowAnchor.Left
+                    _window.Location = bounds.Location
+                    _window.Height = bounds.Height
+                Case Win.PopupToolWindowAnchor.Manual
+                    _window.Location = Options.Location
+                Case Else
+                    _window.Location = New Point(bounds.Left + (bounds.Width - Width) \ 2, bounds.Top + (bounds.Height - Height) \ 2)
+            End Select
+            Dim oldParent = Parent
+            Visible = True
+            Dock = DockStyle.Fill
+            _window.Controls.Add(Me)
+            AddHandler _window.Deactivate, Sub() If Options.CloseOnOuterClick Then HidePopup()
+            _window.Show(ownerForm)
+            RaiseEvent Shown(Me, New FlyoutPanelEventArgs)
+        End Sub
+
+        Public Sub HidePopup()
+            HidePopup(False)
+        End Sub
+
+        Public Sub HidePopup(immediate As Boolean)
+            If _window Is Nothing Then Return
+            Dim e As New FlyoutPanelHidingEventArgs
+            RaiseEvent Hiding(Me, e)
+            If e.Cancel Then Return
+            Dim w = _window
+            _window = Nothing
+            w.Controls.Remove(Me)
+            w.Close()
+            RaiseEvent Hidden(Me, New FlyoutPanelEventArgs)
+        End Sub
+
+        Public Function GetCurrentObjectInfo() As ToolFormObjectInfo
+            Return New ToolFormObjectInfo With {.Form = _window}
+        End Function
+    End Class
+
+    Partial Public Class FlyoutPanelButtonOptions
+        Public Property ShowButtonPanel As Boolean
+        Public Property ButtonPanelLocation As FlyoutPanelButtonPanelLocation
+    End Class
+
+    Public Enum FlyoutPanelButtonPanelLocation
+        Top = 0
+        Bottom = 1
+    End Enum
+End Namespace
+
+Namespace DevExpress.Utils.Win
+    Public Enum PopupToolWindowAnchor
+        TopLeft = 0
+        TopRight = 1
+        BottomLeft = 2
+        BottomRight = 3
+        Top = 4
+        Bottom = 5
+        Left = 6
+        Right = 7
+        Center = 8
+        Manual = 9
+    End Enum
+
+    Public Enum PopupToolWindowAnimation
+        Slide = 0
+        Fade = 1
+    End Enum
+
+    Public Interface IPopupControl
+        ReadOnly Property PopupWindow As Control
+        Function AllowMouseClick(control As Control, mousePosition As Point) As Boolean
+        Sub ClosePopup()
+    End Interface
+End Namespace
+
+Namespace DevExpress.Utils.Drawing
+    Public Enum ImageLayoutMode
+        [Default] = 0
+        MiddleCenter = 1
+        Stretch = 2
+        ZoomInside = 3
+        ZoomOutside = 4
+        Squeeze = 5
+        StretchHorizontal = 6
+        StretchVertical = 7
+        TopLeft = 8
+    End Enum
+
+    ''' <summary>Wraps the Graphics that custom-draw handlers paint on.</summary>
+    Partial Public Class GraphicsCache
+        Implements IDisposable
+        Public Sub New(g As Graphics)
+            Graphics = g
+        End Sub
+        Public Sub New(e As PaintEventArgs)
+            Graphics = e.Graphics
+        End Sub
+        Public ReadOnly Property Graphics As Graphics
+        Public Function GetSolidBrush(c As Color) As Brush
+            Return New SolidBrush(c)
+        End Function
+        Public Function GetPen(c As Color) As Pen
+            Return New Pen(c)
+        End Function
+        Public Sub FillRectangle(brush As Brush, r As Rectangle)
+            Graphics.FillRectangle(brush, r)
+        End Sub
+        Public Sub FillRectangle(c As Color, r As Rectangle)
+            Using b As New SolidBrush(c)
+                Graphics.FillRectangle(b, r)
+            End Using
+        End Sub
+        Public Sub DrawString(s As String, f As Font, b As Brush, r As Rectangle, sf As StringFormat)
+            Graphics.DrawString(s, f, b, r, sf)
+        End Sub
+        Public Sub DrawImage(img As Image, r As Rectangle)
+            Graphics.DrawImage(img, r)
+        End Sub
+        Public Sub Dispose() Implements IDisposable.Dispose
+        End Sub
+    End Class
+
+    Public Enum ObjectState
+        Normal = 0
+        Hot = 1
+        Pressed = 2
+        Disabled = 4
+        Selected = 8
+    End Enum
+End Namespace
+
+Namespace DevExpress.Utils.Menu
+    Public Enum MenuViewType
+        Menu = 0
+        Toolbar = 1
+        RibbonMiniToolbar = 2
+    End Enum
+
+    Public Interface IDXMenuManager
+    End Interface
+
+    Public Interface IDXDropDownControl
+        Sub Show(manager As IDXMenuManager, control As Control, pos As Point)
+        Sub Hide()
+        ReadOnly Property Visible As Boolean
+    End Interface
+
+    ''' <summary>A menu item: caption, image, tag and a Click handler.</summary>
+    Partial Public Class DXMenuItem
+        Public Sub New()
+        End Sub
+        Public Sub New(caption As String)
+            Me.Caption = caption
+        End Sub
+        Public Sub New(caption As String, click As EventHandler)
+            Me.Caption = caption
+            If click IsNot Nothing Then AddHandler Me.Click, click
+        End Sub
+        Public Sub New(caption As String, click As EventHandler, image As Image)
+            Me.New(caption, click)
+            Me.Image = image
+        End Sub
+        Public Sub New(caption As String, click As EventHandler, image As Image, largeImage As Image)
+            Me.New(caption, click, image)
+        End Sub
+
+        Public Property Caption As String
+        Public Property Image As Image
+        Public Property LargeImage As Image
+        Public Property Tag As Object
+        Public Property Enabled As Boolean = True
+        Public Property Visible As Boolean = True
+        Public Property BeginGroup As Boolean
+        Public Property Shortcut As Shortcut
+        Public Property SuperTip As SuperToolTip
+        Public ReadOnly Property Appearance As New AppearanceObject
+        Public ReadOnly Property ImageOptions As New MenuImageOptions
+        Public Property Collection As DXMenuItemCollection
+        Public Event Click As EventHandler
+
+        Public Sub GenerateClickEvent()
+            OnClick()
+        End Sub
+
+        Protected Overridable Sub OnClick()
+            RaiseEvent Click(Me, EventArgs.Empty)
+        End Sub
+
+        ''' <summary>A WinForms item that shows this menu item and raises its Click.</summary>
+        Public Overridable Function ToToolStripItem() As ToolStripItem
+            Dim ti As New ToolStripMenuItem(Caption, If(Image, ImageOptions.Image)) With {.Enabled = Enabled, .Visible = Visible, .Tag = Me}
+            AddHandler ti.Click, Sub() OnClick()
+            Return ti
+        End Function
+    End Class
+
+    Partial Public Class MenuImageOptions
+        Public Property Image As Image
+        Public Property SvgImage As Object
+    End Class
+
+    Partial Public Class DXMenuCheckItem
+        Inherits DXMenuItem
+        Public Sub New()
+        End Sub
+        Public Sub New(caption As String, check As Boolean)
+            MyBase.New(caption)
+            Checked = check
+        End Sub
+        Public Sub New(caption As String, check As Boolean, image As Image, click As EventHandler)
+            MyBase.New(caption, click, image)
+            Checked = check
+        End Sub
+        Public Property Checked As Boolean
+        Public Event CheckedChanged As EventHandler
+        Protected Overrides Sub OnClick()
+            Checked = Not Checked
+            RaiseEvent CheckedChanged(Me, EventArgs.Empty)
+            MyBase.OnClick()
+        End Sub
+        Public Overrides Function ToToolStripItem() As ToolStripItem
+            Dim ti = CType(MyBase.ToToolStripItem(), ToolStripMenuItem)
+            ti.Checked = Checked
+            Return ti
+        End Function
+    End Class
+
+    Partial Public Class DXMenuItemCollection
+        Inherits System.Collections.ObjectModel.Collection(Of DXMenuItem)
+        Public Function FindByTag(tag As Object) As DXMenuItem
+            Return Me.FirstOrDefault(Function(i) Object.Equals(i.Tag, tag))
+        End Function
+        Protected Overrides Sub InsertItem(index As Integer, item As DXMenuItem)
+            item.Collection = Me
+            MyBase.InsertItem(index, item)
+        End Sub
+    End Class
+
+    Partial Public Class DXSubMenuItem
+        Inherits DXMenuItem
+        Public Sub New()
+        End Sub
+        Public Sub New(caption As String)
+            MyBase.New(caption)
+        End Sub
+        Public Sub New(caption As String, click As EventHandler)
+            MyBase.New(caption, click)
+        End Sub
+        Public ReadOnly Property Items As New DXMenuItemCollection
+        Public Event BeforePopup As EventHandler
+        Public Overrides Function ToToolStripItem() As ToolStripItem
+            RaiseEvent BeforePopup(Me, EventArgs.Empty)
+            Dim ti As New ToolStripMenuItem(Caption, Image) With {.Enabled = Enabled, .Visible = Visible, .Tag = Me}
+            For Each i In Items
+                If i.BeginGroup AndAlso ti.DropDownItems.Count > 0 Then ti.DropDownItems.Add(New ToolStripSeparator)
+                If i.Visible Then ti.DropDownItems.Add(i.ToToolStripItem())
+            Next
+            Return ti
+        End Function
+    End Class
+
+    ''' <summary>A popup menu shown as a WinForms context menu.</summary>
+    Partial Public Class DXPopupMenu
+        Inherits DXSubMenuItem
+        Public Sub New()
+        End Sub
+        Public Sub New(click As EventHandler)
+            MyBase.New("", click)
+        End Sub
+        Public Property MenuViewType As MenuViewType
+
+        Public Sub ShowPopup(ctrl As Control, pos As Point)
+            Dim cm As New ContextMenuStrip
+            For Each i In Items
+                If i.BeginGroup AndAlso cm.Items.Count > 0 Then cm.Items.Add(New ToolStripSeparator)
+                If i.Visible Then cm.Items.Add(i.ToToolStripItem())
+            Next
+            cm.Show(ctrl, pos)
+        End Sub
+    End Class
+
+    Partial Public Class SkinMenuManager
+        Implements IDXMenuManager
+        Public Sub New(lookAndFeel As Object)
+        End Sub
+        Public Sub ShowPopupMenu(menu As DXPopupMenu, ctrl As Control, pos As Point)
+            menu.ShowPopup(ctrl, pos)
+        End Sub
+    End Class
+
+    Public Module MenuManagerHelper
+        Public Function GetMenuManager(lookAndFeel As Object, ctrl As Control) As IDXMenuManager
+            Return New SkinMenuManager(lookAndFeel)
+        End Function
+    End Module
+End Namespace
+
+Namespace DevExpress.Utils.Helpers
+    Public Class FileSystemHelper
+        Public Shared Function IsDirExists(path As String) As Boolean
+            Return IO.Directory.Exists(path)
+        End Function
+    End Class
+End Namespace
+
+Namespace DevExpress.Images
+    ''' <summary>Stock icons by name ("images/&lt;group&gt;/&lt;name&gt;_16x16.png"); here a plain square with the name's initial.</summary>
+    Partial Public Class ImageResourceCache
+        Public Shared ReadOnly Property [Default] As New ImageResourceCache
+        Private ReadOnly _cache As New Dictionary(Of String, Image)(StringComparer.OrdinalIgnoreCase)
+
+        Public Function GetImage(name As String) As Image
+            If String.IsNullOrEmpty(name) Then Return Nothing
+            Dim img As Image = Nothing
+            If _cache.TryGetValue(name, img) Then Return img
+            Dim size = If(name.Contains("32x32"), 32, 16)
+            Dim bmp As New Bitmap(size, size)
+            Dim leaf = IO.Path.GetFileNameWithoutExtension(name)
+            Using g = Graphics.FromImage(bmp)
+                g.Clear(If(name.StartsWith("grayscale", StringComparison.OrdinalIgnoreCase), Color.Gray, Color.SteelBlue))
+                Using f As New Font(FontFamily.GenericSansSerif, size / 2.0F, FontStyle.Bold, GraphicsUnit.Pixel)
+                    g.DrawString(If(leaf.Length > 0, leaf.Substring(0, 1).ToUpper(), "?"), f, Brushes.White, 1, 1)
+                End Using
+            End Using
+            _cache(name) = bmp
+            Return bmp
+        End Function
+
+        Public Function GetAllResourceKeys() As String()
+            Return _cache.Keys.ToArray()
+        End Function
+    End Class
 End Namespace
 
 Namespace DevExpress.XtraEditors.Controls
