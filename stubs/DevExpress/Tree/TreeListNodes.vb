@@ -1,0 +1,486 @@
+' Stand-in for DevExpress.XtraTreeList.Nodes, .Nodes.Operations, .Columns and .Menu: tree nodes over data records,
+' node iteration, tree list columns and the tree list's popup menu.
+Imports System.ComponentModel
+Imports System.Collections.ObjectModel
+Imports System.Windows.Forms
+
+Namespace DevExpress.XtraTreeList.Nodes
+
+    ''' <summary>A node of a TreeList: one data record (Id = its index in the data source) and its child nodes.</summary>
+    Public Class TreeListNode
+        Private _expanded As Boolean
+        Private _checkState As CheckState
+
+        Public Sub New(id As Integer, treeList As TreeList)
+            Me.Id = id
+            Me.TreeList = treeList
+            Nodes = New TreeListNodes(treeList, Me)
+        End Sub
+
+        Public ReadOnly Property Id As Integer
+        Public ReadOnly Property TreeList As TreeList
+        Public ReadOnly Property Nodes As TreeListNodes
+        Public Property ParentNode As TreeListNode
+        Public Property Tag As Object
+        Public Property Visible As Boolean = True
+        Friend Property Record As Object
+
+        Public ReadOnly Property Level As Integer
+            Get
+                Return If(ParentNode Is Nothing, 0, ParentNode.Level + 1)
+            End Get
+        End Property
+
+        Public ReadOnly Property HasChildren As Boolean
+            Get
+                Return Nodes.Count > 0
+            End Get
+        End Property
+
+        Public ReadOnly Property RootNode As TreeListNode
+            Get
+                Return If(ParentNode Is Nothing, Me, ParentNode.RootNode)
+            End Get
+        End Property
+
+        Public ReadOnly Property Focused As Boolean
+            Get
+                Return TreeList IsNot Nothing AndAlso TreeList.FocusedNode Is Me
+            End Get
+        End Property
+
+        Public Property Selected As Boolean
+            Get
+                Return Focused
+            End Get
+            Set(value As Boolean)
+                If value AndAlso TreeList IsNot Nothing Then TreeList.FocusedNode = Me
+            End Set
+        End Property
+
+        Friend Property ExpandedCore As Boolean
+            Get
+                Return _expanded
+            End Get
+            Set(value As Boolean)
+                _expanded = value
+            End Set
+        End Property
+
+        Public Property Expanded As Boolean
+            Get
+                Return _expanded
+            End Get
+            Set(value As Boolean)
+                If value = _expanded Then Return
+                _expanded = value
+                TreeList?.RefreshView()
+                TreeList?.RaiseExpand(Me, value)
+            End Set
+        End Property
+
+        Public Sub ExpandAll()
+            Dim _all As New List(Of TreeListNode) From {Me}
+            Dim i = 0
+            While i < _all.Count
+                _all(i).ExpandedCore = _all(i).HasChildren
+                _all.AddRange(_all(i).Nodes)
+                i += 1
+            End While
+            TreeList?.RefreshView()
+        End Sub
+
+        Friend Property CheckStateCore As CheckState
+            Get
+                Return _checkState
+            End Get
+            Set(value As CheckState)
+                _checkState = value
+            End Set
+        End Property
+
+        Public Property CheckState As CheckState
+            Get
+                Return _checkState
+            End Get
+            Set(value As CheckState)
+                _checkState = value
+                TreeList?.RefreshView()
+            End Set
+        End Property
+
+        Public Property Checked As Boolean
+            Get
+                Return _checkState = CheckState.Checked
+            End Get
+            Set(value As Boolean)
+                CheckState = If(value, CheckState.Checked, CheckState.Unchecked)
+            End Set
+        End Property
+
+        Private Function FieldOf(column As Object) As String
+            If TypeOf column Is Columns.TreeListColumn Then Return CType(column, Columns.TreeListColumn).FieldName
+            If TypeOf column Is Integer AndAlso TreeList IsNot Nothing Then Return TreeList.Columns(CInt(column)).FieldName
+            Return If(column, "").ToString()
+        End Function
+
+        ''' <summary>The value of a column (a TreeListColumn, a field name or a column index) in this node's record.</summary>
+        Public Function GetValue(column As Object) As Object
+            If TreeList Is Nothing Then Return Nothing
+            Return TreeList.GetRecordValue(Record, FieldOf(column))
+        End Function
+
+        Public Sub SetValue(column As Object, value As Object)
+            If TreeList Is Nothing Then Return
+            TreeList.SetRecordValue(Record, FieldOf(column), value)
+            TreeList.RefreshView()
+        End Sub
+
+        Default Public Property Item(column As Object) As Object
+            Get
+                Return GetValue(column)
+            End Get
+            Set(value As Object)
+                SetValue(column, value)
+            End Set
+        End Property
+
+        ''' <summary>The text a cell shows: the display value (GetNodeDisplayValue) with the column's format string.</summary>
+        Public Function GetDisplayText(column As Object) As String
+            Dim _col = TryCast(column, Columns.TreeListColumn)
+            If _col Is Nothing AndAlso TreeList IsNot Nothing Then _col = TreeList.Columns.ColumnByFieldName(FieldOf(column))
+            Dim _value = If(_col IsNot Nothing AndAlso TreeList IsNot Nothing, TreeList.DisplayValue(Me, _col), GetValue(column))
+            If _value Is Nothing OrElse TypeOf _value Is DBNull Then Return String.Empty
+            Dim _format = _col?.Format.FormatString
+            If Not String.IsNullOrEmpty(_format) AndAlso TypeOf _value Is IFormattable Then Return CType(_value, IFormattable).ToString(_format, Nothing)
+            If Not String.IsNullOrEmpty(_format) AndAlso TypeOf _value Is String AndAlso IsNumeric(_value) Then Return CDec(_value).ToString(_format)
+            Return _value.ToString()
+        End Function
+
+        Public ReadOnly Property PrevNode As TreeListNode
+            Get
+                Dim _list = If(ParentNode Is Nothing, TreeList?.Nodes, ParentNode.Nodes)
+                Dim i = If(_list Is Nothing, -1, _list.IndexOf(Me))
+                Return If(i > 0, _list(i - 1), Nothing)
+            End Get
+        End Property
+
+        Public ReadOnly Property NextNode As TreeListNode
+            Get
+                Dim _list = If(ParentNode Is Nothing, TreeList?.Nodes, ParentNode.Nodes)
+                Dim i = If(_list Is Nothing, -1, _list.IndexOf(Me))
+                Return If(i >= 0 AndAlso i < _list.Count - 1, _list(i + 1), Nothing)
+            End Get
+        End Property
+    End Class
+
+    ''' <summary>The child nodes of a node (or the root nodes of a tree list).</summary>
+    Public Class TreeListNodes
+        Inherits ReadOnlyCollection(Of TreeListNode)
+
+        Public Sub New(treeList As TreeList, owner As TreeListNode)
+            MyBase.New(New List(Of TreeListNode))
+            Me.TreeList = treeList
+            ParentNode = owner
+        End Sub
+
+        Public ReadOnly Property TreeList As TreeList
+        Public ReadOnly Property ParentNode As TreeListNode
+
+        Public ReadOnly Property FirstNode As TreeListNode
+            Get
+                Return If(Count > 0, Me(0), Nothing)
+            End Get
+        End Property
+
+        Public ReadOnly Property LastNode As TreeListNode
+            Get
+                Return If(Count > 0, Me(Count - 1), Nothing)
+            End Get
+        End Property
+
+        Friend Sub AddCore(node As TreeListNode)
+            node.ParentNode = ParentNode
+            Items.Add(node)
+        End Sub
+
+        Friend Sub ClearCore()
+            Items.Clear()
+        End Sub
+    End Class
+
+End Namespace
+
+Namespace DevExpress.XtraTreeList.Nodes.Operations
+
+    ''' <summary>An operation run on each node by TreeListNodesIterator.</summary>
+    Public MustInherit Class TreeListOperation
+        Public MustOverride Sub Execute(node As TreeListNode)
+        Public Overridable Function NeedsVisitChildren(node As TreeListNode) As Boolean
+            Return True
+        End Function
+    End Class
+
+    ''' <summary>Visits every node of a tree list, parents before their children.</summary>
+    Public Class TreeListNodesIterator
+        Private ReadOnly _treeList As TreeList
+
+        Public Sub New(treeList As TreeList)
+            _treeList = treeList
+        End Sub
+
+        Public Sub DoOperation(operation As Action(Of TreeListNode))
+            DoLocalOperation(operation, _treeList.Nodes)
+        End Sub
+
+        Public Sub DoOperation(operation As TreeListOperation)
+            DoLocalOperation(operation, _treeList.Nodes)
+        End Sub
+
+        Public Sub DoLocalOperation(operation As Action(Of TreeListNode), nodes As TreeListNodes)
+            For Each _n In nodes.ToList()
+                operation(_n)
+                DoLocalOperation(operation, _n.Nodes)
+            Next
+        End Sub
+
+        Public Sub DoLocalOperation(operation As TreeListOperation, nodes As TreeListNodes)
+            For Each _n In nodes.ToList()
+                operation.Execute(_n)
+                If operation.NeedsVisitChildren(_n) Then DoLocalOperation(operation, _n.Nodes)
+            Next
+        End Sub
+    End Class
+
+End Namespace
+
+Namespace DevExpress.XtraTreeList.Columns
+
+    Public Class OptionsColumn
+        Public Property AllowEdit As Boolean = True
+        Public Property [ReadOnly] As Boolean
+        Public Property AllowSort As Boolean = True
+        Public Property AllowMove As Boolean = True
+        Public Property AllowSize As Boolean = True
+        Public Property FixedWidth As Boolean
+        Public Property ShowInCustomizationForm As Boolean = True
+        Public Property AllowFocus As Boolean = True
+    End Class
+
+    ''' <summary>How a column formats its values (FormatString as for String.Format, FormatType kept).</summary>
+    Public Class FormatInfo
+        Public Property FormatString As String = String.Empty
+        Public Property FormatType As Object
+    End Class
+
+    ''' <summary>A column of a TreeList: the data field it shows, its caption, visibility, position and width.</summary>
+    <DesignTimeVisible(False), ToolboxItem(False)>
+    Partial Public Class TreeListColumn
+        Inherits Component
+
+        Private _caption As String = String.Empty
+        Private _visibleIndex As Integer = -1
+        Private _width As Integer = 75
+        Private _fieldName As String = String.Empty
+
+        Public Property TreeList As TreeList
+        Public Property Name As String = String.Empty
+        Public Property Tag As Object
+        Public Property ToolTip As String = String.Empty
+        ''' <summary>The in-place editor (a repository item) of the column's cells.</summary>
+        Public Property ColumnEdit As Object
+        Public Property SortOrder As SortOrder
+        Public Property SortIndex As Integer = -1
+        Public Property UnboundType As Object
+        Public Property MinWidth As Integer = 20
+        Public ReadOnly Property OptionsColumn As New OptionsColumn
+        Public ReadOnly Property Format As New FormatInfo
+
+        Public Property FieldName As String
+            Get
+                Return _fieldName
+            End Get
+            Set(value As String)
+                _fieldName = If(value, String.Empty)
+                Changed()
+            End Set
+        End Property
+
+        Public Property Caption As String
+            Get
+                Return _caption
+            End Get
+            Set(value As String)
+                _caption = If(value, String.Empty)
+                Changed()
+            End Set
+        End Property
+
+        ''' <summary>The caption shown: Caption, or the field name split into words.</summary>
+        Public Function GetCaption() As String
+            If Not String.IsNullOrEmpty(_caption) Then Return _caption
+            Return Text.RegularExpressions.Regex.Replace(_fieldName, "(?<=[a-z])(?=[A-Z])", " ")
+        End Function
+
+        Public Property CustomizationCaption As String = String.Empty
+
+        Public Property Visible As Boolean
+            Get
+                Return _visibleIndex >= 0
+            End Get
+            Set(value As Boolean)
+                If value = Visible Then Return
+                If value Then
+                    _visibleIndex = If(TreeList Is Nothing, 0, TreeList.Columns.Where(Function(c) c.Visible).Select(Function(c) c.VisibleIndex + 1).DefaultIfEmpty(0).Max())
+                Else
+                    _visibleIndex = -1
+                End If
+                Changed()
+            End Set
+        End Property
+
+        Public Property VisibleIndex As Integer
+            Get
+                Return _visibleIndex
+            End Get
+            Set(value As Integer)
+                _visibleIndex = Math.Max(-1, value)
+                Changed()
+            End Set
+        End Property
+
+        Friend WriteOnly Property VisibleIndexCore As Integer
+            Set(value As Integer)
+                _visibleIndex = value
+            End Set
+        End Property
+
+        Public Property Width As Integer
+            Get
+                Return _width
+            End Get
+            Set(value As Integer)
+                _width = Math.Max(value, MinWidth)
+                Changed()
+            End Set
+        End Property
+
+        Friend WriteOnly Property WidthCore As Integer
+            Set(value As Integer)
+                _width = value
+            End Set
+        End Property
+
+        Public ReadOnly Property AbsoluteIndex As Integer
+            Get
+                Return If(TreeList Is Nothing, -1, TreeList.Columns.IndexOf(Me))
+            End Get
+        End Property
+
+        Private Sub Changed()
+            TreeList?.RefreshView()
+        End Sub
+
+        Public Sub BestFit()
+            TreeList?.BestFitColumns()
+        End Sub
+
+        Public Overrides Function ToString() As String
+            Return GetCaption()
+        End Function
+    End Class
+
+    ''' <summary>The columns of a TreeList; the string indexer finds a column by FieldName.</summary>
+    Public Class TreeListColumnCollection
+        Inherits Collection(Of TreeListColumn)
+
+        Private ReadOnly _treeList As TreeList
+
+        Public Sub New(treeList As TreeList)
+            _treeList = treeList
+        End Sub
+
+        Default Public Overloads ReadOnly Property Item(fieldName As String) As TreeListColumn
+            Get
+                Return ColumnByFieldName(fieldName)
+            End Get
+        End Property
+
+        Public Function ColumnByFieldName(fieldName As String) As TreeListColumn
+            Return Me.FirstOrDefault(Function(c) String.Equals(c.FieldName, fieldName, StringComparison.OrdinalIgnoreCase))
+        End Function
+
+        Public Function ColumnByName(name As String) As TreeListColumn
+            Return Me.FirstOrDefault(Function(c) String.Equals(c.Name, name, StringComparison.OrdinalIgnoreCase))
+        End Function
+
+        ''' <summary>Adds a new hidden column.</summary>
+        Public Overloads Function Add() As TreeListColumn
+            Dim _c As New TreeListColumn
+            Add(_c)
+            Return _c
+        End Function
+
+        Public Function AddField(fieldName As String) As TreeListColumn
+            Dim _c = Add()
+            _c.FieldName = fieldName
+            _c.Name = "col" & fieldName
+            Return _c
+        End Function
+
+        Public Function AddVisible(fieldName As String, Optional caption As String = Nothing) As TreeListColumn
+            Dim _c = AddField(fieldName)
+            _c.Caption = caption
+            _c.Visible = True
+            Return _c
+        End Function
+
+        Public Sub AddRange(columns As TreeListColumn())
+            For Each _c In columns
+                Add(_c)
+            Next
+        End Sub
+
+        Protected Overrides Sub InsertItem(index As Integer, item As TreeListColumn)
+            item.TreeList = _treeList
+            MyBase.InsertItem(index, item)
+            _treeList.RefreshView()
+        End Sub
+
+        Protected Overrides Sub RemoveItem(index As Integer)
+            Me(index).TreeList = Nothing
+            MyBase.RemoveItem(index)
+            _treeList.RefreshView()
+        End Sub
+
+        Protected Overrides Sub ClearItems()
+            MyBase.ClearItems()
+            _treeList.RefreshView()
+        End Sub
+    End Class
+
+End Namespace
+
+Namespace DevExpress.XtraTreeList.Menu
+
+    ''' <summary>
+    ''' The popup menu a TreeList offers in PopupMenuShowing; handlers add items to it (it is a DXPopupMenu in the
+    ''' suite). The tree list shows it at the clicked point through its ShowPopup(control, point).
+    ''' </summary>
+    Partial Public Class TreeListMenu
+        Public Sub New(treeList As TreeList)
+            Me.TreeList = treeList
+        End Sub
+
+        Public ReadOnly Property TreeList As TreeList
+        Public Property HitInfo As TreeListHitInfo
+
+        Friend Sub Show(owner As Control, pt As Point)
+            Try
+                CObj(Me).ShowPopup(owner, pt)
+            Catch ex As MissingMemberException
+            End Try
+        End Sub
+    End Class
+
+End Namespace
