@@ -367,12 +367,15 @@ Namespace DevExpress.XtraMap
         End Sub
 
         Private Sub DrawLegend(g As Graphics, c As ChoroplethColorizer)
-            Dim cs = c.Colors(), y = 8
+            Dim cs = c.Colors(), y = 8, n = Math.Min(cs.Count, c.RangeStops.Count)
+            Using b As New SolidBrush(Color.FromArgb(200, Color.White))
+                g.FillRectangle(b, 4, 4, 150, 8 + If(c.Legend?.Header <> "", 18, 0) + If(c.Legend?.Description <> "", 18, 0) + 15 * n)
+            End Using
             Using bold As New Font(Font, FontStyle.Bold)
                 If c.Legend?.Header <> "" Then g.DrawString(c.Legend.Header, bold, Brushes.Black, 8, y) : y += 18
             End Using
             If c.Legend?.Description <> "" Then g.DrawString(c.Legend.Description, Font, Brushes.DimGray, 8, y) : y += 18
-            For i = 0 To Math.Min(cs.Count, c.RangeStops.Count) - 1
+            For i = 0 To n - 1
                 Using b As New SolidBrush(cs(i))
                     g.FillRectangle(b, 8, y, 14, 12)
                 End Using

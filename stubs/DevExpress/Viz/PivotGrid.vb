@@ -298,7 +298,7 @@ Namespace DevExpress.XtraPivotGrid
         Friend ReadOnly Grid As New DataGridView With {.Dock = DockStyle.Fill, .ReadOnly = True, .AllowUserToAddRows = False,
             .AllowUserToDeleteRows = False, .RowHeadersVisible = False, .SelectionMode = DataGridViewSelectionMode.CellSelect,
             .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.AllCells, .BackgroundColor = SystemColors.Window}
-        Private _dataSource As Object, _updating As Integer
+        Private _dataSource As Object, _updating As Integer, _sig As String
         Friend SourceTable As DataTable
         Private _rowF As New List(Of PivotGridField), _colF As New List(Of PivotGridField), _dataF As New List(Of PivotGridField)
         Private ReadOnly _rowKeys As New List(Of Object()), _colKeys As New List(Of Object())
@@ -320,7 +320,14 @@ Namespace DevExpress.XtraPivotGrid
                                                  Dim c = If(e.RowIndex >= 0 AndAlso e.ColumnIndex >= 0, TryCast(Grid(e.ColumnIndex, e.RowIndex).Tag, PivotCellEventArgs), Nothing)
                                                  If c IsNot Nothing Then RaiseEvent CellDoubleClick(Me, c)
                                              End Sub
+            AddHandler Grid.Paint, Sub() If _updating = 0 AndAlso Signature() <> _sig Then BeginInvoke(New MethodInvoker(AddressOf RefreshData))
         End Sub
+
+        ''' <summary>What the shown table depends on: fields (area, order, summary...) and totals options, to redraw after a change.</summary>
+        Private Function Signature() As String
+            Return String.Join(";", Fields.Select(Function(f) String.Join(",", f.FieldName, f.Caption, f.Area, f.AreaIndex, f.Visible, f.SummaryType, f.Collapsed))) &
+                OptionsView.ShowRowGrandTotals & OptionsView.ShowColumnGrandTotals & OptionsView.ShowColumnHeaders
+        End Function
 
         Public ReadOnly Property Fields As PivotGridFieldCollection
         Public ReadOnly Property OptionsView As New PivotGridOptionsView
@@ -437,6 +444,7 @@ Namespace DevExpress.XtraPivotGrid
         ''' <summary>Regroups the source rows and shows the pivot table again.</summary>
         Public Sub RefreshData()
             If _updating > 0 Then Return
+            _sig = Signature()
             Grid.Columns.Clear()
             _rowKeys.Clear() : _colKeys.Clear() : _cellCols.Clear()
             SourceTable = VizData.ToTable(_dataSource)
