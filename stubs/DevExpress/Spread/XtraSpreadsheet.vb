@@ -97,6 +97,7 @@ Namespace DevExpress.XtraSpreadsheet
 
     Partial Public Class SpreadsheetControl
         Inherits Control
+        Implements XtraPrinting.IPrintable
         Private ReadOnly _grid As New DataGridView With {.Dock = DockStyle.Fill, .AllowUserToAddRows = False,
             .AllowUserToDeleteRows = False, .SelectionMode = DataGridViewSelectionMode.CellSelect, .RowHeadersWidth = 50}
         Private ReadOnly _tabs As New TabControl With {.Dock = DockStyle.Bottom, .Height = 22}
@@ -175,6 +176,17 @@ Namespace DevExpress.XtraSpreadsheet
         Public Sub SaveDocument(pFileName As String, Optional pFormat As Spreadsheet.DocumentFormat = Spreadsheet.DocumentFormat.OpenXml)
             _document.SaveDocument(pFileName, pFormat)
         End Sub
+
+        ''' <summary>Prints the used rows of the active sheet, the cells as displayed, tab-separated.</summary>
+        Public Function GetPrintLines() As List(Of String) Implements XtraPrinting.IPrintable.GetPrintLines
+            Dim _lines As New List(Of String), _used = ActiveWorksheet.XLSheet.RangeUsed()
+            If _used Is Nothing Then Return _lines
+            Dim _last = _used.RangeAddress.LastAddress
+            For _r = 0 To _last.RowNumber - 1
+                _lines.Add(String.Join(vbTab, Enumerable.Range(0, _last.ColumnNumber).Select(Function(c) ActiveWorksheet.Cells(_r, c).DisplayText)))
+            Next
+            Return _lines
+        End Function
 
         Private Sub Document_Changed(sender As Object, e As EventArgs) Handles _document.Changed
             Fill()
