@@ -134,8 +134,10 @@ Namespace DevExpress.Spreadsheet
             _xl.SaveAs(pFileName)
         End Sub
 
+        ''' <summary>A registered function by name, or by the last part of a dotted (add-in prefixed) name.</summary>
         Friend Function FindFunction(pName As String) As ICustomFunction
-            Return If(CustomFunctions(pName), _global(pName))
+            Dim _leaf = pName.Substring(pName.LastIndexOf("."c) + 1)
+            Return If(If(CustomFunctions(pName), _global(pName)), If(CustomFunctions(_leaf), _global(_leaf)))
         End Function
 
 #Region "Evaluation"
@@ -304,7 +306,7 @@ Namespace DevExpress.Spreadsheet
         Private ReadOnly _pv As ParameterValue
         Friend Sub New(pValue As Object)
             _pv = ParameterValue.FromObject(pValue)
-            If TypeOf pValue Is String AndAlso CStr(pValue).StartsWith("#") AndAlso CStr(pValue).EndsWith("!") Then _pv.ErrorText = CStr(pValue)
+            If TypeOf pValue Is String AndAlso Regex.IsMatch(CStr(pValue), "^#(NULL!|DIV/0!|VALUE!|REF!|NAME\?|NUM!|N/A)$") Then _pv.ErrorText = CStr(pValue)
         End Sub
         Public Shared Function FromObject(pValue As Object) As CellValue
             Return New CellValue(pValue)
