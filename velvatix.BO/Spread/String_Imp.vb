@@ -67,22 +67,27 @@ Namespace BO
         End Function
     End Class
 
-    ''' <summary>TT_XLB_EB(table, format, [column, value]...): the records of a data-store table that match every
-    ''' column = value pair, each written by the format ({Column} placeholders, or a column name alone), joined
-    ''' by ", ".</summary>
+    ''' <summary>TT_XLB_EB(source, separator, [filter]...): the records of a data-store table joined by the separator
+    ''' (", " when empty). The source is the table name, optionally followed by "|" and a format of {Column}
+    ''' placeholders (default the first column). A filter "Column=Value" keeps the matching records; any other
+    ''' argument (such as a cell given only to make the formula recalculate) is ignored.</summary>
     Public Class TT_XLB_EB_Imp
         Inherits SpreadImpBase
         Public Overrides Function Evaluate(args As Object()) As Object
-            Dim _t = DataStore.Load(ArgStr(args, 0))
-            Dim _format = ArgStr(args, 1)
-            If _t.Columns.Contains(_format) Then _format = "{" & _format & "}"
+            Dim _source = ArgStr(args, 0).Split({"|"c}, 2)
+            Dim _t = DataStore.Load(_source(0).Trim())
+            If _t.Columns.Count = 0 Then Return String.Empty
+            Dim _format = If(_source.Length > 1, _source(1), "{" & _t.Columns(0).ColumnName & "}")
+            Dim _sep = ArgStr(args, 1)
             Dim _rows = _t.AsEnumerable()
-            For _i = 2 To If(args Is Nothing, 0, args.Length) - 2 Step 2
-                Dim _c = SpreadArgs.Col(_t, ArgStr(args, _i)), _v = ArgStr(args, _i + 1)
+            For _i = 2 To If(args Is Nothing, 0, args.Length) - 1
+                Dim _m = Regex.Match(ArgStr(args, _i), "^\s*([^=]+?)\s*=\s*(.*?)\s*$")
+                Dim _c = If(_m.Success, SpreadArgs.Col(_t, _m.Groups(1).Value), Nothing)
                 If _c Is Nothing Then Continue For
+                Dim _v = _m.Groups(2).Value
                 _rows = _rows.Where(Function(r) SpreadArgs.Text(r, _c).Equals(_v, StringComparison.OrdinalIgnoreCase))
             Next
-            Return String.Join(", ", _rows.Select(Function(r) Regex.Replace(_format, "\{([^{}]+)\}",
+            Return String.Join(If(_sep = String.Empty, ", ", _sep), _rows.Select(Function(r) Regex.Replace(_format, "\{([^{}]+)\}",
                                 Function(m) If(_t.Columns.Contains(m.Groups(1).Value), SpreadArgs.Text(r, _t.Columns(m.Groups(1).Value)), m.Value))))
         End Function
     End Class
