@@ -66,7 +66,9 @@ Namespace FlexCel.XlsAdapter
 
         Public Sub Save(pFileName As String)
             If File.Exists(pFileName) AndAlso Not AllowOverwritingFiles Then Throw New IOException("File already exists: " & pFileName)
-            _xl.SaveAs(pFileName)
+            Using _fs = File.Create(pFileName)
+                _xl.SaveAs(_fs)
+            End Using
             ActiveFileName = pFileName
         End Sub
 

@@ -131,7 +131,9 @@ Namespace DevExpress.Spreadsheet
             _xl.SaveAs(pStream)
         End Sub
         Public Sub SaveDocument(pFileName As String, Optional pFormat As DocumentFormat = DocumentFormat.OpenXml) Implements IWorkbook.SaveDocument
-            _xl.SaveAs(pFileName)
+            Using _fs = File.Create(pFileName)
+                _xl.SaveAs(_fs)
+            End Using
         End Sub
 
         ''' <summary>A registered function by name, or by the last part of a dotted (add-in prefixed) name.</summary>
