@@ -86,20 +86,25 @@ Namespace DevExpress.Spreadsheet.Functions
         End Function
         Public Shared Function FromObject(pValue As Object) As ParameterValue
             Dim _pv As New ParameterValue
-            If pValue Is Nothing OrElse TypeOf pValue Is DBNull Then Return _pv
-            If TypeOf pValue Is Boolean OrElse TypeOf pValue Is String Then
-                _pv._value = pValue
-            ElseIf TypeOf pValue Is Date Then
-                _pv._value = CDate(pValue).ToOADate()
-            ElseIf TypeOf pValue Is TimeSpan Then
-                _pv._value = CType(pValue, TimeSpan).TotalDays
-            ElseIf TypeOf pValue Is IConvertible AndAlso Microsoft.VisualBasic.IsNumeric(pValue) Then
-                _pv._value = Convert.ToDouble(pValue)
-            Else
-                _pv._value = pValue.ToString()
-            End If
+            _pv.SetObject(pValue)
             Return _pv
         End Function
+        ''' <summary>Takes a plain value: numbers, dates (as serial numbers) and time spans become Double.</summary>
+        Protected Sub SetObject(pValue As Object)
+            If pValue Is Nothing OrElse TypeOf pValue Is DBNull Then
+                _value = Nothing
+            ElseIf TypeOf pValue Is Boolean OrElse TypeOf pValue Is String Then
+                _value = pValue
+            ElseIf TypeOf pValue Is Date Then
+                _value = CDate(pValue).ToOADate()
+            ElseIf TypeOf pValue Is TimeSpan Then
+                _value = CType(pValue, TimeSpan).TotalDays
+            ElseIf TypeOf pValue Is IConvertible AndAlso Microsoft.VisualBasic.IsNumeric(pValue) Then
+                _value = Convert.ToDouble(pValue)
+            Else
+                _value = pValue.ToString()
+            End If
+        End Sub
         Public Overrides Function ToString() As String
             If ErrorText IsNot Nothing Then Return ErrorText
             If _value Is Nothing Then Return String.Empty

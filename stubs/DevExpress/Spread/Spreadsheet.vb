@@ -304,66 +304,21 @@ Namespace DevExpress.Spreadsheet
         End Sub
     End Class
 
+    ''' <summary>A cell's value: empty, a number, a text, a Boolean or an error.</summary>
     Partial Public Class CellValue
-        Private ReadOnly _pv As ParameterValue
+        Inherits ParameterValue
         Friend Sub New(pValue As Object)
-            _pv = ParameterValue.FromObject(pValue)
-            If TypeOf pValue Is String AndAlso Regex.IsMatch(CStr(pValue), "^#(NULL!|DIV/0!|VALUE!|REF!|NAME\?|NUM!|N/A)$") Then _pv.ErrorText = CStr(pValue)
+            SetObject(pValue)
+            If TypeOf pValue Is String AndAlso Regex.IsMatch(CStr(pValue), "^#(NULL!|DIV/0!|VALUE!|REF!|NAME\?|NUM!|N/A)$") Then ErrorText = CStr(pValue)
         End Sub
-        Public Shared Function FromObject(pValue As Object) As CellValue
+        Public Shared Shadows Function FromObject(pValue As Object) As CellValue
             Return New CellValue(pValue)
         End Function
-        Public ReadOnly Property TextValue As String
-            Get
-                Return _pv.TextValue
-            End Get
-        End Property
-        Public ReadOnly Property NumericValue As Double
-            Get
-                Return _pv.NumericValue
-            End Get
-        End Property
-        Public ReadOnly Property BooleanValue As Boolean
-            Get
-                Return _pv.BooleanValue
-            End Get
-        End Property
         Public ReadOnly Property DateTimeValue As Date
             Get
-                Return Date.FromOADate(_pv.NumericValue)
+                Return Date.FromOADate(NumericValue)
             End Get
         End Property
-        Public ReadOnly Property IsText As Boolean
-            Get
-                Return _pv.IsText
-            End Get
-        End Property
-        Public ReadOnly Property IsNumeric As Boolean
-            Get
-                Return _pv.IsNumeric
-            End Get
-        End Property
-        Public ReadOnly Property IsBoolean As Boolean
-            Get
-                Return _pv.IsBoolean
-            End Get
-        End Property
-        Public ReadOnly Property IsEmpty As Boolean
-            Get
-                Return _pv.IsEmpty
-            End Get
-        End Property
-        Public ReadOnly Property IsError As Boolean
-            Get
-                Return _pv.IsError
-            End Get
-        End Property
-        Public Function ToObject() As Object
-            Return _pv.ToObject()
-        End Function
-        Public Overrides Function ToString() As String
-            Return _pv.ToString()
-        End Function
     End Class
 
     Partial Public Class Range
