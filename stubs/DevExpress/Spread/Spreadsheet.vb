@@ -1,5 +1,6 @@
 ' Stand-in for DevExpress.Spreadsheet (workbook model): a Workbook hands on to ClosedXML for xlsx and evaluates
-' formulas of the form =NAME(arg, ...) that call a registered custom function; other formulas go to ClosedXML.
+' formulas of the form =NAME(arg, ...) that call a registered custom function; other formulas go to ClosedXML (with
+' custom calls, and cells computed by them, put in as values where ClosedXML cannot evaluate them).
 Imports System.Globalization
 Imports System.IO
 Imports System.Text.RegularExpressions
@@ -148,22 +149,78 @@ Namespace DevExpress.Spreadsheet
         Private Shared ReadOnly RefPattern As New Regex("^(?:'?([^'!]+)'?!)?(\$?[A-Za-z]{1,3}\$?\d+)$")
 
         ''' <summary>The value of a ClosedXML cell: a registered custom function call is evaluated here, any other
-        ''' formula by ClosedXML; an error gives its error text.</summary>
+        ''' formula by ClosedXML; a formula ClosedXML cannot evaluate (it uses custom functions inside or through
+        ''' the cells it refers to) is evaluated again with those calls and cells put in as values.</summary>
         Friend Function CellObject(pCell As IXLCell) As Object
             If Not pCell.HasFormula Then Return pCell.Value
-            Dim _res As Object
+            If Not _busy.Add(pCell) Then Return "#REF!"
             Try
-                _res = CallCustom(pCell.FormulaA1, pCell.Worksheet, pCell)
+                Dim _res As Object
+                Try
+                    _res = CallCustom(pCell.FormulaA1, pCell.Worksheet, pCell)
+                Catch ex As Exception
+                    Return "#VALUE!"
+                End Try
+                If _res IsNot NoCall Then Return _res
+                Try
+                    Return pCell.Value
+                Catch ex As Exception
+                    Return pCell.Worksheet.Evaluate(Inline(pCell.FormulaA1, pCell.Worksheet))
+                End Try
             Catch ex As Exception
-                Return "#VALUE!"
-            End Try
-            If _res IsNot NoCall Then Return _res
-            Try
-                Return pCell.Value
-            Catch ex As Exception
-                ' a function ClosedXML does not know: the value last saved with the file, if any
+                ' what nothing here can evaluate: the value last saved with the file, if any
                 Return If(String.IsNullOrEmpty(Convert.ToString(pCell.CachedValue)), "#NAME?", pCell.CachedValue)
+            Finally
+                _busy.Remove(pCell)
             End Try
+        End Function
+
+        Private ReadOnly _busy As New HashSet(Of IXLCell)
+        Private Shared ReadOnly TokenPattern As New Regex("\G(?:""(?:[^""]|"""")*""|(?<range>(?:(?<sh>'[^']+'|[A-Za-z_][\w\.]*)!)?\$?[A-Za-z]{1,3}\$?\d+:\$?[A-Za-z]{1,3}\$?\d+)|(?<!:)(?<ref>(?:(?<sh>'[^']+'|[A-Za-z_][\w\.]*)!)?\$?[A-Za-z]{1,3}\$?\d+)(?![\w(:!])|(?<call>[A-Za-z_][\w\.]*)\s*\(|[A-Za-z_][\w\.]*)")
+
+        ''' <summary>The expression with each registered function call and each reference to a formula cell replaced
+        ''' by its value as a literal.</summary>
+        Private Function Inline(pExpr As String, pSheet As IXLWorksheet) As String
+            Dim _sb As New Text.StringBuilder, _i = 0
+            Do While _i < pExpr.Length
+                Dim _m = TokenPattern.Match(pExpr, _i)
+                If Not _m.Success Then
+                    _sb.Append(pExpr(_i)) : _i += 1
+                ElseIf _m.Groups("call").Success AndAlso FindFunction(_m.Groups("call").Value) IsNot Nothing Then
+                    Dim _depth = 0, _quoted = False, _j = _i + _m.Length - 1
+                    Do While _j < pExpr.Length
+                        If pExpr(_j) = """"c Then _quoted = Not _quoted
+                        If Not _quoted AndAlso pExpr(_j) = "("c Then _depth += 1
+                        If Not _quoted AndAlso pExpr(_j) = ")"c Then _depth -= 1
+                        If _depth = 0 Then Exit Do
+                        _j += 1
+                    Loop
+                    _sb.Append(Literal(CallCustom(pExpr.Substring(_i, Math.Min(_j + 1, pExpr.Length) - _i), pSheet, Nothing)))
+                    _i = _j + 1
+                ElseIf _m.Groups("range").Success Then
+                    ' a range holding formula cells becomes the list of its values (as SUM, MIN, MAX... take them)
+                    Dim _ws = If(_m.Groups("sh").Success, _xl.Worksheet(_m.Groups("sh").Value.Trim("'"c)), pSheet)
+                    Dim _cells = _ws.Range(_m.Value.Substring(_m.Value.IndexOf("!"c) + 1).Replace("$", "")).Cells().ToList()
+                    _sb.Append(If(_cells.Any(Function(c) c.HasFormula), String.Join(",", _cells.Where(Function(c) Not c.IsEmpty()).Select(Function(c) Literal(CellObject(c)))), _m.Value))
+                    _i += _m.Length
+                ElseIf _m.Groups("ref").Success Then
+                    Dim _ws = If(_m.Groups("sh").Success, _xl.Worksheet(_m.Groups("sh").Value.Trim("'"c)), pSheet)
+                    Dim _cell = _ws.Cell(_m.Groups("ref").Value.Substring(_m.Groups("ref").Value.IndexOf("!"c) + 1).Replace("$", ""))
+                    _sb.Append(If(_cell.HasFormula, Literal(CellObject(_cell)), _m.Value))
+                    _i += _m.Length
+                Else
+                    _sb.Append(_m.Value) : _i += _m.Length
+                End If
+            Loop
+            Return _sb.ToString()
+        End Function
+
+        Private Shared Function Literal(pValue As Object) As String
+            If pValue Is Nothing OrElse pValue Is NoCall Then Return "0"
+            If TypeOf pValue Is Boolean Then Return If(CBool(pValue), "TRUE", "FALSE")
+            If TypeOf pValue Is String Then Return """" & CStr(pValue).Replace("""", """""") & """"
+            Dim _pv = ParameterValue.FromObject(pValue)
+            Return If(_pv.IsNumeric, _pv.NumericValue.ToString("R", CultureInfo.InvariantCulture), """" & _pv.ToString() & """")
         End Function
 
         Private Function CallCustom(pExpr As String, pSheet As IXLWorksheet, pCell As IXLCell) As Object
