@@ -22,6 +22,11 @@ Public Class FileRepository
 
     Private ReadOnly _folder As String
 
+    ''' <summary>A store of texts by key in the layout folder.</summary>
+    Public Sub New()
+        Me.New(FileRepositorySubFolder.Layouts)
+    End Sub
+
     ''' <summary>A store of texts by key in the given sub-folder of the user's data folder.</summary>
     Public Sub New(pSubFolder As FileRepositorySubFolder)
         _folder = GetFolder(pSubFolder)

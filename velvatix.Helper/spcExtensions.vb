@@ -29,7 +29,8 @@ Public Module spcExtensions
         Return CInt(Math.Truncate(ToDecimal(pValue)))
     End Function
 
-    <Extension()>
+    ''' <summary>The value as a whole number (see ToInteger of a text); not an extension, so that an unqualified call
+    ''' ToInteger(x) inside a class is not read as Me.ToInteger.</summary>
     Public Function ToInteger(pValue As Object) As Integer
         If TypeOf pValue Is Boolean Then Return If(CBool(pValue), 1, 0)
         If pValue Is Nothing OrElse TypeOf pValue Is DBNull Then Return 0
@@ -39,6 +40,16 @@ Public Module spcExtensions
         Catch ex As Exception
             Return ToInteger(pValue.ToString())
         End Try
+    End Function
+
+    ''' <summary>The text as a floating number; 0 when it is empty or not a number.</summary>
+    <Extension()>
+    Public Function ToDouble(pValue As String) As Double
+        If String.IsNullOrWhiteSpace(pValue) Then Return 0
+        Dim _value As Double
+        If Double.TryParse(pValue.Trim(), NumberStyles.Any, CultureInfo.InvariantCulture, _value) Then Return _value
+        If Double.TryParse(pValue.Trim(), NumberStyles.Any, CultureInfo.CurrentCulture, _value) Then Return _value
+        Return 0
     End Function
 
     ''' <summary>The text as a number (read in the invariant, then the current culture); 0 when it is empty or not a number.</summary>
@@ -51,7 +62,6 @@ Public Module spcExtensions
         Return 0D
     End Function
 
-    <Extension()>
     Public Function ToDecimal(pValue As Object) As Decimal
         If pValue Is Nothing OrElse TypeOf pValue Is DBNull Then Return 0D
         If TypeOf pValue Is String Then Return ToDecimal(CStr(pValue))
@@ -207,6 +217,13 @@ Public Module spcExtensions
                                    CType(Microsoft.VisualBasic.CompilerServices.Conversions.ChangeType(_entry.Value, GetType(TValue)), TValue))
             End If
         Next
+    End Sub
+
+    ''' <summary>Puts the child element in place of the child of the same name, or adds it when there is none.</summary>
+    <Extension()>
+    Public Sub InsertUpdate(pParent As XElement, pChild As XElement)
+        Dim _old = pParent.Element(pChild.Name)
+        If _old Is Nothing Then pParent.Add(pChild) Else _old.ReplaceWith(pChild)
     End Sub
 
     ''' <summary>Sets pKey to pValue, adding it or replacing its value.</summary>
