@@ -201,10 +201,17 @@ Public Class velvatixCmdArgs
         Return If(GetDictionary().TryGetValue(pKey, _value), _value, pDefault)
     End Function
 
-    ''' <summary>The main parameter: the id when one is given, else the first argument with a value.</summary>
+    ''' <summary>The arguments that steer how a command runs rather than what it works on.</summary>
+    Private Shared ReadOnly ControlKeys As String() = {"action", "window", "dialog", "be", "entity", "refresh", "show", "confirmation", "confirm", "pfconfirmation", "ack", "acknowledgement"}
+
+    ''' <summary>The main parameter: the id when one is given, else the first argument with a value that is not a
+    ''' control argument (action, window, refresh, ...).</summary>
     Public Function GetDefaultParameter() As String
         If Not String.IsNullOrEmpty(_ID) Then Return _ID
-        Return GetNonEmptyDictionary().DefaultValue()
+        For Each _pair In GetNonEmptyDictionary()
+            If Not ControlKeys.Contains(_pair.Key, StringComparer.OrdinalIgnoreCase) Then Return _pair.Value
+        Next
+        Return String.Empty
     End Function
 
     ''' <summary>The business entity: the one attached, else the "be" (or "entity") argument, else the current one.</summary>
