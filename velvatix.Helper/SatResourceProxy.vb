@@ -12,10 +12,16 @@ Imports System.IO
 Public Module SatResourceProxy
 
     Private ReadOnly _lock As New Object
-    Private _language As String = CultureInfo.CurrentUICulture.TwoLetterISOLanguageName.ToUpperInvariant()
+    Private _language As String = StartLanguage()
     Private _userVocabulary As Dictionary(Of String, String)
     Private _translations As Dictionary(Of String, String)
     Private ReadOnly _images As New Dictionary(Of String, Image)(StringComparer.OrdinalIgnoreCase)
+
+    ''' <summary>The language of the user interface culture; English for the invariant culture.</summary>
+    Private Function StartLanguage() As String
+        Dim _code = CultureInfo.CurrentUICulture.TwoLetterISOLanguageName.ToUpperInvariant()
+        Return If(_code = "IV" OrElse _code.Length <> 2, "EN", _code)
+    End Function
 
     ''' <summary>The two-letter code of the language texts are shown in (EN, VI, RU...); changing it reloads the texts.</summary>
     Public Property CurrentLanguage As String

@@ -28,6 +28,7 @@ Public Class velvatixCmdArgs
     ''' <summary>Arguments added to (and overriding) those of the link.</summary>
     Public _RelatedData As Dictionary(Of String, String)
     ''' <summary>The command definition (a BO.CMDInfo) this command comes from, if any.</summary>
+    <NonSerialized()>
     Public _cmdInfo As Object
     ''' <summary>The transaction the part runs (Create, ...); read as the "action" argument.</summary>
     Public _Action As String = String.Empty
