@@ -135,11 +135,25 @@ Public Module spcExtensions
     ''' Variables not in the dictionary stay as they are, or become pMissingValue when pReplaceMissing.</summary>
     <Extension()>
     Public Function DecorateWithDictionary(Of T)(pText As String, pDictionary As IDictionary(Of String, T), Optional pReplaceMissing As Boolean = False, Optional pMissingValue As String = "") As String
+        Dim _values As Dictionary(Of String, Object) = Nothing
+        If pDictionary IsNot Nothing Then
+            _values = New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
+            For Each _pair In pDictionary
+                If _pair.Key IsNot Nothing Then _values(_pair.Key) = _pair.Value
+            Next
+        End If
+        Return DecorateWithDictionary(pText, CObj(_values), pReplaceMissing, pMissingValue)
+    End Function
+
+    ''' <summary>As above, for a dictionary known only as an object (any IDictionary; Nothing or another object gives no values).</summary>
+    <Extension()>
+    Public Function DecorateWithDictionary(pText As String, pDictionary As Object, Optional pReplaceMissing As Boolean = False, Optional pMissingValue As String = "") As String
         If String.IsNullOrEmpty(pText) Then Return If(pText, String.Empty)
         Dim _lookup As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
-        If pDictionary IsNot Nothing Then
-            For Each _pair In pDictionary
-                If _pair.Key IsNot Nothing Then _lookup(_pair.Key) = If(_pair.Value Is Nothing, String.Empty, _pair.Value.ToString())
+        Dim _entries = TryCast(pDictionary, IDictionary)
+        If _entries IsNot Nothing Then
+            For Each _entry As DictionaryEntry In _entries
+                If _entry.Key IsNot Nothing Then _lookup(_entry.Key.ToString()) = If(_entry.Value Is Nothing, String.Empty, _entry.Value.ToString())
             Next
         End If
         Return BoxedVariablePattern.Replace(pText, Function(m As Match)
@@ -405,6 +419,10 @@ Public NotInheritable Class jalratoExtensions
     End Function
 
     Public Shared Function DecorateWithDictionary(Of T)(pText As String, pDictionary As IDictionary(Of String, T), Optional pReplaceMissing As Boolean = False, Optional pMissingValue As String = "") As String
+        Return spcExtensions.DecorateWithDictionary(pText, pDictionary, pReplaceMissing, pMissingValue)
+    End Function
+
+    Public Shared Function DecorateWithDictionary(pText As String, pDictionary As Object, Optional pReplaceMissing As Boolean = False, Optional pMissingValue As String = "") As String
         Return spcExtensions.DecorateWithDictionary(pText, pDictionary, pReplaceMissing, pMissingValue)
     End Function
 
