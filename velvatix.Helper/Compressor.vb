@@ -66,9 +66,11 @@ Public NotInheritable Class GZip
     ''' <summary>The whole stream as UTF-8 text, read from its start whatever its position.</summary>
     Public Shared Function Stream2String(pStream As Stream) As String
         If pStream Is Nothing Then Return String.Empty
-        If TypeOf pStream Is MemoryStream Then Return Encoding.UTF8.GetString(DirectCast(pStream, MemoryStream).ToArray())
-        If pStream.CanSeek Then pStream.Position = 0
-        Using _reader As New StreamReader(pStream, Encoding.UTF8, True, 4096, True)
+        ' A memory stream is read whole through a copy, so that its own position is left as it is.
+        Dim _source As Stream = If(TypeOf pStream Is MemoryStream, New MemoryStream(DirectCast(pStream, MemoryStream).ToArray()), pStream)
+        If _source.CanSeek Then _source.Position = 0
+        ' The reader drops a byte order mark, so the text can be read back as XML.
+        Using _reader As New StreamReader(_source, Encoding.UTF8, True, 4096, True)
             Return _reader.ReadToEnd()
         End Using
     End Function
