@@ -5,11 +5,11 @@ Imports System.Windows.Forms
 
 Namespace DevExpress.XtraBars
 
-    Public Class ImageUriHolder
+    Partial Public Class ImageUriHolder
         Public Property Uri As String
     End Class
 
-    Public Class BarItem
+    Partial Public Class BarItem
         Inherits Component
 
         Friend ReadOnly Views As New List(Of ToolStripItem)
@@ -39,23 +39,23 @@ Namespace DevExpress.XtraBars
         End Sub
     End Class
 
-    Public Class BarButtonItem
+    Partial Public Class BarButtonItem
         Inherits BarItem
     End Class
 
-    Public Class BarStaticItem
+    Partial Public Class BarStaticItem
         Inherits BarItem
         Public Property TextAlignment As System.Drawing.StringAlignment
     End Class
 
-    Public Class BarItemLink
+    Partial Public Class BarItemLink
         Public Sub New(item As BarItem)
             Me.Item = item
         End Sub
         Public ReadOnly Property Item As BarItem
     End Class
 
-    Public Class BarItemLinkCollection
+    Partial Public Class BarItemLinkCollection
         Inherits List(Of BarItemLink)
         Public Overloads Function Add(item As BarItem) As BarItemLink
             Dim _link As New BarItemLink(item)
@@ -64,14 +64,14 @@ Namespace DevExpress.XtraBars
         End Function
     End Class
 
-    Public Class BarItems
+    Partial Public Class BarItems
         Inherits List(Of BarItem)
         Public Sub AddRange(items As BarItem())
             MyBase.AddRange(items)
         End Sub
     End Class
 
-    Public Class ItemClickEventArgs
+    Partial Public Class ItemClickEventArgs
         Inherits EventArgs
         Public Sub New(item As BarItem, link As BarItemLink)
             Me.Item = item
@@ -121,7 +121,7 @@ Namespace DevExpress.XtraBars.Ribbon
         Hidden = 3
     End Enum
 
-    Public Class RibbonPageGroup
+    Partial Public Class RibbonPageGroup
         Inherits Component
         Public Property Name As String
         Public Property Text As String
@@ -130,14 +130,14 @@ Namespace DevExpress.XtraBars.Ribbon
         Public ReadOnly Property ItemLinks As New BarItemLinkCollection
     End Class
 
-    Public Class RibbonPageGroupCollection
+    Partial Public Class RibbonPageGroupCollection
         Inherits List(Of RibbonPageGroup)
         Public Overloads Sub AddRange(groups As RibbonPageGroup())
             MyBase.AddRange(groups)
         End Sub
     End Class
 
-    Public Class RibbonPage
+    Partial Public Class RibbonPage
         Inherits Component
         Public Property Name As String
         Public Property Text As String
@@ -145,7 +145,7 @@ Namespace DevExpress.XtraBars.Ribbon
         Public ReadOnly Property Groups As New RibbonPageGroupCollection
     End Class
 
-    Public Class RibbonPageCollection
+    Partial Public Class RibbonPageCollection
         Inherits List(Of RibbonPage)
         Public Overloads Sub AddRange(pages As RibbonPage())
             MyBase.AddRange(pages)
@@ -153,7 +153,7 @@ Namespace DevExpress.XtraBars.Ribbon
     End Class
 
     ''' <summary>The ribbon: a strip docked on top with a button per item link of every page group.</summary>
-    Public Class RibbonControl
+    Partial Public Class RibbonControl
         Inherits Control
         Implements ISupportInitialize
 
@@ -209,7 +209,7 @@ Namespace DevExpress.XtraBars.Ribbon
     End Class
 
     ''' <summary>The status bar: a strip docked at the bottom with a label per item link.</summary>
-    Public Class RibbonStatusBar
+    Partial Public Class RibbonStatusBar
         Inherits Control
 
         Private ReadOnly _strip As New StatusStrip With {.Dock = DockStyle.Fill, .SizingGrip = False}
@@ -232,7 +232,7 @@ Namespace DevExpress.XtraBars.Ribbon
         End Sub
     End Class
 
-    Public Class RibbonForm
+    Partial Public Class RibbonForm
         Inherits Form
         Public Property Ribbon As RibbonControl
         Public Property StatusBar As RibbonStatusBar

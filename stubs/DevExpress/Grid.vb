@@ -362,7 +362,7 @@ Namespace DevExpress.Data
         Refresh = 2
     End Enum
 
-    Public Class SelectionChangedEventArgs
+    Partial Public Class SelectionChangedEventArgs
         Inherits EventArgs
         Public Sub New()
             Action = CollectionChangeAction.Refresh
@@ -378,7 +378,7 @@ Namespace DevExpress.Data
 
     Public Delegate Sub SelectionChangedEventHandler(sender As Object, e As SelectionChangedEventArgs)
 
-    Public Class CustomSummaryEventArgs
+    Partial Public Class CustomSummaryEventArgs
         Inherits EventArgs
         Public Property Item As Object
         Public Property TotalValue As Object
@@ -1208,7 +1208,7 @@ Namespace DevExpress.XtraGrid.Views.Base
         End Sub
     End Class
 
-    Public Class FocusedRowChangedEventArgs
+    Partial Public Class FocusedRowChangedEventArgs
         Inherits EventArgs
         Public Sub New(prevFocusedRowHandle As Integer, focusedRowHandle As Integer)
             Me.PrevFocusedRowHandle = prevFocusedRowHandle
@@ -1220,7 +1220,7 @@ Namespace DevExpress.XtraGrid.Views.Base
 
     Public Delegate Sub FocusedRowChangedEventHandler(sender As Object, e As FocusedRowChangedEventArgs)
 
-    Public Class FocusedRowObjectChangedEventArgs
+    Partial Public Class FocusedRowObjectChangedEventArgs
         Inherits FocusedRowChangedEventArgs
         Public Sub New(prev As Integer, focused As Integer, row As Object)
             MyBase.New(prev, focused)
@@ -1229,7 +1229,7 @@ Namespace DevExpress.XtraGrid.Views.Base
         Public ReadOnly Property Row As Object
     End Class
 
-    Public Class FocusedColumnChangedEventArgs
+    Partial Public Class FocusedColumnChangedEventArgs
         Inherits EventArgs
         Public Sub New(prev As GridColumn, focused As GridColumn)
             PrevFocusedColumn = prev
@@ -1241,7 +1241,7 @@ Namespace DevExpress.XtraGrid.Views.Base
 
     Public Delegate Sub FocusedColumnChangedEventHandler(sender As Object, e As FocusedColumnChangedEventArgs)
 
-    Public Class RowEventArgs
+    Partial Public Class RowEventArgs
         Inherits EventArgs
         Public Sub New(rowHandle As Integer)
             Me.RowHandle = rowHandle
@@ -1249,7 +1249,7 @@ Namespace DevExpress.XtraGrid.Views.Base
         Public ReadOnly Property RowHandle As Integer
     End Class
 
-    Public Class CellValueChangedEventArgs
+    Partial Public Class CellValueChangedEventArgs
         Inherits EventArgs
         Public Sub New(rowHandle As Integer, column As GridColumn, value As Object)
             Me.RowHandle = rowHandle
@@ -1263,7 +1263,7 @@ Namespace DevExpress.XtraGrid.Views.Base
 
     Public Delegate Sub CellValueChangedEventHandler(sender As Object, e As CellValueChangedEventArgs)
 
-    Public Class ValidateRowEventArgs
+    Partial Public Class ValidateRowEventArgs
         Inherits EventArgs
         Public Sub New(rowHandle As Integer, row As Object)
             Me.RowHandle = rowHandle
@@ -1275,14 +1275,14 @@ Namespace DevExpress.XtraGrid.Views.Base
         Public Property ErrorText As String
     End Class
 
-    Public Class BaseContainerValidateEditorEventArgs
+    Partial Public Class BaseContainerValidateEditorEventArgs
         Inherits EventArgs
         Public Property Value As Object
         Public Property Valid As Boolean = True
         Public Property ErrorText As String
     End Class
 
-    Public Class CustomColumnDisplayTextEventArgs
+    Partial Public Class CustomColumnDisplayTextEventArgs
         Inherits EventArgs
         Public Property Column As GridColumn
         Public Property Value As Object
@@ -1295,7 +1295,7 @@ Namespace DevExpress.XtraGrid.Views.Base
     Public Delegate Sub CustomColumnDisplayTextEventHandler(sender As Object, e As CustomColumnDisplayTextEventArgs)
 
     ''' <summary>Arguments of custom-draw events: the row, its appearance and the drawing surface.</summary>
-    Public Class RowObjectCustomDrawEventArgs
+    Partial Public Class RowObjectCustomDrawEventArgs
         Inherits EventArgs
         Public Sub New(cache As Utils.Drawing.GraphicsCache, rowHandle As Integer, appearance As AppearanceObject, info As Object)
             Me.Cache = cache : Me.RowHandle = rowHandle : Me.Appearance = appearance : Me.Info = info
@@ -1317,7 +1317,7 @@ Namespace DevExpress.XtraGrid.Views.Base
 
     Public Delegate Sub RowObjectCustomDrawEventHandler(sender As Object, e As RowObjectCustomDrawEventArgs)
 
-    Public Class RowCellCustomDrawEventArgs
+    Partial Public Class RowCellCustomDrawEventArgs
         Inherits EventArgs
         Public Property RowHandle As Integer
         Public Property Column As GridColumn
@@ -1336,7 +1336,7 @@ Namespace DevExpress.XtraGrid.Views.Base
 
     Public Delegate Sub RowCellCustomDrawEventHandler(sender As Object, e As RowCellCustomDrawEventArgs)
 
-    Public Class CustomRowCellEditEventArgs
+    Partial Public Class CustomRowCellEditEventArgs
         Inherits EventArgs
         Public Sub New(rowHandle As Integer, column As GridColumn, item As RepositoryItem)
             Me.RowHandle = rowHandle : Me.Column = column : RepositoryItem = item
@@ -1348,7 +1348,7 @@ Namespace DevExpress.XtraGrid.Views.Base
 
     Public Delegate Sub CustomRowCellEditEventHandler(sender As Object, e As CustomRowCellEditEventArgs)
 
-    Public Class BaseHitInfo
+    Partial Public Class BaseHitInfo
         Public Property HitPoint As Point
         Public Property RowHandle As Integer = Integer.MinValue
         Public Property Column As GridColumn

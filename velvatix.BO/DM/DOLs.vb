@@ -1,0 +1,19 @@
+' velvatix.BO DM: DOLs as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+
+Namespace BO.DM
+
+    Partial Public Class DOLs
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ParamArray args As Object())
+            Throw New NotImplementedException("DOLs: building a dols from given values")
+        End Sub
+
+        Public Shared Function GetNumberOfDOLs_ByReference(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("DOLs.GetNumberOfDOLs_ByReference: get number of dols by reference")
+        End Function
+    End Class
+
+End Namespace

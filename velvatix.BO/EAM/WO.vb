@@ -1,0 +1,25 @@
+' velvatix.BO EAM: WO as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+
+Namespace BO.EAM
+
+    Partial Public Class WO
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ParamArray args As Object())
+            Throw New NotImplementedException("WO: building a wo from given values")
+        End Sub
+
+        Public Shared Function ImportFromDataTable(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("WO.ImportFromDataTable: import from data table")
+        End Function
+
+        Public Shared Function ImportFromExcelFile(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("WO.ImportFromExcelFile: import from excel file")
+        End Function
+
+        Public Property IsValid As Object
+    End Class
+
+End Namespace

@@ -1,0 +1,15 @@
+' velvatix.BO Forms: CellInfo as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+
+Namespace BO.Forms
+
+    Partial Public Class CellInfo
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ParamArray args As Object())
+            Throw New NotImplementedException("CellInfo: building a cell info from given values")
+        End Sub
+    End Class
+
+End Namespace

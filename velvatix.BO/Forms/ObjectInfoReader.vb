@@ -1,0 +1,15 @@
+' velvatix.BO Forms: ObjectInfoReader as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+
+Namespace BO.Forms
+
+    Partial Public Class ObjectInfoReader
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ParamArray args As Object())
+            Throw New NotImplementedException("ObjectInfoReader: building a object info reader from given values")
+        End Sub
+    End Class
+
+End Namespace

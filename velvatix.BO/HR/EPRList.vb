@@ -1,0 +1,25 @@
+' velvatix.BO HR: EPRList as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+
+Namespace BO.HR
+
+    Partial Public Class EPRList
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ParamArray args As Object())
+            Throw New NotImplementedException("EPRList: building a eprlist from given values")
+        End Sub
+
+        Public Function Count(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("EPRList.Count: count")
+        End Function
+
+        Public Shared Function Import(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("EPRList.Import: import")
+        End Function
+
+        Public Property PostRevision As Object
+    End Class
+
+End Namespace

@@ -1,0 +1,15 @@
+' velvatix.BO LA: JLine as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+
+Namespace BO.LA
+
+    Partial Public Class JLine
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ParamArray args As Object())
+            Throw New NotImplementedException("JLine: building a jline from given values")
+        End Sub
+    End Class
+
+End Namespace

@@ -1,0 +1,17 @@
+' velvatix.BO LA: LQ as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+
+Namespace BO.LA
+
+    Partial Public Class LQ
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ParamArray args As Object())
+            Throw New NotImplementedException("LQ: building a lq from given values")
+        End Sub
+
+        Public Property Allocation As Object
+    End Class
+
+End Namespace

@@ -1,0 +1,15 @@
+' velvatix.BO LA: NA as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+
+Namespace BO.LA
+
+    Partial Public Class NA
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ParamArray args As Object())
+            Throw New NotImplementedException("NA: building a na from given values")
+        End Sub
+    End Class
+
+End Namespace

@@ -1,0 +1,19 @@
+' velvatix.BO core: DeleteCmd as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+
+Namespace BO
+
+    Partial Public Class DeleteCmd
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ParamArray args As Object())
+            Throw New NotImplementedException("DeleteCmd: building a delete cmd from given values")
+        End Sub
+
+        Public Shared Function Delete(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("DeleteCmd.Delete: delete")
+        End Function
+    End Class
+
+End Namespace

@@ -1,0 +1,27 @@
+' velvatix.BO core: FlexcelRepository as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+
+Namespace BO
+
+    Partial Public Class FlexcelRepository
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ParamArray args As Object())
+            Throw New NotImplementedException("FlexcelRepository: building a flexcel repository from given values")
+        End Sub
+
+        Public Shared Function GetReportFileName(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("FlexcelRepository.GetReportFileName: get report file name")
+        End Function
+
+        Public Shared Function GetReportFileNameWithTimeStamp(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("FlexcelRepository.GetReportFileNameWithTimeStamp: get report file name with time stamp")
+        End Function
+
+        Public Shared Function GetReportHtmFileNameWithTimeStamp(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("FlexcelRepository.GetReportHtmFileNameWithTimeStamp: get report htm file name with time stamp")
+        End Function
+    End Class
+
+End Namespace

@@ -1,0 +1,8 @@
+' velvatix.BO core: IGalleryItem as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+
+Namespace BO
+
+    Public Interface IGalleryItem
+    End Interface
+
+End Namespace

@@ -1,0 +1,19 @@
+' velvatix.BO core: NDInfoList as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+
+Namespace BO
+
+    Partial Public Class NDInfoList
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ParamArray args As Object())
+            Throw New NotImplementedException("NDInfoList: building a ndinfo list from given values")
+        End Sub
+
+        Public Shared Function GetNDInfo(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("NDInfoList.GetNDInfo: get ndinfo")
+        End Function
+    End Class
+
+End Namespace

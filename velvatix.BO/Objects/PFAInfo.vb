@@ -1,0 +1,19 @@
+' velvatix.BO core: PFAInfo as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+
+Namespace BO
+
+    Partial Public Class PFAInfo
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ParamArray args As Object())
+            Throw New NotImplementedException("PFAInfo: building a pfainfo from given values")
+        End Sub
+
+        Public Function MarkingPFD(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("PFAInfo.MarkingPFD: marking pfd")
+        End Function
+    End Class
+
+End Namespace

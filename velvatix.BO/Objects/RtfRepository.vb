@@ -1,0 +1,19 @@
+' velvatix.BO core: RtfRepository as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+
+Namespace BO
+
+    Partial Public Class RtfRepository
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ParamArray args As Object())
+            Throw New NotImplementedException("RtfRepository: building a rtf repository from given values")
+        End Sub
+
+        Public Shared Function GetReportFileName(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("RtfRepository.GetReportFileName: get report file name")
+        End Function
+    End Class
+
+End Namespace

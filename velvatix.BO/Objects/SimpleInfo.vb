@@ -1,0 +1,17 @@
+' velvatix.BO core: SimpleInfo as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+
+Namespace BO
+
+    Partial Public Class SimpleInfo
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ParamArray args As Object())
+            Throw New NotImplementedException("SimpleInfo: building a simple info from given values")
+        End Sub
+
+        Public Property Code As Object
+    End Class
+
+End Namespace

@@ -1,0 +1,15 @@
+' velvatix.BO core: TMPLInfoList as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+
+Namespace BO
+
+    Partial Public Class TMPLInfoList
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ParamArray args As Object())
+            Throw New NotImplementedException("TMPLInfoList: building a tmplinfo list from given values")
+        End Sub
+    End Class
+
+End Namespace

@@ -1,0 +1,19 @@
+' velvatix.BO PO: POHList as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+
+Namespace BO.PO
+
+    Partial Public Class POHList
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ParamArray args As Object())
+            Throw New NotImplementedException("POHList: building a pohlist from given values")
+        End Sub
+
+        Public Function PostRevision(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("POHList.PostRevision: post revision")
+        End Function
+    End Class
+
+End Namespace

@@ -1,0 +1,19 @@
+' velvatix.BO PO: RQHList as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+
+Namespace BO.PO
+
+    Partial Public Class RQHList
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ParamArray args As Object())
+            Throw New NotImplementedException("RQHList: building a rqhlist from given values")
+        End Sub
+
+        Public Shared Function PostRevision(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("RQHList.PostRevision: post revision")
+        End Function
+    End Class
+
+End Namespace

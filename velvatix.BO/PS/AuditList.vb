@@ -1,0 +1,19 @@
+' velvatix.BO PS: AuditList as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+
+Namespace BO.PS
+
+    Partial Public Class AuditList
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ParamArray args As Object())
+            Throw New NotImplementedException("AuditList: building a audit list from given values")
+        End Sub
+
+        Public Shared Function Audit(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("AuditList.Audit: audit")
+        End Function
+    End Class
+
+End Namespace

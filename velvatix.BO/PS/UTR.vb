@@ -1,0 +1,15 @@
+' velvatix.BO PS: UTR as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+
+Namespace BO.PS
+
+    Partial Public Class UTR
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ParamArray args As Object())
+            Throw New NotImplementedException("UTR: building a utr from given values")
+        End Sub
+    End Class
+
+End Namespace
