@@ -431,7 +431,7 @@ Namespace DevExpress.XtraMap
             Dim i = ItemAt(e.Location)
             If i Is _hover Then Return
             _hover = i
-            _tip.SetToolTip(Me, If(i Is Nothing, "", System.Text.RegularExpressions.Regex.Replace(i.ToolTipPattern.Replace("<br>", vbLf), "<[^>]+>", "")))
+            _tip.SetToolTip(Me, If(i Is Nothing, "", System.Text.RegularExpressions.Regex.Replace(If(i.ToolTipPattern, "").Replace("<br>", vbLf), "<[^>]+>", "")))
         End Sub
 
         Protected Overrides Sub OnMouseWheel(e As MouseEventArgs)
