@@ -113,7 +113,11 @@ Namespace DevExpress.Spreadsheet
                 End Using
                 Init(_wb)
             Else
-                Init(New XLWorkbook(pStream))
+                ' ClosedXML reads the source stream again when saving: keep a copy of its own
+                Dim _copy As New MemoryStream
+                pStream.CopyTo(_copy)
+                _copy.Position = 0
+                Init(New XLWorkbook(_copy))
             End If
             OnChanged()
         End Sub
@@ -130,8 +134,10 @@ Namespace DevExpress.Spreadsheet
             _xl.SaveAs(pFileName)
         End Sub
 
+        ''' <summary>A registered function by name, or by the last part of a dotted (add-in prefixed) name.</summary>
         Friend Function FindFunction(pName As String) As ICustomFunction
-            Return If(CustomFunctions(pName), _global(pName))
+            Dim _leaf = pName.Substring(pName.LastIndexOf("."c) + 1)
+            Return If(If(CustomFunctions(pName), _global(pName)), If(CustomFunctions(_leaf), _global(_leaf)))
         End Function
 
 #Region "Evaluation"
@@ -143,12 +149,18 @@ Namespace DevExpress.Spreadsheet
         ''' formula by ClosedXML; an error gives its error text.</summary>
         Friend Function CellObject(pCell As IXLCell) As Object
             If Not pCell.HasFormula Then Return pCell.Value
+            Dim _res As Object
             Try
-                Dim _res = CallCustom(pCell.FormulaA1, pCell.Worksheet, pCell)
-                If _res IsNot NoCall Then Return _res
-                Return pCell.Value
+                _res = CallCustom(pCell.FormulaA1, pCell.Worksheet, pCell)
             Catch ex As Exception
                 Return "#VALUE!"
+            End Try
+            If _res IsNot NoCall Then Return _res
+            Try
+                Return pCell.Value
+            Catch ex As Exception
+                ' a function ClosedXML does not know: the value last saved with the file, if any
+                Return If(String.IsNullOrEmpty(Convert.ToString(pCell.CachedValue)), "#NAME?", pCell.CachedValue)
             End Try
         End Function
 
@@ -294,7 +306,7 @@ Namespace DevExpress.Spreadsheet
         Private ReadOnly _pv As ParameterValue
         Friend Sub New(pValue As Object)
             _pv = ParameterValue.FromObject(pValue)
-            If TypeOf pValue Is String AndAlso CStr(pValue).StartsWith("#") AndAlso CStr(pValue).EndsWith("!") Then _pv.ErrorText = CStr(pValue)
+            If TypeOf pValue Is String AndAlso Regex.IsMatch(CStr(pValue), "^#(NULL!|DIV/0!|VALUE!|REF!|NAME\?|NUM!|N/A)$") Then _pv.ErrorText = CStr(pValue)
         End Sub
         Public Shared Function FromObject(pValue As Object) As CellValue
             Return New CellValue(pValue)
@@ -466,6 +478,7 @@ Namespace DevExpress.Spreadsheet
             Get
                 Dim _v = Worksheet.Workbook.CellObject(XLCell)
                 If _v Is Nothing Then Return String.Empty
+                If TypeOf _v Is Date AndAlso String.IsNullOrEmpty(XLCell.Style.NumberFormat.Format) Then Return CDate(_v).ToString("yyyy-MM-dd", CultureInfo.InvariantCulture)
                 If TypeOf _v Is String OrElse Not XLCell.HasFormula Then
                     Try
                         If Not XLCell.HasFormula Then Return XLCell.GetFormattedString()

@@ -59,15 +59,15 @@ Namespace DevExpress.XtraSpreadsheet
 
     Public Delegate Sub PopupMenuShowingEventHandler(sender As Object, e As PopupMenuShowingEventArgs)
 
-    Public Class ScrollbarOptions
+    Public Class SpreadsheetScrollbarOptions
         Public Property Visibility As SpreadsheetScrollbarVisibility
     End Class
 
-    Public Class ElementOptions
+    Public Class SpreadsheetTabSelectorOptions
         Public Property Visibility As SpreadsheetElementVisibility
     End Class
 
-    Public Class ViewOptions
+    Public Class SpreadsheetViewOptions
         Friend Owner As SpreadsheetControl
         Private _colHeaders As Boolean = True, _rowHeaders As Boolean = True
         Public Property ShowColumnHeaders As Boolean
@@ -89,14 +89,15 @@ Namespace DevExpress.XtraSpreadsheet
     End Class
 
     Public Class SpreadsheetControlOptions
-        Public ReadOnly Property VerticalScrollbar As New ScrollbarOptions
-        Public ReadOnly Property HorizontalScrollbar As New ScrollbarOptions
-        Public ReadOnly Property TabSelector As New ElementOptions
-        Public ReadOnly Property View As New ViewOptions
+        Public ReadOnly Property VerticalScrollbar As New SpreadsheetScrollbarOptions
+        Public ReadOnly Property HorizontalScrollbar As New SpreadsheetScrollbarOptions
+        Public ReadOnly Property TabSelector As New SpreadsheetTabSelectorOptions
+        Public ReadOnly Property View As New SpreadsheetViewOptions
     End Class
 
     Partial Public Class SpreadsheetControl
         Inherits Control
+        Implements XtraPrinting.IPrintable
         Private ReadOnly _grid As New DataGridView With {.Dock = DockStyle.Fill, .AllowUserToAddRows = False,
             .AllowUserToDeleteRows = False, .SelectionMode = DataGridViewSelectionMode.CellSelect, .RowHeadersWidth = 50}
         Private ReadOnly _tabs As New TabControl With {.Dock = DockStyle.Bottom, .Height = 22}
@@ -176,6 +177,17 @@ Namespace DevExpress.XtraSpreadsheet
             _document.SaveDocument(pFileName, pFormat)
         End Sub
 
+        ''' <summary>Prints the used rows of the active sheet, the cells as displayed, tab-separated.</summary>
+        Public Function GetPrintLines() As List(Of String) Implements XtraPrinting.IPrintable.GetPrintLines
+            Dim _lines As New List(Of String), _used = ActiveWorksheet.XLSheet.RangeUsed()
+            If _used Is Nothing Then Return _lines
+            Dim _last = _used.RangeAddress.LastAddress
+            For _r = 0 To _last.RowNumber - 1
+                _lines.Add(String.Join(vbTab, Enumerable.Range(0, _last.ColumnNumber).Select(Function(c) ActiveWorksheet.Cells(_r, c).DisplayText)))
+            Next
+            Return _lines
+        End Function
+
         Private Sub Document_Changed(sender As Object, e As EventArgs) Handles _document.Changed
             Fill()
         End Sub
@@ -184,6 +196,8 @@ Namespace DevExpress.XtraSpreadsheet
             _grid.ColumnHeadersVisible = Options.View.ShowColumnHeaders
             _grid.RowHeadersVisible = Options.View.ShowRowHeaders
             _tabs.Visible = Options.TabSelector.Visibility <> SpreadsheetElementVisibility.Hidden
+            _grid.ScrollBars = If(Options.VerticalScrollbar.Visibility = SpreadsheetScrollbarVisibility.Hidden, ScrollBars.None, ScrollBars.Vertical) Or
+                               If(Options.HorizontalScrollbar.Visibility = SpreadsheetScrollbarVisibility.Hidden, ScrollBars.None, ScrollBars.Horizontal)
         End Sub
 
         ''' <summary>Shows the used part of the active sheet (at least 26 columns by 50 rows).</summary>
