@@ -281,7 +281,7 @@ Namespace DevExpress.XtraMap
     ''' <summary>Draws its layers' shapes (longitude/latitude, equirectangular), fitted to the control or around CenterPoint at ZoomLevel.</summary>
     Partial Public Class MapControl
         Inherits Control
-        Implements ISupportInitialize
+        Implements ISupportInitialize, XtraPrinting.IPrintable
 
         Private ReadOnly _paths As New Dictionary(Of MapItem, GraphicsPath)
         Private ReadOnly _selection As New List(Of Object)
@@ -439,6 +439,15 @@ Namespace DevExpress.XtraMap
             If CenterPoint.IsEmpty Then Return
             ZoomLevel += Math.Sign(e.Delta) * 0.5
         End Sub
+
+        ''' <summary>The shapes' attributes as tab-separated lines: the names, then one line per shape.</summary>
+        Public Function GetPrintLines() As List(Of String) Implements XtraPrinting.IPrintable.GetPrintLines
+            Dim items = Layers.SelectMany(Function(y) y.Items).ToList()
+            Dim names = items.SelectMany(Function(i) i.Attributes.Select(Function(a) a.Name)).Distinct().ToList()
+            Dim l As New List(Of String) From {String.Join(vbTab, names)}
+            l.AddRange(items.Select(Function(i) String.Join(vbTab, names.Select(Function(n) i.Attributes(n)?.Value))))
+            Return l
+        End Function
 
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit
         End Sub

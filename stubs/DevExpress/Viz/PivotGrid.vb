@@ -293,7 +293,7 @@ Namespace DevExpress.XtraPivotGrid
     ''' <summary>Pivot table over a DataTable or list: rows and columns grouped by the row/column fields, cells summarised.</summary>
     Partial Public Class PivotGridControl
         Inherits Control
-        Implements ISupportInitialize
+        Implements ISupportInitialize, XtraPrinting.IPrintable
 
         Friend ReadOnly Grid As New DataGridView With {.Dock = DockStyle.Fill, .ReadOnly = True, .AllowUserToAddRows = False,
             .AllowUserToDeleteRows = False, .RowHeadersVisible = False, .SelectionMode = DataGridViewSelectionMode.CellSelect,
@@ -312,7 +312,10 @@ Namespace DevExpress.XtraPivotGrid
         Public Sub New()
             Fields = New PivotGridFieldCollection(Me)
             Controls.Add(Grid)
-            AddHandler Grid.MouseUp, Sub(s, e) OnMouseUp(e)
+            AddHandler Grid.MouseUp, Sub(s, e)
+                                         OnMouseUp(e)
+                                         If e.Button = MouseButtons.Right Then ShowMenu(e.Location)
+                                     End Sub
             AddHandler Grid.MouseDown, Sub(s, e) OnMouseDown(e)
             AddHandler Grid.MouseClick, Sub(s, e) OnMouseClick(e)
             AddHandler Grid.MouseDoubleClick, Sub(s, e) OnMouseDoubleClick(e)
@@ -604,6 +607,47 @@ Namespace DevExpress.XtraPivotGrid
                 If e.Value Is Nothing AndAlso Not withEmpty Then Continue For
                 l.Add(Tuple.Create(String.Join(" | ", _rowKeys(e.RowIndex)), CStr(Grid.Columns(c.ColumnIndex).HeaderText), VizData.ToNumber(e.Value)))
             Next
+            Return l
+        End Function
+
+        ''' <summary>The header menu (field areas, hidden fields) and the field value menu, filled further by PopupMenuShowing.</summary>
+        Private Sub ShowMenu(pt As Point)
+            Dim h = Grid.HitTest(pt.X, pt.Y), f As PivotGridField = Nothing
+            Dim type = If(h.Type = DataGridViewHitTestType.ColumnHeader, PivotGridMenuType.Header, PivotGridMenuType.FieldValue)
+            If h.ColumnIndex >= 0 AndAlso h.ColumnIndex < _rowF.Count Then
+                f = _rowF(h.ColumnIndex)
+            ElseIf h.ColumnIndex >= _rowF.Count AndAlso h.Type = DataGridViewHitTestType.ColumnHeader Then
+                f = _cellCols(h.ColumnIndex - _rowF.Count).Value
+            End If
+            If f Is Nothing OrElse (h.Type <> DataGridViewHitTestType.ColumnHeader AndAlso h.Type <> DataGridViewHitTestType.Cell) Then Return
+            Dim menu As New Utils.Menu.DXPopupMenu
+            If type = PivotGridMenuType.Header Then
+                For Each a In {PivotArea.RowArea, PivotArea.ColumnArea, PivotArea.DataArea, PivotArea.FilterArea}
+                    Dim area = a
+                    If f.Area <> a Then menu.Items.Add(New Utils.Menu.DXMenuItem("Move to " & a.ToString().Replace("Area", " Area"), Sub() MoveField(f, area)))
+                Next
+                Dim hidden As New Utils.Menu.DXSubMenuItem("Show Field") With {.BeginGroup = True}
+                For Each x In Fields.Where(Function(y) y.Area = PivotArea.FilterArea OrElse Not y.Visible)
+                    Dim fx = x
+                    hidden.Items.Add(New Utils.Menu.DXMenuItem(x.ToString(), Sub() MoveField(fx, PivotArea.RowArea)))
+                Next
+                If hidden.Items.Count > 0 Then menu.Items.Add(hidden)
+            End If
+            Dim e As New PopupMenuShowingEventArgs With {.Menu = menu, .MenuType = type, .Field = f, .HitInfo = CalcHitInfo(pt)}
+            RaiseEvent PopupMenuShowing(Me, e)
+            If e.Allow AndAlso menu.Items.Count > 0 Then menu.ShowPopup(Me, pt)
+        End Sub
+
+        Private Sub MoveField(f As PivotGridField, area As PivotArea)
+            f.AreaIndex = Fields.Where(Function(x) x.Area = area).Select(Function(x) x.AreaIndex + 1).DefaultIfEmpty(0).Max()
+            f.Area = area : f.Visible = True
+            RefreshData()
+        End Sub
+
+        ''' <summary>The shown table as tab-separated lines: the header, then each row.</summary>
+        Public Function GetPrintLines() As List(Of String) Implements XtraPrinting.IPrintable.GetPrintLines
+            Dim l As New List(Of String) From {String.Join(vbTab, Grid.Columns.Cast(Of DataGridViewColumn).Select(Function(c) c.HeaderText))}
+            l.AddRange(Grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) String.Join(vbTab, r.Cells.Cast(Of DataGridViewCell).Select(Function(c) c.FormattedValue))))
             Return l
         End Function
 
