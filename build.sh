@@ -9,6 +9,7 @@ export MONO_IOMAP=all
 AZURITE_DIR=${AZURITE_DIR:-$HOME/.cache/velvatix/azurite}
 
 projects=(
+  003_velvatixUI/src/velvatixUI.vbproj
   002_velvatixUI/src/velvatixUI.vbproj
   tests/velvatix.Publisher.Tests/velvatix.Publisher.Tests.vbproj
 )
