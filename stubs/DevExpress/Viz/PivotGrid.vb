@@ -403,7 +403,7 @@ Namespace DevExpress.XtraPivotGrid
                     r.ValueInfo = ValueInfo(_rowF(h.ColumnIndex), If(h.ColumnIndex < key.Length, key(h.ColumnIndex), Nothing),
                         Function(row) Matches(row, _rowF, key, h.ColumnIndex + 1))
                 End If
-            ElseIf h.Type = DataGridViewHitTestType.ColumnHeader AndAlso h.ColumnIndex >= nRow Then
+            ElseIf h.Type = DataGridViewHitTestType.ColumnHeader AndAlso h.ColumnIndex >= nRow AndAlso h.ColumnIndex - nRow < _cellCols.Count Then
                 Dim cc = _cellCols(h.ColumnIndex - nRow)
                 If cc.Key >= 0 AndAlso _colF.Count > 0 Then
                     Dim key = _colKeys(cc.Key)
@@ -459,6 +459,13 @@ Namespace DevExpress.XtraPivotGrid
                           Return If(i < 0, l, l.Take(i + 1).ToList())
                       End Function
             _rowF = cut(byArea(PivotArea.RowArea)) : _colF = cut(byArea(PivotArea.ColumnArea)) : _dataF = byArea(PivotArea.DataArea)
+            If _rowF.Count + _colF.Count + _dataF.Count = 0 Then
+                ' Nothing placed yet: the fields are shown as headers, whose menu moves them to an area.
+                For Each f In Fields.Where(Function(x) x.Visible AndAlso t.Columns.Contains(x.FieldName))
+                    Grid.Columns(Grid.Columns.Add(f.FieldName, f.ToString())).Tag = f
+                Next
+                Return
+            End If
             Dim rows = t.Rows.Cast(Of DataRow).ToList()
             Dim cmp = Comparer(Of Object).Default
             Dim keyCmp = Function(a As Object(), b As Object()) As Integer
@@ -479,7 +486,7 @@ Namespace DevExpress.XtraPivotGrid
                            End Function
             _rowKeys.AddRange(distinct(_rowF)) : _colKeys.AddRange(distinct(_colF))
             For Each f In _rowF
-                Grid.Columns.Add(f.FieldName, f.ToString())
+                Grid.Columns(Grid.Columns.Add(f.FieldName, f.ToString())).Tag = f
             Next
             Dim dataFs = If(_dataF.Count = 0, New List(Of PivotGridField) From {Nothing}, _dataF)
             For ck = 0 To _colKeys.Count - 1
@@ -487,13 +494,13 @@ Namespace DevExpress.XtraPivotGrid
                     Dim head = String.Join(" | ", _colKeys(ck).Select(Function(v) If(v, "").ToString()))
                     If _dataF.Count > 1 OrElse head = "" Then head = Trim(head & " " & df?.ToString())
                     _cellCols.Add(New KeyValuePair(Of Integer, PivotGridField)(ck, df))
-                    Grid.Columns.Add("c" & _cellCols.Count, head)
+                    Grid.Columns(Grid.Columns.Add("c" & _cellCols.Count, head)).Tag = df
                 Next
             Next
             If _colF.Count > 0 AndAlso OptionsView.ShowColumnGrandTotals Then
                 For Each df In dataFs
                     _cellCols.Add(New KeyValuePair(Of Integer, PivotGridField)(-1, df))
-                    Grid.Columns.Add("c" & _cellCols.Count, Trim("Grand Total " & If(_dataF.Count > 1, df?.ToString(), "")))
+                    Grid.Columns(Grid.Columns.Add("c" & _cellCols.Count, Trim("Grand Total " & If(_dataF.Count > 1, df?.ToString(), "")))).Tag = df
                 Next
             End If
             Dim nRows = _rowKeys.Count + If(_rowF.Count > 0 AndAlso OptionsView.ShowRowGrandTotals, 1, 0)
@@ -614,11 +621,7 @@ Namespace DevExpress.XtraPivotGrid
         Private Sub ShowMenu(pt As Point)
             Dim h = Grid.HitTest(pt.X, pt.Y), f As PivotGridField = Nothing
             Dim type = If(h.Type = DataGridViewHitTestType.ColumnHeader, PivotGridMenuType.Header, PivotGridMenuType.FieldValue)
-            If h.ColumnIndex >= 0 AndAlso h.ColumnIndex < _rowF.Count Then
-                f = _rowF(h.ColumnIndex)
-            ElseIf h.ColumnIndex >= _rowF.Count AndAlso h.Type = DataGridViewHitTestType.ColumnHeader Then
-                f = _cellCols(h.ColumnIndex - _rowF.Count).Value
-            End If
+            If h.ColumnIndex >= 0 AndAlso (h.ColumnIndex < _rowF.Count OrElse h.Type = DataGridViewHitTestType.ColumnHeader) Then f = TryCast(Grid.Columns(h.ColumnIndex).Tag, PivotGridField)
             If f Is Nothing OrElse (h.Type <> DataGridViewHitTestType.ColumnHeader AndAlso h.Type <> DataGridViewHitTestType.Cell) Then Return
             Dim menu As New Utils.Menu.DXPopupMenu
             If type = PivotGridMenuType.Header Then
