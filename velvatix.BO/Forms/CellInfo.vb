@@ -10,6 +10,18 @@ Namespace BO.Forms
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("CellInfo: building a cell info from given values")
         End Sub
+
+        Public Property BackColor As Object
+
+        Public Property ForeColor As Object
+
+        Public Property GetCellErrorMessage As Object
+
+        Public Property HavingNewConditionalFormat As Object
+
+        Public Property IsReadonly As Object
+
+        Public Property IsValid As Object
     End Class
 
 End Namespace

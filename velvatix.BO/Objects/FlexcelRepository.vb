@@ -10,18 +10,6 @@ Namespace BO
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("FlexcelRepository: building a flexcel repository from given values")
         End Sub
-
-        Public Shared Function GetReportFileName(ParamArray args As Object()) As Object
-            Throw New NotImplementedException("FlexcelRepository.GetReportFileName: get report file name")
-        End Function
-
-        Public Shared Function GetReportFileNameWithTimeStamp(ParamArray args As Object()) As Object
-            Throw New NotImplementedException("FlexcelRepository.GetReportFileNameWithTimeStamp: get report file name with time stamp")
-        End Function
-
-        Public Shared Function GetReportHtmFileNameWithTimeStamp(ParamArray args As Object()) As Object
-            Throw New NotImplementedException("FlexcelRepository.GetReportHtmFileNameWithTimeStamp: get report htm file name with time stamp")
-        End Function
     End Class
 
 End Namespace

@@ -10,26 +10,6 @@ Namespace BO
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("FlexelReporter: building a flexel reporter from given values")
         End Sub
-
-        Public Shared Function ConvertNavigationTag2Hyperlink(ParamArray args As Object()) As Object
-            Throw New NotImplementedException("FlexelReporter.ConvertNavigationTag2Hyperlink: convert navigation tag2 hyperlink")
-        End Function
-
-        Public Shared Function ConvertXLBFormular2Hyperlink(ParamArray args As Object()) As Object
-            Throw New NotImplementedException("FlexelReporter.ConvertXLBFormular2Hyperlink: convert xlbformular2 hyperlink")
-        End Function
-
-        Public Shared Function CreateReport(ParamArray args As Object()) As Object
-            Throw New NotImplementedException("FlexelReporter.CreateReport: create report")
-        End Function
-
-        Public Shared Function CreateReportFile(ParamArray args As Object()) As Object
-            Throw New NotImplementedException("FlexelReporter.CreateReportFile: create report file")
-        End Function
-
-        Public Shared Function CreateReportInMemory(ParamArray args As Object()) As Object
-            Throw New NotImplementedException("FlexelReporter.CreateReportInMemory: create report in memory")
-        End Function
     End Class
 
 End Namespace

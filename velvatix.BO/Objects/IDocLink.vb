@@ -3,7 +3,6 @@
 Namespace BO
 
     Public Interface IDocLink
-        Property Get_DOL_Reference As Object
     End Interface
 
 End Namespace

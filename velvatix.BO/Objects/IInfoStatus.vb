@@ -3,7 +3,6 @@
 Namespace BO
 
     Public Interface IInfoStatus
-        Property Status As Object
     End Interface
 
 End Namespace

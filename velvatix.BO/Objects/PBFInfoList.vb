@@ -10,14 +10,6 @@ Namespace BO
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("PBFInfoList: building a pbfinfo list from given values")
         End Sub
-
-        Public Shared Function ContainsCode(ParamArray args As Object()) As Object
-            Throw New NotImplementedException("PBFInfoList.ContainsCode: contains code")
-        End Function
-
-        Public Shared Function GetPBFInfo(ParamArray args As Object()) As Object
-            Throw New NotImplementedException("PBFInfoList.GetPBFInfo: get pbfinfo")
-        End Function
     End Class
 
 End Namespace

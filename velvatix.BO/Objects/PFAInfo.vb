@@ -10,10 +10,6 @@ Namespace BO
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("PFAInfo: building a pfainfo from given values")
         End Sub
-
-        Public Function MarkingPFD(ParamArray args As Object()) As Object
-            Throw New NotImplementedException("PFAInfo.MarkingPFD: marking pfd")
-        End Function
     End Class
 
 End Namespace

@@ -10,6 +10,10 @@ Namespace BO.PS
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("UTR: building a utr from given values")
         End Sub
+
+        Public Shared Function WriteActivityEvent(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("UTR.WriteActivityEvent: write activity event")
+        End Function
     End Class
 
 End Namespace
