@@ -169,7 +169,10 @@ Namespace BO
                 Next
             End If
             Dim _rule = CType(Math.Max(0, Math.Min(2, CInt(ArgNum(args, 2, 2)))), CalendarWeekRule)
-            Return CDbl(CultureInfo.InvariantCulture.Calendar.GetWeekOfYear(ArgDate(args, 0, Date.Today), _rule, _first))
+            Dim _date = ArgDate(args, 0, Date.Today)
+            ' a week of four days belongs to the year holding its fourth day (so 30 Dec 2024 is week 1)
+            If _rule = CalendarWeekRule.FirstFourDayWeek Then _date = WorkCalendar.WeekStart(_date, _first).AddDays(3)
+            Return CDbl(CultureInfo.InvariantCulture.Calendar.GetWeekOfYear(_date, _rule, _first))
         End Function
     End Class
 

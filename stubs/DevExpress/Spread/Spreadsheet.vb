@@ -492,6 +492,7 @@ Namespace DevExpress.Spreadsheet
             Get
                 Dim _v = Worksheet.Workbook.CellObject(XLCell)
                 If _v Is Nothing Then Return String.Empty
+                If TypeOf _v Is Boolean Then Return If(CBool(_v), "TRUE", "FALSE")
                 If TypeOf _v Is Date AndAlso String.IsNullOrEmpty(XLCell.Style.NumberFormat.Format) Then Return CDate(_v).ToString("yyyy-MM-dd", CultureInfo.InvariantCulture)
                 If TypeOf _v Is String OrElse Not XLCell.HasFormula Then
                     Try
