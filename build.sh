@@ -12,6 +12,7 @@ projects=(
   003_velvatixUI/src/velvatixUI.vbproj
   002_velvatixUI/src/velvatixUI.vbproj
   tests/velvatix.Publisher.Tests/velvatix.Publisher.Tests.vbproj
+  tests/velvatix.Tests/velvatix.Tests.vbproj
 )
 [ "${1:-}" = publisher ] && projects=(002_velvatixUI/src/velvatixUI.vbproj)
 for p in "${projects[@]}"; do
