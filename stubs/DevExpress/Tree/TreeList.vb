@@ -839,7 +839,6 @@ Namespace DevExpress.XtraTreeList
             Try
                 _n.SetValue(_tc, _value)
             Catch ex As Exception
-                RaiseEvent InvalidValueException(Me, New InvalidValueEventArgs(ex, _value))
                 Grid.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = _n.GetDisplayText(_tc)
                 Return
             End Try
@@ -995,19 +994,6 @@ Namespace DevExpress.XtraTreeList
         End Sub
     End Class
 
-    ''' <summary>Arguments of InvalidValueException: the failure and what to do about it.</summary>
-    Public Class InvalidValueEventArgs
-        Inherits EventArgs
-        Public Sub New(exception As Exception, value As Object)
-            Me.Exception = exception
-            Me.Value = value
-            ErrorText = exception.Message
-        End Sub
-        Public ReadOnly Property Exception As Exception
-        Public ReadOnly Property Value As Object
-        Public Property ErrorText As String
-        Public Property ExceptionMode As Integer
-    End Class
 
 End Namespace
 
