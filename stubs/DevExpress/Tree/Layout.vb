@@ -85,13 +85,45 @@ Namespace DevExpress.XtraLayout
         Public Property UseImage As Boolean
     End Class
 
-    ''' <summary>Caption appearance of an item or group (font and colours are applied to the caption label).</summary>
+    Public Class LayoutTextOptions
+        Public Property HAlignment As Object
+        Public Property VAlignment As Object
+        Public Property WordWrap As Object
+        Public Property Trimming As Object
+    End Class
+
+    ''' <summary>Appearance kept while the suite's AppearanceObject is not there (font and colours are applied to captions).</summary>
     Public Class LayoutAppearance
         Public Property Font As Font
         Public Property ForeColor As Color = Color.Empty
         Public Property BackColor As Color = Color.Empty
         Public ReadOnly Property Options As New AppearanceOptions
-        Public ReadOnly Property TextOptions As New Dictionary(Of String, Object)
+        Public ReadOnly Property TextOptions As New LayoutTextOptions
+        Public Sub Assign(source As Object)
+            If source Is Nothing Then Return
+            Try
+                Font = source.Font : ForeColor = source.ForeColor : BackColor = source.BackColor
+            Catch ex As MissingMemberException
+            End Try
+        End Sub
+        Public Sub AssignInternal(source As Object)
+            Assign(source)
+        End Sub
+
+        ''' <summary>A new appearance: the suite's DevExpress.Utils.AppearanceObject when the stand-in has it, else a LayoutAppearance.</summary>
+        Friend Shared Function Create() As Object
+            Dim _t = GetType(LayoutAppearance).Assembly.GetType("DevExpress.Utils.AppearanceObject")
+            Return If(_t Is Nothing, New LayoutAppearance, Activator.CreateInstance(_t))
+        End Function
+
+        ''' <summary>Reads a colour or font member of an appearance (Nothing when it has none).</summary>
+        Friend Shared Function Read(appearance As Object, member As String) As Object
+            Try
+                Return CallByName(appearance, member, CallType.Get)
+            Catch ex As Exception
+                Return Nothing
+            End Try
+        End Function
     End Class
 
     ''' <summary>Common part of layout items and groups: name, caption, bounds, size limits and visibility.</summary>
@@ -123,7 +155,10 @@ Namespace DevExpress.XtraLayout
         Public Property Image As Image
         Public Property Owner As ILayoutControl
         Public Property Parent As LayoutGroup
-        Public ReadOnly Property AppearanceItemCaption As New LayoutAppearance
+        ''' <summary>The caption's appearance (an AppearanceObject).</summary>
+        Public ReadOnly Property AppearanceItemCaption As Object = LayoutAppearance.Create()
+        Public Property ImageAlignment As ContentAlignment = ContentAlignment.MiddleLeft
+        Public Property ImageToTextDistance As Integer = 5
 
         Public Overridable ReadOnly Property TypeName As String
             Get
@@ -318,7 +353,7 @@ Namespace DevExpress.XtraLayout
         Public Property ExpandButtonVisible As Boolean
         Public Property Expanded As Boolean = True
         Public Property DefaultLayoutType As Object
-        Public ReadOnly Property AppearanceGroup As New LayoutAppearance
+        Public ReadOnly Property AppearanceGroup As Object = LayoutAppearance.Create()
 
         Public Property CaptionImage As Image
             Get
@@ -373,6 +408,10 @@ Namespace DevExpress.XtraLayout
 
         Public Function AddGroup(text As String) As LayoutControlGroup
             Return AddItem(New LayoutControlGroup With {.Text = text, .Name = text})
+        End Function
+
+        Public Function AddGroup(group As LayoutGroup) As LayoutGroup
+            Return AddItem(group)
         End Function
 
         Public Function AddGroup(group As LayoutGroup, baseItem As BaseLayoutItem, insertType As InsertType) As LayoutGroup

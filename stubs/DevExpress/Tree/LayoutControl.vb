@@ -104,6 +104,10 @@ Namespace DevExpress.XtraLayout
             Return Root.AddGroup(text)
         End Function
 
+        Public Function AddGroup(group As LayoutGroup) As LayoutGroup
+            Return Root.AddGroup(group)
+        End Function
+
         Public Function AddGroup(group As LayoutGroup, baseItem As BaseLayoutItem, insertType As InsertType) As LayoutGroup
             Return If(baseItem?.Parent, Root).AddItem(group, baseItem, insertType)
         End Function
@@ -345,8 +349,10 @@ Namespace DevExpress.XtraLayout
                 If _item.TextVisible AndAlso (_item.Control IsNot Nothing OrElse TypeOf _item Is SimpleLabelItem) Then
                     Dim _label = _item.CaptionLabel
                     _label.Text = _item.Text
-                    If _item.AppearanceItemCaption.Font IsNot Nothing Then _label.Font = _item.AppearanceItemCaption.Font
-                    If _item.AppearanceItemCaption.ForeColor <> Color.Empty Then _label.ForeColor = _item.AppearanceItemCaption.ForeColor
+                    Dim _font = TryCast(LayoutAppearance.Read(_item.AppearanceItemCaption, "Font"), Font)
+                    Dim _fore = LayoutAppearance.Read(_item.AppearanceItemCaption, "ForeColor")
+                    If _font IsNot Nothing Then _label.Font = _font
+                    If TypeOf _fore Is Color AndAlso CType(_fore, Color) <> Color.Empty Then _label.ForeColor = CType(_fore, Color)
                     If _item.Control Is Nothing Then
                         _label.Bounds = _r
                     ElseIf TopText(_item) Then

@@ -749,11 +749,13 @@ Namespace DevExpress.XtraTreeList
                 e.CellStyle.Padding = New Padding(_n.Level * 16 + 16, 0, 0, 0)
             End If
             Dim _tc = TryCast(_gc.Tag, TreeListColumn)
-            Dim _style As New TreeListCellAppearance
+            Dim _style = XtraLayout.LayoutAppearance.Create()
             RaiseEvent NodeCellStyle(Me, New GetCustomNodeCellStyleEventArgs(_n, _tc, _style))
-            If _style.BackColor <> Color.Empty Then e.CellStyle.BackColor = _style.BackColor
-            If _style.ForeColor <> Color.Empty Then e.CellStyle.ForeColor = _style.ForeColor
-            If _style.Font IsNot Nothing Then e.CellStyle.Font = _style.Font
+            Dim _back = XtraLayout.LayoutAppearance.Read(_style, "BackColor"), _fore = XtraLayout.LayoutAppearance.Read(_style, "ForeColor")
+            Dim _font = TryCast(XtraLayout.LayoutAppearance.Read(_style, "Font"), Font)
+            If TypeOf _back Is Color AndAlso CType(_back, Color) <> Color.Empty Then e.CellStyle.BackColor = CType(_back, Color)
+            If TypeOf _fore Is Color AndAlso CType(_fore, Color) <> Color.Empty Then e.CellStyle.ForeColor = CType(_fore, Color)
+            If _font IsNot Nothing Then e.CellStyle.Font = _font
         End Sub
 
         Private Sub Grid_CellPainting(sender As Object, e As DataGridViewCellPaintingEventArgs)
@@ -975,24 +977,6 @@ Namespace DevExpress.XtraTreeList
         End Sub
     End Class
 
-    ''' <summary>Colours and font a NodeCellStyle handler sets for a cell (AssignInternal copies them from an appearance).</summary>
-    Public Class TreeListCellAppearance
-        Public Property BackColor As Color = Color.Empty
-        Public Property ForeColor As Color = Color.Empty
-        Public Property Font As Font
-        Public Sub AssignInternal(source As Object)
-            Assign(source)
-        End Sub
-        Public Sub Assign(source As Object)
-            If source Is Nothing Then Return
-            Try
-                BackColor = source.BackColor
-                ForeColor = source.ForeColor
-                Font = source.Font
-            Catch ex As MissingMemberException
-            End Try
-        End Sub
-    End Class
 
 
 End Namespace
