@@ -302,6 +302,10 @@ Namespace DevExpress.XtraLayout
         Friend ReadOnly CaptionLabel As New Label With {.AutoEllipsis = True, .TextAlign = ContentAlignment.MiddleLeft}
 
         Public Property ControlAlignment As ContentAlignment = ContentAlignment.TopLeft
+        ''' <summary>False: the control keeps its own size inside the item instead of filling it.</summary>
+        Public Property FillControlToClientArea As Boolean = True
+        Public Property ControlMinSize As Size
+        Public Property ControlMaxSize As Size
 
         Public Property Control As Control
             Get

@@ -367,6 +367,7 @@ Namespace DevExpress.XtraLayout
                 End If
                 If _item.Control IsNot Nothing Then
                     If _item.Control.Parent IsNot Me Then Controls.Add(_item.Control)
+                    If Not _item.FillControlToClientArea Then _r.Size = New Size(Math.Min(_r.Width, _item.Control.Width), Math.Min(_r.Height, _item.Control.Height))
                     _item.Control.Bounds = _r
                     _item.Control.Visible = True
                 End If

@@ -432,7 +432,11 @@ Namespace DevExpress.XtraTreeList
         End Function
 
         Private Function RecordProperties() As PropertyDescriptorCollection
-            Return ListBindingHelper.GetListItemProperties(_dataSource, DataMember, Nothing)
+            Dim _list = RecordList()
+            If TypeOf _list Is ITypedList Then Return CType(_list, ITypedList).GetItemProperties(Nothing)
+            If _list IsNot Nothing AndAlso _list.Count > 0 AndAlso _list(0) IsNot Nothing Then Return TypeDescriptor.GetProperties(_list(0))
+            Dim _type = ListBindingHelper.GetListItemType(If(_list, _dataSource))
+            Return If(_type Is Nothing, Nothing, TypeDescriptor.GetProperties(_type))
         End Function
 
         ''' <summary>Value of a field of a data record (DataRowView column or object property).</summary>
