@@ -4,4 +4,5 @@
 Public Interface IPopupPart
     ReadOnly Property Caption() As String
     Sub SetFocus()
+    ReadOnly Property ReturnUrlCommand() As String
 End Interface

@@ -58,7 +58,7 @@ Public Class GadgetParameters
             flyout.HidePopup()
         End If
     End Sub
-    Public ReadOnly Property ReturnUrlCommand As String
+    Public ReadOnly Property ReturnUrlCommand As String Implements IPopupPart.ReturnUrlCommand
         Get
             Return String.Empty
         End Get
