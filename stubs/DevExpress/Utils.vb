@@ -867,3 +867,22 @@ Namespace DevExpress.XtraEditors.Controls
         Office2003 = 7
     End Enum
 End Namespace
+
+Namespace DevExpress.Utils
+    ''' <summary>The current skin's system colours (here the Windows system colours).</summary>
+    Public NotInheritable Class DXSystemColors
+        Private Sub New()
+        End Sub
+        Public Shared ReadOnly Property Control As Color = SystemColors.Control
+        Public Shared ReadOnly Property ControlLight As Color = SystemColors.ControlLight
+        Public Shared ReadOnly Property ControlDark As Color = SystemColors.ControlDark
+        Public Shared ReadOnly Property ControlText As Color = SystemColors.ControlText
+        Public Shared ReadOnly Property Window As Color = SystemColors.Window
+        Public Shared ReadOnly Property WindowText As Color = SystemColors.WindowText
+        Public Shared ReadOnly Property Highlight As Color = SystemColors.Highlight
+        Public Shared ReadOnly Property HighlightText As Color = SystemColors.HighlightText
+        Public Shared ReadOnly Property GrayText As Color = SystemColors.GrayText
+        Public Shared ReadOnly Property Info As Color = SystemColors.Info
+        Public Shared ReadOnly Property InfoText As Color = SystemColors.InfoText
+    End Class
+End Namespace

@@ -3,6 +3,7 @@
 Namespace BO.Apps
 
     Partial Public Class ADATInfoList
+        Inherits List(Of Object)
 
         Public Sub New()
         End Sub

@@ -3,6 +3,7 @@
 Namespace BO.DM
 
     Partial Public Class DOLs
+        Inherits List(Of Object)
 
         Public Sub New()
         End Sub

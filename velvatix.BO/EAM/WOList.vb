@@ -3,6 +3,7 @@
 Namespace BO.EAM
 
     Partial Public Class WOList
+        Inherits List(Of Object)
 
         Public Sub New()
         End Sub

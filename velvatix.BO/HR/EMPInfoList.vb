@@ -3,6 +3,7 @@
 Namespace BO.HR
 
     Partial Public Class EMPInfoList
+        Inherits List(Of Object)
 
         Public Sub New()
         End Sub

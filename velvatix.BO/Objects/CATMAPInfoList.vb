@@ -3,6 +3,7 @@
 Namespace BO
 
     Partial Public Class CATMAPInfoList
+        Inherits List(Of Object)
 
         Public Sub New()
         End Sub

@@ -3,6 +3,7 @@
 Namespace BO
 
     Partial Public Class RDInfoList
+        Inherits List(Of Object)
 
         Public Sub New()
         End Sub

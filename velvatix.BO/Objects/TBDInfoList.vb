@@ -3,6 +3,7 @@
 Namespace BO
 
     Partial Public Class TBDInfoList
+        Inherits List(Of Object)
 
         Public Sub New()
         End Sub

@@ -3,6 +3,7 @@
 Namespace BO.PO
 
     Partial Public Class PRHList
+        Inherits List(Of Object)
 
         Public Sub New()
         End Sub

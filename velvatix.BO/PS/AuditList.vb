@@ -3,6 +3,7 @@
 Namespace BO.PS
 
     Partial Public Class AuditList
+        Inherits List(Of Object)
 
         Public Sub New()
         End Sub

@@ -3,6 +3,7 @@
 Namespace BO.SMS
 
     Partial Public Class SMDInfoList
+        Inherits List(Of Object)
 
         Public Sub New()
         End Sub

@@ -3,6 +3,7 @@
 Namespace BO.SO
 
     Partial Public Class SOHList
+        Inherits List(Of Object)
 
         Public Sub New()
         End Sub

@@ -3,6 +3,7 @@
 Namespace BO.SQLBuilder
 
     Partial Public Class QDInfoList
+        Inherits List(Of Object)
 
         Public Sub New()
         End Sub

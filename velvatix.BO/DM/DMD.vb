@@ -1,0 +1,15 @@
+' velvatix.BO DM: DMD as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+
+Namespace BO.DM
+
+    Partial Public Class DMD
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ParamArray args As Object())
+            Throw New NotImplementedException("DMD: building a dmd from given values")
+        End Sub
+    End Class
+
+End Namespace

@@ -1,0 +1,15 @@
+' velvatix.BO core: ALOG as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+
+Namespace BO
+
+    Partial Public Class ALOG
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ParamArray args As Object())
+            Throw New NotImplementedException("ALOG: building a alog from given values")
+        End Sub
+    End Class
+
+End Namespace
