@@ -1,0 +1,16 @@
+' velvatix.BO DM: DOLs as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+
+Namespace BO.DM
+
+    Partial Public Class DOLs
+        Inherits List(Of Object)
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ParamArray args As Object())
+            Throw New NotImplementedException("DOLs: building a dols from given values")
+        End Sub
+    End Class
+
+End Namespace

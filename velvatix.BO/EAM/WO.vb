@@ -1,0 +1,15 @@
+' velvatix.BO EAM: WO as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+
+Namespace BO.EAM
+
+    Partial Public Class WO
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ParamArray args As Object())
+            Throw New NotImplementedException("WO: building a wo from given values")
+        End Sub
+    End Class
+
+End Namespace

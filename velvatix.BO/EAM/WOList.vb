@@ -1,0 +1,16 @@
+' velvatix.BO EAM: WOList as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+
+Namespace BO.EAM
+
+    Partial Public Class WOList
+        Inherits List(Of Object)
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ParamArray args As Object())
+            Throw New NotImplementedException("WOList: building a wolist from given values")
+        End Sub
+    End Class
+
+End Namespace

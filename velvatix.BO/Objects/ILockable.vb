@@ -1,0 +1,8 @@
+' velvatix.BO core: ILockable as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+
+Namespace BO
+
+    Public Interface ILockable
+    End Interface
+
+End Namespace

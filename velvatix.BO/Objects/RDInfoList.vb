@@ -1,0 +1,16 @@
+' velvatix.BO core: RDInfoList as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+
+Namespace BO
+
+    Partial Public Class RDInfoList
+        Inherits List(Of Object)
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ParamArray args As Object())
+            Throw New NotImplementedException("RDInfoList: building a rdinfo list from given values")
+        End Sub
+    End Class
+
+End Namespace

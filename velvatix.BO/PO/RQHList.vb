@@ -1,0 +1,16 @@
+' velvatix.BO PO: RQHList as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+
+Namespace BO.PO
+
+    Partial Public Class RQHList
+        Inherits List(Of Object)
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ParamArray args As Object())
+            Throw New NotImplementedException("RQHList: building a rqhlist from given values")
+        End Sub
+    End Class
+
+End Namespace

@@ -1,0 +1,16 @@
+' velvatix.BO PS: VOCAs as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+
+Namespace BO.PS
+
+    Partial Public Class VOCAs
+        Inherits List(Of Object)
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ParamArray args As Object())
+            Throw New NotImplementedException("VOCAs: building a vocas from given values")
+        End Sub
+    End Class
+
+End Namespace

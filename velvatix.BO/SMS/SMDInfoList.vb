@@ -1,0 +1,16 @@
+' velvatix.BO SMS: SMDInfoList as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+
+Namespace BO.SMS
+
+    Partial Public Class SMDInfoList
+        Inherits List(Of Object)
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ParamArray args As Object())
+            Throw New NotImplementedException("SMDInfoList: building a smdinfo list from given values")
+        End Sub
+    End Class
+
+End Namespace

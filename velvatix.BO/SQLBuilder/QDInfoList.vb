@@ -1,0 +1,16 @@
+' velvatix.BO SQLBuilder: QDInfoList as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+
+Namespace BO.SQLBuilder
+
+    Partial Public Class QDInfoList
+        Inherits List(Of Object)
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ParamArray args As Object())
+            Throw New NotImplementedException("QDInfoList: building a qdinfo list from given values")
+        End Sub
+    End Class
+
+End Namespace
