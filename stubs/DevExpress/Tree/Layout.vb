@@ -77,55 +77,6 @@ Namespace DevExpress.XtraLayout
         ReadOnly Property CustomizationImage As Image
     End Interface
 
-    Public Class AppearanceOptions
-        Public Property UseFont As Boolean
-        Public Property UseForeColor As Boolean
-        Public Property UseBackColor As Boolean
-        Public Property UseTextOptions As Boolean
-        Public Property UseImage As Boolean
-    End Class
-
-    Public Class LayoutTextOptions
-        Public Property HAlignment As Object
-        Public Property VAlignment As Object
-        Public Property WordWrap As Object
-        Public Property Trimming As Object
-    End Class
-
-    ''' <summary>Appearance kept while the suite's AppearanceObject is not there (font and colours are applied to captions).</summary>
-    Public Class LayoutAppearance
-        Public Property Font As Font
-        Public Property ForeColor As Color = Color.Empty
-        Public Property BackColor As Color = Color.Empty
-        Public ReadOnly Property Options As New AppearanceOptions
-        Public ReadOnly Property TextOptions As New LayoutTextOptions
-        Public Sub Assign(source As Object)
-            If source Is Nothing Then Return
-            Try
-                Font = source.Font : ForeColor = source.ForeColor : BackColor = source.BackColor
-            Catch ex As MissingMemberException
-            End Try
-        End Sub
-        Public Sub AssignInternal(source As Object)
-            Assign(source)
-        End Sub
-
-        ''' <summary>A new appearance: the suite's DevExpress.Utils.AppearanceObject when the stand-in has it, else a LayoutAppearance.</summary>
-        Friend Shared Function Create() As Object
-            Dim _t = GetType(LayoutAppearance).Assembly.GetType("DevExpress.Utils.AppearanceObject")
-            Return If(_t Is Nothing, New LayoutAppearance, Activator.CreateInstance(_t))
-        End Function
-
-        ''' <summary>Reads a colour or font member of an appearance (Nothing when it has none).</summary>
-        Friend Shared Function Read(appearance As Object, member As String) As Object
-            Try
-                Return CallByName(appearance, member, CallType.Get)
-            Catch ex As Exception
-                Return Nothing
-            End Try
-        End Function
-    End Class
-
     ''' <summary>Common part of layout items and groups: name, caption, bounds, size limits and visibility.</summary>
     <DesignTimeVisible(False), ToolboxItem(False)>
     Partial Public Class BaseLayoutItem
@@ -140,7 +91,7 @@ Namespace DevExpress.XtraLayout
 
         Public Property Name As String = String.Empty
         Public Property Tag As Object
-        Public Property TextLocation As Object
+        Public Property TextLocation As DevExpress.Utils.Locations
         Public Property TextSize As Size
         Public Property TextToControlDistance As Integer = 5
         Public Property TextAlignMode As TextAlignModeItem
@@ -155,8 +106,7 @@ Namespace DevExpress.XtraLayout
         Public Property Image As Image
         Public Property Owner As ILayoutControl
         Public Property Parent As LayoutGroup
-        ''' <summary>The caption's appearance (an AppearanceObject).</summary>
-        Public ReadOnly Property AppearanceItemCaption As Object = LayoutAppearance.Create()
+        Public ReadOnly Property AppearanceItemCaption As New DevExpress.Utils.AppearanceObject
         Public Property ImageAlignment As ContentAlignment = ContentAlignment.MiddleLeft
         Public Property ImageToTextDistance As Integer = 5
 
@@ -357,7 +307,7 @@ Namespace DevExpress.XtraLayout
         Public Property ExpandButtonVisible As Boolean
         Public Property Expanded As Boolean = True
         Public Property DefaultLayoutType As Object
-        Public ReadOnly Property AppearanceGroup As Object = LayoutAppearance.Create()
+        Public ReadOnly Property AppearanceGroup As New DevExpress.Utils.AppearanceObject
 
         Public Property CaptionImage As Image
             Get
@@ -552,13 +502,12 @@ Namespace DevExpress.XtraLayout
 
     Public Class PopupMenuShowingEventArgs
         Inherits EventArgs
-        Public Sub New(menu As Object, hitInfo As LayoutHitInfo, point As Point)
+        Public Sub New(menu As DevExpress.Utils.Menu.DXPopupMenu, hitInfo As LayoutHitInfo, point As Point)
             Me.Menu = menu
             Me.HitInfo = hitInfo
             Me.Point = point
         End Sub
-        ''' <summary>The menu (a DXPopupMenu) the handlers fill.</summary>
-        Public Property Menu As Object
+        Public Property Menu As DevExpress.Utils.Menu.DXPopupMenu
         Public ReadOnly Property HitInfo As LayoutHitInfo
         Public ReadOnly Property Point As Point
         Public Property Allow As Boolean = True

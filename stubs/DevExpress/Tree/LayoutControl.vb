@@ -184,15 +184,9 @@ Namespace DevExpress.XtraLayout
         ''' <summary>Raises PopupMenuShowing for an item and shows the menu (a DXPopupMenu) the handlers filled.</summary>
         Friend Sub ShowMenu(pt As Point, item As BaseLayoutItem)
             If Not AllowCustomizationMenu Then Return
-            Dim _menuType = [GetType]().Assembly.GetType("DevExpress.Utils.Menu.DXPopupMenu")
-            Dim _e As New PopupMenuShowingEventArgs(If(_menuType Is Nothing, Nothing, Activator.CreateInstance(_menuType)), New LayoutHitInfo With {.Item = item, .HitPoint = pt}, pt)
+            Dim _e As New PopupMenuShowingEventArgs(New DevExpress.Utils.Menu.DXPopupMenu, New LayoutHitInfo With {.Item = item, .HitPoint = pt}, pt)
             RaiseEvent PopupMenuShowing(Me, _e)
-            If _e.Allow AndAlso _e.Menu IsNot Nothing Then
-                Try
-                    _e.Menu.ShowPopup(Me, pt)
-                Catch ex As MissingMemberException
-                End Try
-            End If
+            If _e.Allow AndAlso _e.Menu IsNot Nothing AndAlso _e.Menu.Items.Count > 0 Then _e.Menu.ShowPopup(Me, pt)
         End Sub
 
         Private Function ItemAt(pt As Point) As BaseLayoutItem
@@ -278,7 +272,7 @@ Namespace DevExpress.XtraLayout
         End Function
 
         Private Shared Function TopText(item As BaseLayoutItem) As Boolean
-            Return item.TextLocation IsNot Nothing AndAlso item.TextLocation.ToString() = "Top"
+            Return item.TextLocation = DevExpress.Utils.Locations.Top
         End Function
 
         ''' <summary>Gives bounds to the group's items that have none (below the others) and returns the group's height.</summary>
@@ -349,10 +343,9 @@ Namespace DevExpress.XtraLayout
                 If _item.TextVisible AndAlso (_item.Control IsNot Nothing OrElse TypeOf _item Is SimpleLabelItem) Then
                     Dim _label = _item.CaptionLabel
                     _label.Text = _item.Text
-                    Dim _font = TryCast(LayoutAppearance.Read(_item.AppearanceItemCaption, "Font"), Font)
-                    Dim _fore = LayoutAppearance.Read(_item.AppearanceItemCaption, "ForeColor")
-                    If _font IsNot Nothing Then _label.Font = _font
-                    If TypeOf _fore Is Color AndAlso CType(_fore, Color) <> Color.Empty Then _label.ForeColor = CType(_fore, Color)
+                    Dim _app = _item.AppearanceItemCaption
+                    If _app.Options.UseFont AndAlso _app.Font IsNot Nothing Then _label.Font = _app.Font
+                    If _app.ForeColor <> Color.Empty Then _label.ForeColor = _app.ForeColor
                     If _item.Control Is Nothing Then
                         _label.Bounds = _r
                     ElseIf TopText(_item) Then

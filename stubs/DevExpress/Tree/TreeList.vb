@@ -171,16 +171,16 @@ Namespace DevExpress.XtraTreeList
     End Class
     Public Delegate Sub GetNodeDisplayValueEventHandler(sender As Object, e As GetNodeDisplayValueEventArgs)
 
-    ''' <summary>Per-cell style: Appearance is the cell's appearance object (BackColor, ForeColor, Font are applied).</summary>
+    ''' <summary>Per-cell style: the colours and font a handler sets on Appearance are applied to the cell.</summary>
     Public Class GetCustomNodeCellStyleEventArgs
         Inherits NodeEventArgs
-        Public Sub New(node As TreeListNode, column As TreeListColumn, appearance As Object)
+        Public Sub New(node As TreeListNode, column As TreeListColumn, appearance As DevExpress.Utils.AppearanceObject)
             MyBase.New(node)
             Me.Column = column
             Me.Appearance = appearance
         End Sub
         Public ReadOnly Property Column As TreeListColumn
-        Public ReadOnly Property Appearance As Object
+        Public ReadOnly Property Appearance As DevExpress.Utils.AppearanceObject
     End Class
     Public Delegate Sub GetCustomNodeCellStyleEventHandler(sender As Object, e As GetCustomNodeCellStyleEventArgs)
 
@@ -198,8 +198,8 @@ Namespace DevExpress.XtraTreeList
         Public ReadOnly Property Bounds As Rectangle
         Public Property CellText As String
         Public Property Handled As Boolean
-        ''' <summary>The cell's editor view info (error icon, text); the stand-in keeps whatever a handler puts here.</summary>
-        Public Property EditViewInfo As Object
+        ''' <summary>The cell's editor view info: an error icon a handler sets on it is drawn in the cell.</summary>
+        Public Property EditViewInfo As XtraEditors.ViewInfo.BaseEditViewInfo
     End Class
     Public Delegate Sub CustomDrawNodeCellEventHandler(sender As Object, e As CustomDrawNodeCellEventArgs)
 
@@ -259,7 +259,7 @@ Namespace DevExpress.XtraTreeList
             AddHandler Grid.MouseDoubleClick, Sub(s, e)
                                                   Dim _e = ToMe(e)
                                                   OnMouseDoubleClick(_e)
-                                                  OnDoubleClick(_e)
+                                                  OnDoubleClick(New DevExpress.Utils.DXMouseEventArgs(_e.Button, _e.Clicks, _e.X, _e.Y, _e.Delta))
                                               End Sub
         End Sub
 
@@ -278,7 +278,7 @@ Namespace DevExpress.XtraTreeList
         Public ReadOnly Property OptionsSelection As New TreeListOptionsSelection
         Public ReadOnly Property OptionsLayout As New TreeListOptionsLayout
         ''' <summary>In-place editors the columns use (ColumnEdit).</summary>
-        Public ReadOnly Property RepositoryItems As New List(Of Object)
+        Public ReadOnly Property RepositoryItems As New XtraEditors.Repository.RepositoryItemCollection
         Public Property RootValue As Object
         Public Property BestFitVisibleOnly As Boolean
         Public Property DataMember As String = String.Empty
@@ -421,8 +421,8 @@ Namespace DevExpress.XtraTreeList
         Public Event BeforeExpand As NodeEventHandler
         Public Event AfterExpand As NodeEventHandler
         Public Event AfterCollapse As NodeEventHandler
-        ''' <summary>Raised when an edited value cannot be stored (e: exception and ExceptionMode).</summary>
-        Public Event InvalidValueException As EventHandler
+        ''' <summary>Raised when an edited value cannot be stored; ExceptionMode DisplayError (default) shows ErrorText.</summary>
+        Public Event InvalidValueException As XtraEditors.Controls.InvalidValueExceptionEventHandler
 #End Region
 
 #Region "Data"
@@ -753,13 +753,11 @@ Namespace DevExpress.XtraTreeList
                 e.CellStyle.Padding = New Padding(_n.Level * 16 + 16, 0, 0, 0)
             End If
             Dim _tc = TryCast(_gc.Tag, TreeListColumn)
-            Dim _style = XtraLayout.LayoutAppearance.Create()
+            Dim _style As New DevExpress.Utils.AppearanceObject
             RaiseEvent NodeCellStyle(Me, New GetCustomNodeCellStyleEventArgs(_n, _tc, _style))
-            Dim _back = XtraLayout.LayoutAppearance.Read(_style, "BackColor"), _fore = XtraLayout.LayoutAppearance.Read(_style, "ForeColor")
-            Dim _font = TryCast(XtraLayout.LayoutAppearance.Read(_style, "Font"), Font)
-            If TypeOf _back Is Color AndAlso CType(_back, Color) <> Color.Empty Then e.CellStyle.BackColor = CType(_back, Color)
-            If TypeOf _fore Is Color AndAlso CType(_fore, Color) <> Color.Empty Then e.CellStyle.ForeColor = CType(_fore, Color)
-            If _font IsNot Nothing Then e.CellStyle.Font = _font
+            If _style.BackColor <> Color.Empty Then e.CellStyle.BackColor = _style.BackColor
+            If _style.ForeColor <> Color.Empty Then e.CellStyle.ForeColor = _style.ForeColor
+            If _style.Options.UseFont AndAlso _style.Font IsNot Nothing Then e.CellStyle.Font = _style.Font
         End Sub
 
         Private Sub Grid_CellPainting(sender As Object, e As DataGridViewCellPaintingEventArgs)
@@ -769,9 +767,18 @@ Namespace DevExpress.XtraTreeList
             If _n Is Nothing Then Return
             Dim _tc = TryCast(_gc.Tag, TreeListColumn)
             If _tc IsNot Nothing Then
-                Dim _args As New CustomDrawNodeCellEventArgs(_n, _tc, e.Graphics, e.CellBounds, CStr(e.FormattedValue))
+                Dim _args As New CustomDrawNodeCellEventArgs(_n, _tc, e.Graphics, e.CellBounds, CStr(e.FormattedValue)) With {
+                    .EditViewInfo = New XtraEditors.ViewInfo.BaseEditViewInfo(_tc.ColumnEdit) With {.Bounds = e.CellBounds, .EditValue = _n.GetValue(_tc), .DisplayText = CStr(e.FormattedValue)}}
                 RaiseEvent CustomDrawNodeCell(Me, _args)
                 If _args.Handled Then e.Handled = True : Return
+                If _args.EditViewInfo.ShowErrorIcon Then
+                    e.Paint(e.CellBounds, DataGridViewPaintParts.All)
+                    Dim _icon = If(_args.EditViewInfo.ErrorIcon, SystemIcons.Error.ToBitmap())
+                    e.Graphics.DrawImage(_icon, New Rectangle(e.CellBounds.Right - e.CellBounds.Height + 2, e.CellBounds.Top + 2, e.CellBounds.Height - 4, e.CellBounds.Height - 4))
+                    Grid.Rows(e.RowIndex).Cells(e.ColumnIndex).ToolTipText = _args.EditViewInfo.ErrorIconText
+                    e.Handled = True
+                    Return
+                End If
             End If
             If IsFirstColumn(_gc) AndAlso _n.HasChildren Then
                 e.Paint(e.CellBounds, DataGridViewPaintParts.All)
@@ -845,6 +852,9 @@ Namespace DevExpress.XtraTreeList
             Try
                 _n.SetValue(_tc, _value)
             Catch ex As Exception
+                Dim _e As New XtraEditors.Controls.InvalidValueExceptionEventArgs(ex.Message, _value) With {.Exception = ex}
+                RaiseEvent InvalidValueException(Me, _e)
+                If _e.ExceptionMode = XtraEditors.Controls.ExceptionMode.DisplayError Then MessageBox.Show(FindForm(), _e.ErrorText, If(_e.WindowCaption, "Error"))
                 Grid.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = _n.GetDisplayText(_tc)
                 Return
             End Try

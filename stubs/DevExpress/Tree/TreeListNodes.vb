@@ -151,10 +151,9 @@ Namespace DevExpress.XtraTreeList.Nodes
             If _col Is Nothing AndAlso TreeList IsNot Nothing Then _col = TreeList.Columns.ColumnByFieldName(FieldOf(column))
             Dim _value = If(_col IsNot Nothing AndAlso TreeList IsNot Nothing, TreeList.DisplayValue(Me, _col), GetValue(column))
             If _value Is Nothing OrElse TypeOf _value Is DBNull Then Return String.Empty
-            Dim _format = _col?.Format.FormatString
-            If Not String.IsNullOrEmpty(_format) AndAlso TypeOf _value Is IFormattable Then Return CType(_value, IFormattable).ToString(_format, Nothing)
-            If Not String.IsNullOrEmpty(_format) AndAlso TypeOf _value Is String AndAlso IsNumeric(_value) Then Return CDec(_value).ToString(_format)
-            Return _value.ToString()
+            If _col Is Nothing OrElse String.IsNullOrEmpty(_col.Format.FormatString) Then Return _value.ToString()
+            If TypeOf _value Is String AndAlso IsNumeric(_value) Then _value = CDec(_value)
+            Return _col.Format.GetDisplayText(_value)
         End Function
 
         Public ReadOnly Property PrevNode As TreeListNode
@@ -267,12 +266,6 @@ Namespace DevExpress.XtraTreeList.Columns
         Public Property AllowFocus As Boolean = True
     End Class
 
-    ''' <summary>How a column formats its values (FormatString as for String.Format, FormatType kept).</summary>
-    Public Class FormatInfo
-        Public Property FormatString As String = String.Empty
-        Public Property FormatType As Object
-    End Class
-
     ''' <summary>A column of a TreeList: the data field it shows, its caption, visibility, position and width.</summary>
     <DesignTimeVisible(False), ToolboxItem(False)>
     Partial Public Class TreeListColumn
@@ -287,14 +280,13 @@ Namespace DevExpress.XtraTreeList.Columns
         Public Property Name As String = String.Empty
         Public Property Tag As Object
         Public Property ToolTip As String = String.Empty
-        ''' <summary>The in-place editor (a repository item) of the column's cells.</summary>
-        Public Property ColumnEdit As Object
+        Public Property ColumnEdit As XtraEditors.Repository.RepositoryItem
         Public Property SortOrder As SortOrder
         Public Property SortIndex As Integer = -1
         Public Property UnboundType As Object
         Public Property MinWidth As Integer = 20
         Public ReadOnly Property OptionsColumn As New OptionsColumn
-        Public ReadOnly Property Format As New FormatInfo
+        Public ReadOnly Property Format As New DevExpress.Utils.FormatInfo
 
         Public Property FieldName As String
             Get
@@ -463,11 +455,9 @@ End Namespace
 
 Namespace DevExpress.XtraTreeList.Menu
 
-    ''' <summary>
-    ''' The popup menu a TreeList offers in PopupMenuShowing; handlers add items to it (it is a DXPopupMenu in the
-    ''' suite). The tree list shows it at the clicked point through its ShowPopup(control, point).
-    ''' </summary>
+    ''' <summary>The popup menu a TreeList offers in PopupMenuShowing; handlers add items, the tree list shows it.</summary>
     Partial Public Class TreeListMenu
+        Inherits DevExpress.Utils.Menu.DXPopupMenu
         Public Sub New(treeList As TreeList)
             Me.TreeList = treeList
         End Sub
@@ -476,10 +466,7 @@ Namespace DevExpress.XtraTreeList.Menu
         Public Property HitInfo As TreeListHitInfo
 
         Friend Sub Show(owner As Control, pt As Point)
-            Try
-                CObj(Me).ShowPopup(owner, pt)
-            Catch ex As MissingMemberException
-            End Try
+            If Items.Count > 0 Then ShowPopup(owner, pt)
         End Sub
     End Class
 
