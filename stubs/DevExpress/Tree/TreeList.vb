@@ -37,11 +37,29 @@ Namespace DevExpress.XtraTreeList
     End Enum
 
     Public Class TreeListOptionsView
+        Private _showCheckBoxes As Boolean
         Public Property ShowCheckBoxes As Boolean
+            Get
+                Return _showCheckBoxes
+            End Get
+            Set(value As Boolean)
+                _showCheckBoxes = value
+                Changed?.Invoke()
+            End Set
+        End Property
         Public Property ShowIndicator As Boolean = True
         Public Property ShowHorzLines As Boolean = True
         Public Property ShowVertLines As Boolean = True
-        Public Property ShowColumns As Boolean = True
+        Private _showColumns As Boolean = True
+        Public Property ShowColumns As Boolean
+            Get
+                Return _showColumns
+            End Get
+            Set(value As Boolean)
+                _showColumns = value
+                Changed?.Invoke()
+            End Set
+        End Property
         Public Property ShowRoot As Boolean = True
         Public Property ShowSummaryFooter As Boolean
         Public Property AllowHtmlDrawHeaders As Boolean
@@ -57,7 +75,17 @@ Namespace DevExpress.XtraTreeList
     End Class
 
     Public Class TreeListOptionsBehavior
-        Public Property Editable As Boolean = True
+        Private _editable As Boolean = True
+        Public Property Editable As Boolean
+            Get
+                Return _editable
+            End Get
+            Set(value As Boolean)
+                _editable = value
+                Changed?.Invoke()
+            End Set
+        End Property
+        Friend Changed As Action
         Public Property AutoPopulateColumns As Boolean = True
         Public Property PopulateServiceColumns As Boolean
         Public Property EnableFiltering As Boolean
@@ -67,7 +95,17 @@ Namespace DevExpress.XtraTreeList
     End Class
 
     Public Class TreeListOptionsFind
+        Private _alwaysVisible As Boolean
         Public Property AlwaysVisible As Boolean
+            Get
+                Return _alwaysVisible
+            End Get
+            Set(value As Boolean)
+                _alwaysVisible = value
+                Changed?.Invoke()
+            End Set
+        End Property
+        Friend Changed As Action
         Public Property AllowFindPanel As Boolean = True
     End Class
 
@@ -231,6 +269,8 @@ Namespace DevExpress.XtraTreeList
             .AllowUserToDeleteRows = False, .RowHeadersVisible = False, .SelectionMode = DataGridViewSelectionMode.CellSelect,
             .MultiSelect = False, .BackgroundColor = SystemColors.Window, .AllowUserToResizeRows = False,
             .EditMode = DataGridViewEditMode.EditOnKeystrokeOrF2}
+        ''' <summary>The find panel (OptionsFind.AlwaysVisible): shows only nodes whose text, or a child's, contains its text.</summary>
+        Friend ReadOnly FindBox As New TextBox With {.Dock = DockStyle.Top, .Visible = False}
         Private ReadOnly _checkColumn As New DataGridViewCheckBoxColumn With {.Name = "__check", .HeaderText = "", .Width = 24, .ThreeState = True}
         Private _dataSource As Object
         Private _records As IList
@@ -243,8 +283,14 @@ Namespace DevExpress.XtraTreeList
 
         Public Sub New()
             Nodes = New TreeListNodes(Me, Nothing)
+            OptionsView.Changed = AddressOf RefreshView
+            OptionsBehavior.Changed = AddressOf RefreshView
+            OptionsFind.Changed = AddressOf RefreshView
             Columns = New TreeListColumnCollection(Me)
             Controls.Add(Grid)
+            Controls.Add(FindBox)
+            AddHandler FindBox.TextChanged, Sub() RefreshView()
+            AddHandler Grid.ColumnHeaderMouseClick, AddressOf Grid_ColumnHeaderMouseClick
             AddHandler Grid.CellContentClick, AddressOf Grid_CellContentClick
             AddHandler Grid.CellMouseDown, AddressOf Grid_CellMouseDown
             AddHandler Grid.CurrentCellChanged, AddressOf Grid_CurrentCellChanged
@@ -686,6 +732,7 @@ Namespace DevExpress.XtraTreeList
                 Grid.SuspendLayout()
                 Grid.Rows.Clear()
                 Grid.ColumnHeadersVisible = OptionsView.ShowColumns
+                FindBox.Visible = OptionsFind.AlwaysVisible
                 Grid.RowHeadersVisible = OptionsView.ShowIndicator
                 Grid.CellBorderStyle = If(OptionsView.ShowHorzLines, DataGridViewCellBorderStyle.Single, DataGridViewCellBorderStyle.None)
                 Dim _wanted = VisibleColumns
@@ -722,9 +769,26 @@ Namespace DevExpress.XtraTreeList
             End Try
         End Sub
 
+        ''' <summary>True when the node or one of its descendants shows the find panel's text.</summary>
+        Private Function MatchesFind(node As TreeListNode) As Boolean
+            Dim _text = FindBox.Text.Trim()
+            If Not FindBox.Visible OrElse _text = "" Then Return True
+            If VisibleColumns.Any(Function(c) node.GetDisplayText(c).IndexOf(_text, StringComparison.CurrentCultureIgnoreCase) >= 0) Then Return True
+            Return node.Nodes.Any(AddressOf MatchesFind)
+        End Function
+
         Private Sub AddRows(list As TreeListNodes, rows As List(Of DataGridViewRow))
-            For Each _n In list
-                If Not _n.Visible Then Continue For
+            Dim _sort = Columns.FirstOrDefault(Function(c) c.SortOrder <> SortOrder.None)
+            Dim _nodes As IEnumerable(Of TreeListNode) = list
+            If _sort IsNot Nothing Then
+                Dim _key = Function(n As TreeListNode) As IComparable
+                               Dim _v = n.GetValue(_sort)
+                               Return If(TypeOf _v Is IComparable AndAlso TypeOf _v IsNot DBNull, CType(_v, IComparable), "")
+                           End Function
+                _nodes = If(_sort.SortOrder = SortOrder.Ascending, _nodes.OrderBy(_key, Comparer(Of IComparable).Create(AddressOf CompareValues)), _nodes.OrderByDescending(_key, Comparer(Of IComparable).Create(AddressOf CompareValues)))
+            End If
+            For Each _n In _nodes
+                If Not _n.Visible OrElse Not MatchesFind(_n) Then Continue For
                 Dim _row As New DataGridViewRow With {.Tag = _n}
                 _row.CreateCells(Grid)
                 _row.Cells(_checkColumn.Index).Value = _n.CheckState
@@ -733,8 +797,26 @@ Namespace DevExpress.XtraTreeList
                     If _tc IsNot Nothing Then _row.Cells(_gc.Index).Value = _n.GetDisplayText(_tc)
                 Next
                 rows.Add(_row)
-                If _n.Expanded Then AddRows(_n.Nodes, rows)
+                If _n.Expanded OrElse (FindBox.Visible AndAlso FindBox.Text.Trim() <> "") Then AddRows(_n.Nodes, rows)
             Next
+        End Sub
+
+        Private Shared Function CompareValues(a As IComparable, b As IComparable) As Integer
+            If a.GetType() Is b.GetType() Then Return a.CompareTo(b)
+            Return String.Compare(a.ToString(), b.ToString(), StringComparison.CurrentCulture)
+        End Function
+
+        ''' <summary>A header click sorts the nodes of each level by that column (ascending, descending, none).</summary>
+        Private Sub Grid_ColumnHeaderMouseClick(sender As Object, e As DataGridViewCellMouseEventArgs)
+            Dim _tc = TryCast(Grid.Columns(e.ColumnIndex).Tag, TreeListColumn)
+            If e.Button <> MouseButtons.Left OrElse _tc Is Nothing OrElse Not _tc.OptionsColumn.AllowSort Then Return
+            Dim _next = If(_tc.SortOrder = SortOrder.None, SortOrder.Ascending, If(_tc.SortOrder = SortOrder.Ascending, SortOrder.Descending, SortOrder.None))
+            For Each _c In Columns
+                _c.SortOrder = SortOrder.None
+            Next
+            _tc.SortOrder = _next
+            RefreshView()
+            Grid.Columns(e.ColumnIndex).HeaderCell.SortGlyphDirection = _next
         End Sub
 
         Private Function IsFirstColumn(gc As DataGridViewColumn) As Boolean
@@ -811,6 +893,12 @@ Namespace DevExpress.XtraTreeList
             Dim _pt As New Point(gridPoint.X + Grid.Left, gridPoint.Y + Grid.Top)
             Dim _hit = CalcHitInfo(_pt)
             Dim _menu As New Menu.TreeListMenu(Me) With {.HitInfo = _hit}
+            If _hit.HitInfoType = HitInfoType.Column AndAlso _hit.Column IsNot Nothing AndAlso OptionsMenu.EnableColumnMenu Then
+                Dim _col = _hit.Column
+                _menu.Items.Add(New DevExpress.Utils.Menu.DXMenuItem("Best Fit", Sub() BestFitColumns()))
+                _menu.Items.Add(New DevExpress.Utils.Menu.DXMenuItem("Hide This Column", Sub() _col.Visible = False))
+                _menu.Items.Add(New DevExpress.Utils.Menu.DXMenuItem("Show All Columns", Sub() Columns.Where(Function(c) Not c.Visible AndAlso c.OptionsColumn.ShowInCustomizationForm).ToList().ForEach(Sub(c) c.Visible = True)))
+            End If
             Dim _e As New PopupMenuShowingEventArgs(_menu, _pt, _hit)
             RaiseEvent PopupMenuShowing(Me, _e)
             If _e.Allow AndAlso _e.Menu IsNot Nothing Then _e.Menu.Show(Me, _pt)
