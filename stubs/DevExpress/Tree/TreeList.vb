@@ -738,10 +738,8 @@ Namespace DevExpress.XtraTreeList
                 Dim _wanted = VisibleColumns
                 If Not Grid.Columns.Contains(_checkColumn) Then Grid.Columns.Add(_checkColumn)
                 _checkColumn.Visible = OptionsView.ShowCheckBoxes
-                _checkColumn.DisplayIndex = 0
-                For Each _gc In Grid.Columns.Cast(Of DataGridViewColumn).Where(Function(c) c IsNot _checkColumn AndAlso Not _wanted.Contains(TryCast(c.Tag, TreeListColumn))).ToList()
-                    Grid.Columns.Remove(_gc)
-                Next
+                Dim _shown = Grid.Columns.Cast(Of DataGridViewColumn).Where(Function(c) c IsNot _checkColumn).ToList()
+                If Not _shown.Select(Function(c) c.Tag).SequenceEqual(_wanted) Then _shown.ForEach(Sub(c) Grid.Columns.Remove(c))
                 For i = 0 To _wanted.Count - 1
                     Dim _tc = _wanted(i)
                     Dim _gc = Grid.Columns.Cast(Of DataGridViewColumn).FirstOrDefault(Function(c) c.Tag Is _tc)
@@ -753,7 +751,6 @@ Namespace DevExpress.XtraTreeList
                     _gc.Width = Math.Max(_tc.Width, 5)
                     _gc.ToolTipText = _tc.ToolTip
                     _gc.ReadOnly = Not (OptionsBehavior.Editable AndAlso _tc.OptionsColumn.AllowEdit AndAlso Not _tc.OptionsColumn.ReadOnly)
-                    _gc.DisplayIndex = i + 1
                 Next
                 Dim _rows As New List(Of DataGridViewRow)
                 AddRows(Nodes, _rows)
@@ -820,9 +817,12 @@ Namespace DevExpress.XtraTreeList
         End Sub
 
         Private Function IsFirstColumn(gc As DataGridViewColumn) As Boolean
-            Return gc IsNot _checkColumn AndAlso Grid.Columns.GetFirstColumn(DataGridViewElementStates.Visible) IsNot Nothing AndAlso
-                (Grid.Columns.GetFirstColumn(DataGridViewElementStates.Visible) Is gc OrElse
-                 (Grid.Columns.GetFirstColumn(DataGridViewElementStates.Visible) Is _checkColumn AndAlso Grid.Columns.GetNextColumn(_checkColumn, DataGridViewElementStates.Visible, DataGridViewElementStates.None) Is gc))
+            Return gc.Tag IsNot Nothing AndAlso gc.Tag Is VisibleColumns.FirstOrDefault()
+        End Function
+
+        ''' <summary>Indent and expand mark (+ / -) shown before a node's text in the first column.</summary>
+        Private Shared Function TreePrefix(node As TreeListNode) As String
+            Return New String(ChrW(&HA0), node.Level * 4) & If(node.HasChildren, If(node.Expanded, "-" & ChrW(&HA0), "+" & ChrW(&HA0)), New String(ChrW(&HA0), 3))
         End Function
 
         ''' <summary>The first shown column is indented by level and carries the expand button (+/-).</summary>
@@ -832,7 +832,8 @@ Namespace DevExpress.XtraTreeList
             Dim _gc = Grid.Columns(e.ColumnIndex)
             If _n Is Nothing Then Return
             If IsFirstColumn(_gc) Then
-                e.CellStyle.Padding = New Padding(_n.Level * 16 + 16, 0, 0, 0)
+                e.Value = TreePrefix(_n) & CStr(e.Value)
+                e.FormattingApplied = True
             End If
             Dim _tc = TryCast(_gc.Tag, TreeListColumn)
             Dim _style As New DevExpress.Utils.AppearanceObject
@@ -862,15 +863,6 @@ Namespace DevExpress.XtraTreeList
                     Return
                 End If
             End If
-            If IsFirstColumn(_gc) AndAlso _n.HasChildren Then
-                e.Paint(e.CellBounds, DataGridViewPaintParts.All)
-                Dim _r As New Rectangle(e.CellBounds.X + _n.Level * 16 + 3, e.CellBounds.Y + (e.CellBounds.Height - 9) \ 2, 9, 9)
-                e.Graphics.FillRectangle(SystemBrushes.Window, _r)
-                e.Graphics.DrawRectangle(SystemPens.ControlDark, _r)
-                e.Graphics.DrawLine(SystemPens.ControlText, _r.X + 2, _r.Y + 4, _r.Right - 2, _r.Y + 4)
-                If Not _n.Expanded Then e.Graphics.DrawLine(SystemPens.ControlText, _r.X + 4, _r.Y + 2, _r.X + 4, _r.Bottom - 2)
-                e.Handled = True
-            End If
         End Sub
 
         Private Sub Grid_CellMouseDown(sender As Object, e As DataGridViewCellMouseEventArgs)
@@ -883,7 +875,7 @@ Namespace DevExpress.XtraTreeList
                 Grid.CurrentCell = Grid.Rows(e.RowIndex).Cells(If(Grid.Columns(e.ColumnIndex).Visible, e.ColumnIndex, 0))
                 Dim _cellRect = Grid.GetCellDisplayRectangle(e.ColumnIndex, e.RowIndex, False)
                 ShowMenu(New Point(_cellRect.X + e.X, _cellRect.Y + e.Y))
-            ElseIf e.Button = MouseButtons.Left AndAlso _n IsNot Nothing AndAlso _n.HasChildren AndAlso IsFirstColumn(Grid.Columns(e.ColumnIndex)) AndAlso e.X < _n.Level * 16 + 16 Then
+            ElseIf e.Button = MouseButtons.Left AndAlso _n IsNot Nothing AndAlso _n.HasChildren AndAlso IsFirstColumn(Grid.Columns(e.ColumnIndex)) AndAlso e.X < TextRenderer.MeasureText(TreePrefix(_n), Grid.Font).Width + 4 Then
                 _n.Expanded = Not _n.Expanded
             End If
         End Sub
