@@ -236,7 +236,7 @@ Namespace DevExpress.XtraLayout
         End Sub
 
         Public Overrides Function ToString() As String
-            Return If(String.IsNullOrEmpty(CustomizationFormText), If(String.IsNullOrEmpty(Text), Name, Text), CustomizationFormText)
+            Return {CustomizationFormText, Text, Name, TypeName}.First(Function(t) Not String.IsNullOrEmpty(t))
         End Function
     End Class
 
