@@ -395,7 +395,7 @@ Namespace DevExpress.XtraLayout
     End Class
 
     ''' <summary>The items of a group; For Each yields Object (late-bound members such as item.Control work).</summary>
-    Public Class LayoutGroupItemCollection
+    Partial Public Class LayoutGroupItemCollection
         Implements IEnumerable
 
         Private ReadOnly _group As LayoutGroup
@@ -465,7 +465,7 @@ Namespace DevExpress.XtraLayout
     End Class
 
     ''' <summary>All items of a layout control (nested ones included, hidden ones too); For Each yields Object.</summary>
-    Public Class ReadOnlyItemCollection
+    Partial Public Class ReadOnlyItemCollection
         Implements IEnumerable
 
         Private ReadOnly _list As List(Of BaseLayoutItem)
@@ -495,12 +495,12 @@ Namespace DevExpress.XtraLayout
         End Function
     End Class
 
-    Public Class LayoutHitInfo
+    Partial Public Class LayoutHitInfo
         Public Property Item As BaseLayoutItem
         Public Property HitPoint As Point
     End Class
 
-    Public Class PopupMenuShowingEventArgs
+    Partial Public Class PopupMenuShowingEventArgs
         Inherits EventArgs
         Public Sub New(menu As DevExpress.Utils.Menu.DXPopupMenu, hitInfo As LayoutHitInfo, point As Point)
             Me.Menu = menu
@@ -514,7 +514,7 @@ Namespace DevExpress.XtraLayout
     End Class
     Public Delegate Sub PopupMenuShowingEventHandler(sender As Object, e As PopupMenuShowingEventArgs)
 
-    Public Class OptionsCustomizationForm
+    Partial Public Class OptionsCustomizationForm
         Public Property DesignTimeCustomizationFormPositionAndSize As Rectangle
         Public Property ShowPropertyGrid As Boolean
         Public Property ShowLoadButton As Boolean = True
@@ -525,7 +525,7 @@ Namespace DevExpress.XtraLayout
         Public Property AllowHandleDeleteKey As Boolean = True
     End Class
 
-    Public Class OptionsSerialization
+    Partial Public Class OptionsSerialization
         Public Property DiscardOldItems As Boolean
         Public Property RestoreAppearanceItemCaption As Boolean
         Public Property RestoreAppearanceTabPage As Boolean
@@ -543,7 +543,7 @@ Namespace DevExpress.XtraLayout
         Public Property RestoreTextToControlDistance As Boolean
     End Class
 
-    Public Class OptionsView
+    Partial Public Class OptionsView
         Public Property UseDefaultDragAndDropRendering As Boolean = True
         Public Property AllowItemSkinning As Boolean = True
         Public Property ShareLookAndFeelWithChildren As Boolean = True
@@ -552,12 +552,12 @@ Namespace DevExpress.XtraLayout
         Public Property HighlightFocusedItem As Boolean
     End Class
 
-    Public Class OptionsItemText
+    Partial Public Class OptionsItemText
         Public Property TextAlignMode As Object
         Public Property TextToControlDistance As Integer = 5
     End Class
 
-    Public Class OptionsFocus
+    Partial Public Class OptionsFocus
         Public Property EnableAutoTabOrder As Boolean = True
     End Class
 

@@ -8,7 +8,7 @@ Imports DevExpress.XtraLayout.Utils
 Namespace DevExpress.XtraLayout
 
     ''' <summary>Object shown in the customization form's property grid in place of a layout item (WrappedObject).</summary>
-    Public Class BasePropertyGridObjectWrapper
+    Partial Public Class BasePropertyGridObjectWrapper
         <Browsable(False)>
         Public Property WrappedObject As Object
         Public Overridable Function Clone() As BasePropertyGridObjectWrapper

@@ -36,7 +36,7 @@ Namespace DevExpress.XtraTreeList
         NodeCheckBox = 8
     End Enum
 
-    Public Class TreeListOptionsView
+    Partial Public Class TreeListOptionsView
         Private _showCheckBoxes As Boolean
         Public Property ShowCheckBoxes As Boolean
             Get
@@ -74,7 +74,7 @@ Namespace DevExpress.XtraTreeList
         End Sub
     End Class
 
-    Public Class TreeListOptionsBehavior
+    Partial Public Class TreeListOptionsBehavior
         Private _editable As Boolean = True
         Public Property Editable As Boolean
             Get
@@ -94,7 +94,7 @@ Namespace DevExpress.XtraTreeList
         Public Property AllowExpandOnDblClick As Boolean = True
     End Class
 
-    Public Class TreeListOptionsFind
+    Partial Public Class TreeListOptionsFind
         Private _alwaysVisible As Boolean
         Public Property AlwaysVisible As Boolean
             Get
@@ -109,22 +109,22 @@ Namespace DevExpress.XtraTreeList
         Public Property AllowFindPanel As Boolean = True
     End Class
 
-    Public Class TreeListOptionsFilter
+    Partial Public Class TreeListOptionsFilter
         Public Property FilterMode As FilterMode
     End Class
 
-    Public Class TreeListOptionsMenu
+    Partial Public Class TreeListOptionsMenu
         Public Property EnableFooterMenu As Boolean = True
         Public Property EnableColumnMenu As Boolean = True
         Public Property EnableNodeMenu As Boolean = True
     End Class
 
-    Public Class TreeListOptionsSelection
+    Partial Public Class TreeListOptionsSelection
         Public Property MultiSelect As Boolean
         Public Property EnableAppearanceFocusedCell As Boolean = True
     End Class
 
-    Public Class TreeListOptionsLayout
+    Partial Public Class TreeListOptionsLayout
         Public Property StoreAppearance As Boolean
         Public Property StoreAllOptions As Boolean
         Public Property AddNewColumns As Boolean = True
@@ -132,7 +132,7 @@ Namespace DevExpress.XtraTreeList
     End Class
 
     ''' <summary>What lies under a point of the tree list: node, column and the kind of place.</summary>
-    Public Class TreeListHitInfo
+    Partial Public Class TreeListHitInfo
         Public Property Node As TreeListNode
         Public Property Column As TreeListColumn
         Public Property HitInfoType As HitInfoType
@@ -143,7 +143,7 @@ Namespace DevExpress.XtraTreeList
         End Property
     End Class
 
-    Public Class NodeEventArgs
+    Partial Public Class NodeEventArgs
         Inherits EventArgs
         Public Sub New(node As TreeListNode)
             Me.Node = node
@@ -152,7 +152,7 @@ Namespace DevExpress.XtraTreeList
     End Class
     Public Delegate Sub NodeEventHandler(sender As Object, e As NodeEventArgs)
 
-    Public Class FocusedNodeChangedEventArgs
+    Partial Public Class FocusedNodeChangedEventArgs
         Inherits NodeEventArgs
         Public Sub New(oldNode As TreeListNode, node As TreeListNode)
             MyBase.New(node)
@@ -162,7 +162,7 @@ Namespace DevExpress.XtraTreeList
     End Class
     Public Delegate Sub FocusedNodeChangedEventHandler(sender As Object, e As FocusedNodeChangedEventArgs)
 
-    Public Class CheckNodeEventArgs
+    Partial Public Class CheckNodeEventArgs
         Inherits NodeEventArgs
         Public Sub New(node As TreeListNode, prevState As CheckState, state As CheckState)
             MyBase.New(node)
@@ -175,7 +175,7 @@ Namespace DevExpress.XtraTreeList
     End Class
     Public Delegate Sub CheckNodeEventHandler(sender As Object, e As CheckNodeEventArgs)
 
-    Public Class CellValueChangedEventArgs
+    Partial Public Class CellValueChangedEventArgs
         Inherits NodeEventArgs
         Public Sub New(node As TreeListNode, column As TreeListColumn, value As Object)
             MyBase.New(node)
@@ -187,7 +187,7 @@ Namespace DevExpress.XtraTreeList
     End Class
     Public Delegate Sub CellValueChangedEventHandler(sender As Object, e As CellValueChangedEventArgs)
 
-    Public Class ValidateNodeEventArgs
+    Partial Public Class ValidateNodeEventArgs
         Inherits NodeEventArgs
         Public Sub New(node As TreeListNode)
             MyBase.New(node)
@@ -197,7 +197,7 @@ Namespace DevExpress.XtraTreeList
     End Class
     Public Delegate Sub ValidateNodeEventHandler(sender As Object, e As ValidateNodeEventArgs)
 
-    Public Class GetNodeDisplayValueEventArgs
+    Partial Public Class GetNodeDisplayValueEventArgs
         Inherits NodeEventArgs
         Public Sub New(node As TreeListNode, column As TreeListColumn, value As Object)
             MyBase.New(node)
@@ -210,7 +210,7 @@ Namespace DevExpress.XtraTreeList
     Public Delegate Sub GetNodeDisplayValueEventHandler(sender As Object, e As GetNodeDisplayValueEventArgs)
 
     ''' <summary>Per-cell style: the colours and font a handler sets on Appearance are applied to the cell.</summary>
-    Public Class GetCustomNodeCellStyleEventArgs
+    Partial Public Class GetCustomNodeCellStyleEventArgs
         Inherits NodeEventArgs
         Public Sub New(node As TreeListNode, column As TreeListColumn, appearance As DevExpress.Utils.AppearanceObject)
             MyBase.New(node)
@@ -222,7 +222,7 @@ Namespace DevExpress.XtraTreeList
     End Class
     Public Delegate Sub GetCustomNodeCellStyleEventHandler(sender As Object, e As GetCustomNodeCellStyleEventArgs)
 
-    Public Class CustomDrawNodeCellEventArgs
+    Partial Public Class CustomDrawNodeCellEventArgs
         Inherits NodeEventArgs
         Public Sub New(node As TreeListNode, column As TreeListColumn, graphics As Graphics, bounds As Rectangle, cellText As String)
             MyBase.New(node)
@@ -241,7 +241,7 @@ Namespace DevExpress.XtraTreeList
     End Class
     Public Delegate Sub CustomDrawNodeCellEventHandler(sender As Object, e As CustomDrawNodeCellEventArgs)
 
-    Public Class PopupMenuShowingEventArgs
+    Partial Public Class PopupMenuShowingEventArgs
         Inherits EventArgs
         Public Sub New(menu As Menu.TreeListMenu, point As Point, hitInfo As TreeListHitInfo)
             Me.Menu = menu
@@ -263,7 +263,7 @@ Namespace DevExpress.XtraTreeList
     <DefaultEvent("FocusedNodeChanged")>
     Partial Public Class TreeList
         Inherits Control
-        Implements ISupportInitialize
+        Implements ISupportInitialize, XtraPrinting.IPrintable
 
         Friend ReadOnly Grid As New DataGridView With {.Dock = DockStyle.Fill, .AllowUserToAddRows = False,
             .AllowUserToDeleteRows = False, .RowHeadersVisible = False, .SelectionMode = DataGridViewSelectionMode.CellSelect,
@@ -328,11 +328,6 @@ Namespace DevExpress.XtraTreeList
         Public Property RootValue As Object
         Public Property BestFitVisibleOnly As Boolean
         Public Property DataMember As String = String.Empty
-        Public Property MenuManager As Object
-        Public Property StateImageList As Object
-        Public Property SelectImageList As Object
-        Public Property ImageIndexFieldName As String = String.Empty
-        Public Property ActiveFilterString As String = String.Empty
 
         Public Property BorderStyle As XtraEditors.Controls.BorderStyles
             Get
@@ -380,12 +375,6 @@ Namespace DevExpress.XtraTreeList
         Private Sub Source_ListChanged(sender As Object, e As ListChangedEventArgs)
             If e.ListChangedType <> ListChangedType.ItemChanged Then RefreshDataSource() Else RefreshView()
         End Sub
-
-        Public ReadOnly Property IsLoading As Boolean
-            Get
-                Return _updates > 0
-            End Get
-        End Property
 
         ''' <summary>Number of nodes at all levels.</summary>
         Public ReadOnly Property AllNodesCount As Integer
@@ -445,11 +434,6 @@ Namespace DevExpress.XtraTreeList
             End Set
         End Property
 
-        Public ReadOnly Property Selection As List(Of TreeListNode)
-            Get
-                Return If(_focusedNode Is Nothing, New List(Of TreeListNode), New List(Of TreeListNode) From {_focusedNode})
-            End Get
-        End Property
 #End Region
 
 #Region "Events"
@@ -464,7 +448,6 @@ Namespace DevExpress.XtraTreeList
         Public Event CustomDrawNodeCell As CustomDrawNodeCellEventHandler
         Public Event BeforeCheckNode As CheckNodeEventHandler
         Public Event AfterCheckNode As NodeEventHandler
-        Public Event BeforeExpand As NodeEventHandler
         Public Event AfterExpand As NodeEventHandler
         Public Event AfterCollapse As NodeEventHandler
         ''' <summary>Raised when an edited value cannot be stored; ExceptionMode DisplayError (default) shows ErrorText.</summary>
@@ -592,15 +575,6 @@ Namespace DevExpress.XtraTreeList
             Return node?.Record
         End Function
 
-        Public Function GetNodeByVisibleIndex(index As Integer) As TreeListNode
-            Return If(index >= 0 AndAlso index < Grid.Rows.Count, TryCast(Grid.Rows(index).Tag, TreeListNode), Nothing)
-        End Function
-
-        Public Function GetVisibleIndexByNode(node As TreeListNode) As Integer
-            Dim _row = RowOf(node)
-            Return If(_row Is Nothing, -1, _row.Index)
-        End Function
-
         ''' <summary>The node of the data record at this index of the data source (node.Id).</summary>
         Public Function FindNodeByID(id As Integer) As TreeListNode
             Dim _found As TreeListNode = Nothing
@@ -626,16 +600,6 @@ Namespace DevExpress.XtraTreeList
             NodesIterator.DoOperation(Sub(n) If n.Checked Then _list.Add(n))
             Return _list
         End Function
-
-        Public Sub CheckAll()
-            NodesIterator.DoOperation(Sub(n) n.CheckStateCore = CheckState.Checked)
-            RefreshView()
-        End Sub
-
-        Public Sub UncheckAll()
-            NodesIterator.DoOperation(Sub(n) n.CheckStateCore = CheckState.Unchecked)
-            RefreshView()
-        End Sub
 
         ''' <summary>Removes the node's record (and its children's) from the data source.</summary>
         Public Sub DeleteNode(node As TreeListNode)
@@ -670,22 +634,6 @@ Namespace DevExpress.XtraTreeList
         Public Sub EndUpdate()
             If _updates > 0 Then _updates -= 1
             If _updates = 0 Then RefreshView()
-        End Sub
-
-        Public Sub BeginUnboundLoad()
-            BeginUpdate()
-        End Sub
-
-        Public Sub EndUnboundLoad()
-            EndUpdate()
-        End Sub
-
-        Public Sub LayoutChanged()
-            RefreshView()
-        End Sub
-
-        Public Sub RefreshNode(node As TreeListNode)
-            RefreshView()
         End Sub
 
         Public Overrides Sub Refresh()
@@ -1032,10 +980,6 @@ Namespace DevExpress.XtraTreeList
         End Sub
 #End Region
 
-        Public Sub ForceInitialize()
-            RefreshView()
-        End Sub
-
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit
             BeginUpdate()
         End Sub
@@ -1044,31 +988,15 @@ Namespace DevExpress.XtraTreeList
             EndUpdate()
         End Sub
 
-        ''' <summary>Shows a print preview of the tree's rows (the rows as shown, as text).</summary>
-        Public Sub ShowPrintPreview()
-            Dim _text As New Text.StringBuilder
+        ''' <summary>The shown rows as text lines (indented by level, cells separated by tabs) for printing.</summary>
+        Public Function GetPrintLines() As List(Of String) Implements XtraPrinting.IPrintable.GetPrintLines
+            Dim _lines As New List(Of String) From {String.Join(vbTab, VisibleColumns.Select(Function(c) c.GetCaption()))}
             For Each _r As DataGridViewRow In Grid.Rows
                 Dim _n = CType(_r.Tag, TreeListNode)
-                _text.AppendLine(New String(" "c, _n.Level * 4) & String.Join(vbTab, VisibleColumns.Select(Function(c) _n.GetDisplayText(c))))
+                _lines.Add(New String(" "c, _n.Level * 4) & String.Join(vbTab, VisibleColumns.Select(Function(c) _n.GetDisplayText(c))))
             Next
-            Dim _lines = _text.ToString().Split({vbCrLf}, StringSplitOptions.None)
-            Dim _at As Integer
-            Using _doc As New Drawing.Printing.PrintDocument, _dlg As New PrintPreviewDialog With {.Document = _doc}
-                AddHandler _doc.PrintPage, Sub(s, e)
-                                               Dim _y = e.MarginBounds.Top
-                                               While _at < _lines.Length AndAlso _y < e.MarginBounds.Bottom
-                                                   e.Graphics.DrawString(_lines(_at), Font, Brushes.Black, e.MarginBounds.Left, _y)
-                                                   _y += Font.Height : _at += 1
-                                               End While
-                                               e.HasMorePages = _at < _lines.Length
-                                           End Sub
-                _dlg.ShowDialog(FindForm())
-            End Using
-        End Sub
-
-        Public Sub Print()
-            ShowPrintPreview()
-        End Sub
+            Return _lines
+        End Function
     End Class
 
 

@@ -7,7 +7,7 @@ Imports System.Windows.Forms
 Namespace DevExpress.XtraTreeList.Nodes
 
     ''' <summary>A node of a TreeList: one data record (Id = its index in the data source) and its child nodes.</summary>
-    Public Class TreeListNode
+    Partial Public Class TreeListNode
         Private _expanded As Boolean
         Private _checkState As CheckState
 
@@ -37,25 +37,10 @@ Namespace DevExpress.XtraTreeList.Nodes
             End Get
         End Property
 
-        Public ReadOnly Property RootNode As TreeListNode
-            Get
-                Return If(ParentNode Is Nothing, Me, ParentNode.RootNode)
-            End Get
-        End Property
-
         Public ReadOnly Property Focused As Boolean
             Get
                 Return TreeList IsNot Nothing AndAlso TreeList.FocusedNode Is Me
             End Get
-        End Property
-
-        Public Property Selected As Boolean
-            Get
-                Return Focused
-            End Get
-            Set(value As Boolean)
-                If value AndAlso TreeList IsNot Nothing Then TreeList.FocusedNode = Me
-            End Set
         End Property
 
         Friend Property ExpandedCore As Boolean
@@ -156,25 +141,10 @@ Namespace DevExpress.XtraTreeList.Nodes
             Return _col.Format.GetDisplayText(_value)
         End Function
 
-        Public ReadOnly Property PrevNode As TreeListNode
-            Get
-                Dim _list = If(ParentNode Is Nothing, TreeList?.Nodes, ParentNode.Nodes)
-                Dim i = If(_list Is Nothing, -1, _list.IndexOf(Me))
-                Return If(i > 0, _list(i - 1), Nothing)
-            End Get
-        End Property
-
-        Public ReadOnly Property NextNode As TreeListNode
-            Get
-                Dim _list = If(ParentNode Is Nothing, TreeList?.Nodes, ParentNode.Nodes)
-                Dim i = If(_list Is Nothing, -1, _list.IndexOf(Me))
-                Return If(i >= 0 AndAlso i < _list.Count - 1, _list(i + 1), Nothing)
-            End Get
-        End Property
     End Class
 
     ''' <summary>The child nodes of a node (or the root nodes of a tree list).</summary>
-    Public Class TreeListNodes
+    Partial Public Class TreeListNodes
         Inherits ReadOnlyCollection(Of TreeListNode)
 
         Public Sub New(treeList As TreeList, owner As TreeListNode)
@@ -185,18 +155,6 @@ Namespace DevExpress.XtraTreeList.Nodes
 
         Public ReadOnly Property TreeList As TreeList
         Public ReadOnly Property ParentNode As TreeListNode
-
-        Public ReadOnly Property FirstNode As TreeListNode
-            Get
-                Return If(Count > 0, Me(0), Nothing)
-            End Get
-        End Property
-
-        Public ReadOnly Property LastNode As TreeListNode
-            Get
-                Return If(Count > 0, Me(Count - 1), Nothing)
-            End Get
-        End Property
 
         Friend Sub AddCore(node As TreeListNode)
             node.ParentNode = ParentNode
@@ -213,7 +171,7 @@ End Namespace
 Namespace DevExpress.XtraTreeList.Nodes.Operations
 
     ''' <summary>An operation run on each node by TreeListNodesIterator.</summary>
-    Public MustInherit Class TreeListOperation
+    Partial Public MustInherit Class TreeListOperation
         Public MustOverride Sub Execute(node As TreeListNode)
         Public Overridable Function NeedsVisitChildren(node As TreeListNode) As Boolean
             Return True
@@ -221,7 +179,7 @@ Namespace DevExpress.XtraTreeList.Nodes.Operations
     End Class
 
     ''' <summary>Visits every node of a tree list, parents before their children.</summary>
-    Public Class TreeListNodesIterator
+    Partial Public Class TreeListNodesIterator
         Private ReadOnly _treeList As TreeList
 
         Public Sub New(treeList As TreeList)
@@ -255,7 +213,7 @@ End Namespace
 
 Namespace DevExpress.XtraTreeList.Columns
 
-    Public Class OptionsColumn
+    Partial Public Class OptionsColumn
         Public Property AllowEdit As Boolean = True
         Public Property [ReadOnly] As Boolean
         Public Property AllowSort As Boolean = True
@@ -383,7 +341,7 @@ Namespace DevExpress.XtraTreeList.Columns
     End Class
 
     ''' <summary>The columns of a TreeList; the string indexer finds a column by FieldName.</summary>
-    Public Class TreeListColumnCollection
+    Partial Public Class TreeListColumnCollection
         Inherits Collection(Of TreeListColumn)
 
         Private ReadOnly _treeList As TreeList
