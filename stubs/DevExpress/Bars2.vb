@@ -159,14 +159,14 @@ Namespace DevExpress.XtraBars.Helpers
     End Class
 End Namespace
 
-Namespace DevExpress.XtraBars.Ribbon
+Namespace DevExpress.XtraBars.Ribbon.Gallery
     Public Enum ShowScrollBar
         Auto = 0
         Show = 1
         Hide = 2
     End Enum
 
-    Public Enum GalleryItemCheckMode
+    Public Enum ItemCheckMode
         None = 0
         SingleCheck = 1
         Multiple = 2
@@ -174,6 +174,14 @@ Namespace DevExpress.XtraBars.Ribbon
         SingleCheckInGroup = 4
         SingleRadioInGroup = 5
     End Enum
+
+    ''' <summary>The items of a gallery in groups, with its view options (the gallery control's Gallery is one).</summary>
+    Partial Public Class BaseGallery
+        Public ReadOnly Property Groups As New GalleryItemGroupCollection
+    End Class
+End Namespace
+
+Namespace DevExpress.XtraBars.Ribbon
 
     Partial Public Class GalleryStateAppearances
         Public ReadOnly Property Normal As New AppearanceObject
@@ -258,20 +266,20 @@ Namespace DevExpress.XtraBars.Ribbon
 
     ''' <summary>The items of a gallery in groups, with the gallery's view options and click events.</summary>
     Partial Public Class GalleryControlGallery
+        Inherits Gallery.BaseGallery
         Friend Owner As GalleryControl
-        Public ReadOnly Property Groups As New GalleryItemGroupCollection
         Public ReadOnly Property Appearance As New GalleryAppearances
         Public Property ShowGroupCaption As Boolean = True
         Public Property ShowItemText As Boolean
         Public Property UseMaxImageSize As Boolean
-        Public Property ShowScrollBar As ShowScrollBar
+        Public Property ShowScrollBar As Gallery.ShowScrollBar
         Public Property ImageSize As Size = New Size(64, 64)
         Public Property AllowFilter As Boolean = True
         Public Property AllowMarqueeSelection As Boolean
         Public Property CheckSelectedItemViaKeyboard As Boolean
         Public Property ContentHorzAlignment As HorzAlignment
-        Public Property ItemCheckMode As GalleryItemCheckMode
-        Public Property ItemImageLayout As Drawing.ImageLayoutMode
+        Public Property ItemCheckMode As Gallery.ItemCheckMode
+        Public Property ItemImageLayout As Utils.Drawing.ImageLayoutMode
         Public Property ItemImageLocation As Locations
         Public Property Orientation As Orientation
         Public Property ColumnCount As Integer
@@ -308,9 +316,9 @@ Namespace DevExpress.XtraBars.Ribbon
         End Sub
 
         Friend Sub Click(item As GalleryItem)
-            If ItemCheckMode <> GalleryItemCheckMode.None Then
-                If ItemCheckMode <> GalleryItemCheckMode.Multiple Then ClearCheckedItems()
-                item.Checked = Not item.Checked OrElse ItemCheckMode <> GalleryItemCheckMode.Multiple
+            If ItemCheckMode <> Gallery.ItemCheckMode.None Then
+                If ItemCheckMode <> Gallery.ItemCheckMode.Multiple Then ClearCheckedItems()
+                item.Checked = Not item.Checked OrElse ItemCheckMode <> Gallery.ItemCheckMode.Multiple
                 RaiseEvent ItemCheckedChanged(Me, New GalleryItemClickEventArgs(Me, item))
             End If
             RaiseEvent ItemClick(Me, New GalleryItemClickEventArgs(Me, item))

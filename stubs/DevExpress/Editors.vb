@@ -206,6 +206,15 @@ Namespace DevExpress.XtraEditors
             Return New ViewInfo.BaseEditViewInfo(Properties) With {.Bounds = ClientRectangle, .ErrorIconText = ErrorText}
         End Function
 
+        ''' <summary>Called when the editor gets the focus.</summary>
+        Protected Overridable Sub OnEditorEnter(e As EventArgs)
+        End Sub
+
+        Protected Overrides Sub OnEnter(e As EventArgs)
+            MyBase.OnEnter(e)
+            OnEditorEnter(e)
+        End Sub
+
         Protected Friend Overridable Sub OnPropertiesChanged()
             ShowValue()
         End Sub
@@ -421,7 +430,7 @@ Namespace DevExpress.XtraEditors
     End Class
 
     Partial Public Class HyperLinkEdit
-        Inherits TextEdit
+        Inherits ButtonEdit
         Public Event OpenLink As OpenLinkEventHandler
         Protected Overrides Function CreateRepositoryItem() As RepositoryItem
             Return New RepositoryItemHyperLinkEdit
@@ -543,6 +552,20 @@ Namespace DevExpress.XtraEditors
             Return p.GetMemberValue(row, p.DisplayMember)
         End Function
 
+        Private _popupWindow As Form
+
+        Protected Overridable Sub OnPopupShown()
+        End Sub
+
+        Protected Overridable Sub OnPopupClosed(closeMode As PopupCloseMode)
+        End Sub
+
+        Protected ReadOnly Property PopupForm As Form
+            Get
+                Return _popupWindow
+            End Get
+        End Property
+
         Public Function GetSelectedDataRow() As Object
             Return CType(MyBase.Properties, RepositoryItemLookUpEditBase).GetRowByKeyValue(EditValue)
         End Function
@@ -568,7 +591,11 @@ Namespace DevExpress.XtraEditors
                 AddHandler grid.CellDoubleClick, Sub() If grid.CurrentRow IsNot Nothing Then chosen = grid.CurrentRow.DataBoundItem : accepted = True : f.Close()
                 AddHandler grid.KeyDown, Sub(s, e) If e.KeyCode = Keys.Enter AndAlso grid.CurrentRow IsNot Nothing Then chosen = grid.CurrentRow.DataBoundItem : accepted = True : f.Close()
                 RaiseEvent Popup(Me, EventArgs.Empty)
+                _popupWindow = f
+                AddHandler f.Shown, Sub() OnPopupShown()
                 f.ShowDialog(Me)
+                _popupWindow = Nothing
+                OnPopupClosed(If(accepted, PopupCloseMode.Normal, PopupCloseMode.Cancel))
                 Dim ce As New CloseUpEventArgs(If(chosen Is Nothing, EditValue, p.GetMemberValue(If(TypeOf chosen Is DataRowView, CType(chosen, DataRowView).Row, chosen), p.ValueMember)), accepted)
                 RaiseEvent CloseUp(Me, ce)
                 If ce.AcceptValue AndAlso accepted Then EditValue = ce.Value
@@ -1785,6 +1812,9 @@ Namespace DevExpress.XtraEditors.Repository
 
     Partial Public Class RepositoryItemHyperLinkEdit
         Inherits RepositoryItemButtonEdit
+        Public Sub New()
+            Buttons.Clear()
+        End Sub
         Public Property SingleClick As Boolean
         Public Property Caption As String
         Public Property LinkColor As Color

@@ -10,6 +10,22 @@ Namespace BO.Apps
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("ADAT: building a adat from given values")
         End Sub
+
+        Public Shared Function CreateAndSaveADAT(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("ADAT.CreateAndSaveADAT: create and save adat")
+        End Function
+
+        Public Shared Function DeleteADAT(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("ADAT.DeleteADAT: delete adat")
+        End Function
+
+        Public Shared Function GetADAT(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("ADAT.GetADAT: get adat")
+        End Function
+
+        Public Shared Function PinShortCmd(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("ADAT.PinShortCmd: pin short cmd")
+        End Function
     End Class
 
 End Namespace

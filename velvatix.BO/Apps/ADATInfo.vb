@@ -10,6 +10,26 @@ Namespace BO.Apps
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("ADATInfo: building a adatinfo from given values")
         End Sub
+
+        Public Property Code As Object
+
+        Public Function DataAccessGroup(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("ADATInfo.DataAccessGroup: data access group")
+        End Function
+
+        Public Property DataType As Object
+
+        Public Function GetArgs(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("ADATInfo.GetArgs: get args")
+        End Function
+
+        Public Function GetDataByName(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("ADATInfo.GetDataByName: get data by name")
+        End Function
+
+        Public Property IsSystemTile As Object
+
+        Public Property LineNo As Object
     End Class
 
 End Namespace

@@ -11,6 +11,18 @@ Namespace BO.Apps
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("ADATInfoList: building a adatinfo list from given values")
         End Sub
+
+        Public Shared Function GetADATInfo(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("ADATInfoList.GetADATInfo: get adatinfo")
+        End Function
+
+        Public Shared Function GetADATInfoList(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("ADATInfoList.GetADATInfoList: get adatinfo list")
+        End Function
+
+        Public Shared Function InvalidateCache(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("ADATInfoList.InvalidateCache: invalidate cache")
+        End Function
     End Class
 
 End Namespace

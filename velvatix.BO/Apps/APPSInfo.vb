@@ -10,6 +10,24 @@ Namespace BO.Apps
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("APPSInfo: building a appsinfo from given values")
         End Sub
+
+        Public Property AppCode As Object
+
+        Public Property BackColor As Object
+
+        Public Property Category As Object
+
+        Public Property Code As Object
+
+        Public Property Command As Object
+
+        Public Property CurrentVersion As Object
+
+        Public Property ForeColor As Object
+
+        Public Property TileSize As Object
+
+        Public Property Title As Object
     End Class
 
 End Namespace

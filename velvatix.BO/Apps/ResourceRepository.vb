@@ -10,6 +10,10 @@ Namespace BO.Apps
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("ResourceRepository: building a resource repository from given values")
         End Sub
+
+        Public Shared Function UploadImage(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("ResourceRepository.UploadImage: upload image")
+        End Function
     End Class
 
 End Namespace

@@ -10,6 +10,10 @@ Namespace BO.Apps
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("Setting: building a setting from given values")
         End Sub
+
+        Public Shared Function SaveSetting(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("Setting.SaveSetting: save setting")
+        End Function
     End Class
 
 End Namespace

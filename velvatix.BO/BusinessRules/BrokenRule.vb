@@ -10,6 +10,10 @@ Namespace BO.BusinessRules
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("BrokenRule: building a broken rule from given values")
         End Sub
+
+        Public Property GetMessage As Object
+
+        Public Property Severity As Object
     End Class
 
 End Namespace

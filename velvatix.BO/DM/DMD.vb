@@ -10,6 +10,8 @@ Namespace BO.DM
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("DMD: building a dmd from given values")
         End Sub
+
+        Public Shared Property GetDMDInfo As Object
     End Class
 
 End Namespace

@@ -10,6 +10,10 @@ Namespace BO.DM
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("DOC: building a doc from given values")
         End Sub
+
+        Public Shared Function SubmitFile(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("DOC.SubmitFile: submit file")
+        End Function
     End Class
 
 End Namespace

@@ -10,6 +10,24 @@ Namespace BO.DM
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("DOL: building a dol from given values")
         End Sub
+
+        Public Function ApplyEdit(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("DOL.ApplyEdit: apply edit")
+        End Function
+
+        Public Property DocId As Object
+
+        Public Shared Function NewDOL(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("DOL.NewDOL: new dol")
+        End Function
+
+        Public Property Reference As Object
+
+        Public Function Save(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("DOL.Save: save")
+        End Function
+
+        Public Property TransType As Object
     End Class
 
 End Namespace

@@ -11,6 +11,10 @@ Namespace BO.DM
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("DOLs: building a dols from given values")
         End Sub
+
+        Public Shared Function GetNumberOfDOLs_ByReference(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("DOLs.GetNumberOfDOLs_ByReference: get number of dols by reference")
+        End Function
     End Class
 
 End Namespace

@@ -10,6 +10,10 @@ Namespace BO.DM
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("DQ_ParamsBag: building a dq params bag from given values")
         End Sub
+
+        Public Property Reference As Object
+
+        Public Property TransType As Object
     End Class
 
 End Namespace

@@ -10,6 +10,16 @@ Namespace BO.EAM
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("WO: building a wo from given values")
         End Sub
+
+        Public Shared Function ImportFromDataTable(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("WO.ImportFromDataTable: import from data table")
+        End Function
+
+        Public Shared Function ImportFromExcelFile(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("WO.ImportFromExcelFile: import from excel file")
+        End Function
+
+        Public Property IsValid As Object
     End Class
 
 End Namespace

@@ -11,6 +11,10 @@ Namespace BO.EAM
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("WOList: building a wolist from given values")
         End Sub
+
+        Public Function PostRevision(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("WOList.PostRevision: post revision")
+        End Function
     End Class
 
 End Namespace

@@ -10,6 +10,14 @@ Namespace BO.Forms
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("ColumnInfo: building a column info from given values")
         End Sub
+
+        Public Property ColumnName As Object
+
+        Public Property Editable As Object
+
+        Public Property ExcelColIdx As Object
+
+        Public Property SampleCellInfo As Object
     End Class
 
 End Namespace

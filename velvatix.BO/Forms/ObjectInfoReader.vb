@@ -10,6 +10,10 @@ Namespace BO.Forms
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("ObjectInfoReader: building a object info reader from given values")
         End Sub
+
+        Public Property GetGridInfos As Object
+
+        Public Property GetSingleFieldInfos As Object
     End Class
 
 End Namespace

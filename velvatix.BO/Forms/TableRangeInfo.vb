@@ -10,6 +10,26 @@ Namespace BO.Forms
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("TableRangeInfo: building a table range info from given values")
         End Sub
+
+        Public Property Columns As Object
+
+        Public Property GetColumnInfoDic As Object
+
+        Public Function GetExcelRowIndex(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("TableRangeInfo.GetExcelRowIndex: get excel row index")
+        End Function
+
+        Public Function GetExcelSampleRowIndex(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("TableRangeInfo.GetExcelSampleRowIndex: get excel sample row index")
+        End Function
+
+        Public Property Name As Object
+
+        Public Property SheetIdx As Object
+
+        Public Property _data As Object
+
+        Public Property _nameRange As Object
     End Class
 
 End Namespace

@@ -10,6 +10,20 @@ Namespace BO.Forms
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("URLCommand: building a urlcommand from given values")
         End Sub
+
+        Public Property Command As Object
+
+        Public Property CommandText As Object
+
+        Public Property Confirmation As Object
+
+        Public Property CreateCmdArgs As Object
+
+        Public Property CreateSilentCmdArgs As Object
+
+        Public Property DecoratedCommandText As Object
+
+        Public Property RunImmediately As Object
     End Class
 
 End Namespace

@@ -10,6 +10,14 @@ Namespace BO.Forms
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("XlsInfoReader: building a xls info reader from given values")
         End Sub
+
+        Public Function GetTableInfos(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("XlsInfoReader.GetTableInfos: get table infos")
+        End Function
+
+        Public Function ReadCellInfo(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("XlsInfoReader.ReadCellInfo: read cell info")
+        End Function
     End Class
 
 End Namespace

@@ -10,6 +10,24 @@ Namespace BO.Gadget
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("ContextMenuURLCommand: building a context menu urlcommand from given values")
         End Sub
+
+        Public Property BeginGroup As Object
+
+        Public Property Caption As Object
+
+        Public Property Image As Object
+
+        Public Property IsMultiTarget As Object
+
+        Public Shared Function RestoreCommandsFromXML(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("ContextMenuURLCommand.RestoreCommandsFromXML: restore commands from xml")
+        End Function
+
+        Public Shared Function SaveCommandsToXML(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("ContextMenuURLCommand.SaveCommandsToXML: save commands to xml")
+        End Function
+
+        Public Property UrlCommand As Object
     End Class
 
 End Namespace

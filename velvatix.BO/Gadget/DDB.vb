@@ -10,6 +10,84 @@ Namespace BO.Gadget
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("DDB: building a ddb from given values")
         End Sub
+
+        Public Shared Function BlankDDB(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("DDB.BlankDDB: blank ddb")
+        End Function
+
+        Public Function CloneDDB(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("DDB.CloneDDB: clone ddb")
+        End Function
+
+        Public Property DdbPage As Object
+
+        Public Function DecoratedDescription(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("DDB.DecoratedDescription: decorated description")
+        End Function
+
+        Public Property Description As Object
+
+        Public Function DoShare(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("DDB.DoShare: do share")
+        End Function
+
+        Public Function GetBackupLayoutCode(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("DDB.GetBackupLayoutCode: get backup layout code")
+        End Function
+
+        Public Shared Function GetDDB(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("DDB.GetDDB: get ddb")
+        End Function
+
+        Public Function GetDashboardVariables(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("DDB.GetDashboardVariables: get dashboard variables")
+        End Function
+
+        Public Property GetLayoutCode As Object
+
+        Public Property IsNew As Object
+
+        Public Shared Function KeyDuplicatedV45(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("DDB.KeyDuplicatedV45: key duplicated v45")
+        End Function
+
+        Public Property L1 As Object
+
+        Public Shared Property NotAccessibleDDB As Object
+
+        Public Property Owner As Object
+
+        Public Function RestoreParametersFromXML(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("DDB.RestoreParametersFromXML: restore parameters from xml")
+        End Function
+
+        Public Function Save(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("DDB.Save: save")
+        End Function
+
+        Public Property SaveToXml As Object
+
+        Public Property Settings As Object
+
+        Public Property Share As Object
+
+        Public Function UpdateVariables(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("DDB.UpdateVariables: update variables")
+        End Function
+
+        Public Property _DTB As Object
+
+        Public Property _IsHiddenBySecuritySetting As Object
+
+        Public Property _ddbLayout As Object
+
+        Public Property _dirtyVariables As Object
+
+        Public Property _gadgets As Object
+
+        Public Property _parametersChanged As Object
+
+        Public Property _readVersion As Object
     End Class
 
 End Namespace

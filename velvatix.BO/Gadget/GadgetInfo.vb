@@ -10,6 +10,8 @@ Namespace BO.Gadget
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("GadgetInfo: building a gadget info from given values")
         End Sub
+
+        Public Property Owner As Object
     End Class
 
 End Namespace

@@ -10,6 +10,16 @@ Namespace BO.HR
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("ADH: building a adh from given values")
         End Sub
+
+        Public Shared Function ImportFromDataTable(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("ADH.ImportFromDataTable: import from data table")
+        End Function
+
+        Public Shared Function ImportFromExcelFile(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("ADH.ImportFromExcelFile: import from excel file")
+        End Function
+
+        Public Property IsValid As Object
     End Class
 
 End Namespace

@@ -11,6 +11,10 @@ Namespace BO.HR
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("ADHList: building a adhlist from given values")
         End Sub
+
+        Public Shared Function PostRevision(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("ADHList.PostRevision: post revision")
+        End Function
     End Class
 
 End Namespace

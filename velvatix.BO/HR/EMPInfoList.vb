@@ -11,6 +11,10 @@ Namespace BO.HR
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("EMPInfoList: building a empinfo list from given values")
         End Sub
+
+        Public Shared Function GetEMPInfoList(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("EMPInfoList.GetEMPInfoList: get empinfo list")
+        End Function
     End Class
 
 End Namespace

@@ -11,6 +11,12 @@ Namespace BO.HR
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("EPRList: building a eprlist from given values")
         End Sub
+
+        Public Shared Function Import(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("EPRList.Import: import")
+        End Function
+
+        Public Property PostRevision As Object
     End Class
 
 End Namespace

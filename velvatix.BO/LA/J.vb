@@ -10,6 +10,22 @@ Namespace BO.LA
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("J: building a j from given values")
         End Sub
+
+        Public Shared Function GetHoldJ(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("J.GetHoldJ: get hold j")
+        End Function
+
+        Public Function Post(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("J.Post: post")
+        End Function
+
+        Public Function PostRough(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("J.PostRough: post rough")
+        End Function
+
+        Public Function RecalculateBalance(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("J.RecalculateBalance: recalculate balance")
+        End Function
     End Class
 
 End Namespace

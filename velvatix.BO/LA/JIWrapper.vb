@@ -10,6 +10,10 @@ Namespace BO.LA
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("JIWrapper: building a jiwrapper from given values")
         End Sub
+
+        Public Property _JI As Object
+
+        Public Property _Source As Object
     End Class
 
 End Namespace

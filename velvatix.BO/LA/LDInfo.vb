@@ -10,6 +10,10 @@ Namespace BO.LA
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("LDInfo: building a ldinfo from given values")
         End Sub
+
+        Public Shared Function GetLDInfo(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("LDInfo.GetLDInfo: get ldinfo")
+        End Function
     End Class
 
 End Namespace

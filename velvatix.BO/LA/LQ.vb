@@ -10,6 +10,8 @@ Namespace BO.LA
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("LQ: building a lq from given values")
         End Sub
+
+        Public Property Allocation As Object
     End Class
 
 End Namespace

@@ -10,6 +10,10 @@ Namespace BO.LA
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("NA: building a na from given values")
         End Sub
+
+        Public Function CloneNA(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("NA.CloneNA: clone na")
+        End Function
     End Class
 
 End Namespace

@@ -10,6 +10,10 @@ Namespace BO
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("ALOG: building a alog from given values")
         End Sub
+
+        Public Shared Function Log(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("ALOG.Log: log")
+        End Function
     End Class
 
 End Namespace

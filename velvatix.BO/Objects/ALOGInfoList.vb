@@ -11,6 +11,10 @@ Namespace BO
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("ALOGInfoList: building a aloginfo list from given values")
         End Sub
+
+        Public Shared Function GetLogForCategory(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("ALOGInfoList.GetLogForCategory: get log for category")
+        End Function
     End Class
 
 End Namespace

@@ -10,6 +10,10 @@ Namespace BO
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("BandReader: building a band reader from given values")
         End Sub
+
+        Public Function GetHeaders(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("BandReader.GetHeaders: get headers")
+        End Function
     End Class
 
 End Namespace

@@ -10,6 +10,8 @@ Namespace BO
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("CATMAPInfo: building a catmapinfo from given values")
         End Sub
+
+        Public Property FieldHeader As Object
     End Class
 
 End Namespace

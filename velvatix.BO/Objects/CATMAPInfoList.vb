@@ -11,6 +11,10 @@ Namespace BO
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("CATMAPInfoList: building a catmapinfo list from given values")
         End Sub
+
+        Public Shared Function ContainsCode(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("CATMAPInfoList.ContainsCode: contains code")
+        End Function
     End Class
 
 End Namespace

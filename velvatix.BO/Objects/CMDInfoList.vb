@@ -11,6 +11,22 @@ Namespace BO
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("CMDInfoList: building a cmdinfo list from given values")
         End Sub
+
+        Public Shared Function ContainsCode(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("CMDInfoList.ContainsCode: contains code")
+        End Function
+
+        Public Shared Function GetCMDInfoByID(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("CMDInfoList.GetCMDInfoByID: get cmdinfo by id")
+        End Function
+
+        Public Shared Function GetCMDInfoListByObjType(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("CMDInfoList.GetCMDInfoListByObjType: get cmdinfo list by obj type")
+        End Function
+
+        Public Shared Function GetSubCMDInfos(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("CMDInfoList.GetSubCMDInfos: get sub cmdinfos")
+        End Function
     End Class
 
 End Namespace

@@ -10,6 +10,10 @@ Namespace BO
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("CONInfo: building a coninfo from given values")
         End Sub
+
+        Public Shared Function Get_Connection(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("CONInfo.Get_Connection: get connection")
+        End Function
     End Class
 
 End Namespace

@@ -10,6 +10,10 @@ Namespace BO
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("DataSetFactory: building a data set factory from given values")
         End Sub
+
+        Public Shared Function GetFakeDataset(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("DataSetFactory.GetFakeDataset: get fake dataset")
+        End Function
     End Class
 
 End Namespace

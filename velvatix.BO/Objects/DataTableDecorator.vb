@@ -10,6 +10,10 @@ Namespace BO
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("DataTableDecorator: building a data table decorator from given values")
         End Sub
+
+        Public Shared Function AddImageColumns(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("DataTableDecorator.AddImageColumns: add image columns")
+        End Function
     End Class
 
 End Namespace

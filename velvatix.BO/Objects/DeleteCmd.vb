@@ -10,6 +10,10 @@ Namespace BO
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("DeleteCmd: building a delete cmd from given values")
         End Sub
+
+        Public Shared Function Delete(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("DeleteCmd.Delete: delete")
+        End Function
     End Class
 
 End Namespace

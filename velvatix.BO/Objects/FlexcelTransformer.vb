@@ -10,6 +10,10 @@ Namespace BO
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("FlexcelTransformer: building a flexcel transformer from given values")
         End Sub
+
+        Public Shared Function Transform(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("FlexcelTransformer.Transform: transform")
+        End Function
     End Class
 
 End Namespace

@@ -11,6 +11,10 @@ Namespace BO
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("ICONInfoList: building a iconinfo list from given values")
         End Sub
+
+        Public Shared Function GetICONs_ByColumnName(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("ICONInfoList.GetICONs_ByColumnName: get icons by column name")
+        End Function
     End Class
 
 End Namespace

@@ -3,6 +3,7 @@
 Namespace BO
 
     Public Interface IDocLink
+        Property Get_DOL_Reference As Object
     End Interface
 
 End Namespace

@@ -3,6 +3,7 @@
 Namespace BO
 
     Public Interface IGenPartObject
+        Property myCommands As Object
     End Interface
 
 End Namespace

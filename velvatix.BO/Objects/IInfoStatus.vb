@@ -3,6 +3,7 @@
 Namespace BO
 
     Public Interface IInfoStatus
+        Property Status As Object
     End Interface
 
 End Namespace

@@ -3,6 +3,9 @@
 Namespace BO
 
     Public Interface ILockable
+        Property LockingMessage As Object
+        Property isLocked As Object
+        Property isLockedBy As Object
     End Interface
 
 End Namespace

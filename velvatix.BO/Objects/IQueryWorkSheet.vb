@@ -3,6 +3,11 @@
 Namespace BO
 
     Public Interface IQueryWorkSheet
+        Property IconName As Object
+        Property IsolatedFileName As Object
+        Function PostRevision(ParamArray args As Object()) As Object
+        Function UnlockAll(ParamArray args As Object()) As Object
+        Property myFullName As Object
     End Interface
 
 End Namespace

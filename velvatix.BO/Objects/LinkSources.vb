@@ -10,6 +10,22 @@ Namespace BO
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("LinkSources: building a link sources from given values")
         End Sub
+
+        Public Shared Function BuilInfoListFromURL(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("LinkSources.BuilInfoListFromURL: buil info list from url")
+        End Function
+
+        Public Shared Function DetectInfoListBySourceCode(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("LinkSources.DetectInfoListBySourceCode: detect info list by source code")
+        End Function
+
+        Public Shared Function FilterInfoList(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("LinkSources.FilterInfoList: filter info list")
+        End Function
+
+        Public Shared Function GetSourceCodeByKey(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("LinkSources.GetSourceCodeByKey: get source code by key")
+        End Function
     End Class
 
 End Namespace

@@ -10,6 +10,16 @@ Namespace BO
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("LookupEditInfo: building a lookup edit info from given values")
         End Sub
+
+        Public Property Description As Object
+
+        Public Property Id As Object
+
+        Public Property IsMultivalue As Object
+
+        Public Property LookupCode As Object
+
+        Public Property PresetValue As Object
     End Class
 
 End Namespace

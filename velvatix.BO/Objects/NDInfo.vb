@@ -10,6 +10,10 @@ Namespace BO
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("NDInfo: building a ndinfo from given values")
         End Sub
+
+        Public Property Category As Object
+
+        Public Property Description As Object
     End Class
 
 End Namespace

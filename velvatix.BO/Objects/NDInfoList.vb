@@ -11,6 +11,10 @@ Namespace BO
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("NDInfoList: building a ndinfo list from given values")
         End Sub
+
+        Public Shared Function GetNDInfo(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("NDInfoList.GetNDInfo: get ndinfo")
+        End Function
     End Class
 
 End Namespace

@@ -10,6 +10,10 @@ Namespace BO
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("OBJ2XML: building a obj2 xml from given values")
         End Sub
+
+        Public Shared Function DoConvert(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("OBJ2XML.DoConvert: do convert")
+        End Function
     End Class
 
 End Namespace

@@ -10,6 +10,24 @@ Namespace BO
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("PBFInfo: building a pbfinfo from given values")
         End Sub
+
+        Public Property Code As Object
+
+        Public Property Descriptn As Object
+
+        Public Property FormRange As Object
+
+        Public Property GetSampleObject As Object
+
+        Public Property ObjectClassID As Object
+
+        Public Property PbfCode As Object
+
+        Public Property PermissionId As Object
+
+        Public Property ReportTemplate As Object
+
+        Public Property ValidationRange As Object
     End Class
 
 End Namespace

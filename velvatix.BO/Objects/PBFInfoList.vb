@@ -11,6 +11,18 @@ Namespace BO
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("PBFInfoList: building a pbfinfo list from given values")
         End Sub
+
+        Public Shared Function ContainsCode(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("PBFInfoList.ContainsCode: contains code")
+        End Function
+
+        Public Shared Function GetPBFInfo(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("PBFInfoList.GetPBFInfo: get pbfinfo")
+        End Function
+
+        Public Shared Function GetPBFInfo_ForBO(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("PBFInfoList.GetPBFInfo_ForBO: get pbfinfo for bo")
+        End Function
     End Class
 
 End Namespace

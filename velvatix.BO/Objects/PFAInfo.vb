@@ -10,6 +10,24 @@ Namespace BO
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("PFAInfo: building a pfainfo from given values")
         End Sub
+
+        Public Property ActionCode As Object
+
+        Public Property Code As Object
+
+        Public Property Confirmation As Object
+
+        Public Function MarkingPFD(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("PFAInfo.MarkingPFD: marking pfd")
+        End Function
+
+        Public Property MyArgs As Object
+
+        Public Property MyCommand As Object
+
+        Public Property NeedConfirmation As Object
+
+        Public Property PbfCode As Object
     End Class
 
 End Namespace

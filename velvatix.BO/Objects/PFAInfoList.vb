@@ -11,6 +11,10 @@ Namespace BO
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("PFAInfoList: building a pfainfo list from given values")
         End Sub
+
+        Public Shared Function ContainsCode(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("PFAInfoList.ContainsCode: contains code")
+        End Function
     End Class
 
 End Namespace

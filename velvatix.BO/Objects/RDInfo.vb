@@ -10,6 +10,8 @@ Namespace BO
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("RDInfo: building a rdinfo from given values")
         End Sub
+
+        Public Property OutputFormat As Object
     End Class
 
 End Namespace

@@ -11,6 +11,10 @@ Namespace BO
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("RDInfoList: building a rdinfo list from given values")
         End Sub
+
+        Public Shared Function ContainsCode(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("RDInfoList.ContainsCode: contains code")
+        End Function
     End Class
 
 End Namespace

@@ -10,6 +10,26 @@ Namespace BO
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("RefDataImporter: building a ref data importer from given values")
         End Sub
+
+        Public Shared Function Import(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("RefDataImporter.Import: import")
+        End Function
+
+        Public Shared Function InvalidateCache(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("RefDataImporter.InvalidateCache: invalidate cache")
+        End Function
+
+        Public Function ReadDataTable(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("RefDataImporter.ReadDataTable: read data table")
+        End Function
+
+        Public Function TransferIn(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("RefDataImporter.TransferIn: transfer in")
+        End Function
+
+        Public Property _insert As Object
+
+        Public Property _update As Object
     End Class
 
 End Namespace

@@ -10,6 +10,14 @@ Namespace BO
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("RtfReporter: building a rtf reporter from given values")
         End Sub
+
+        Public Shared Function CreateReport(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("RtfReporter.CreateReport: create report")
+        End Function
+
+        Public Shared Function CreateReportFile(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("RtfReporter.CreateReportFile: create report file")
+        End Function
     End Class
 
 End Namespace

@@ -10,6 +10,10 @@ Namespace BO
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("RtfRepository: building a rtf repository from given values")
         End Sub
+
+        Public Shared Function GetReportFileName(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("RtfRepository.GetReportFileName: get report file name")
+        End Function
     End Class
 
 End Namespace

@@ -10,6 +10,10 @@ Namespace BO
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("SQLCommander: building a sqlcommander from given values")
         End Sub
+
+        Public Shared Function RunInsertUpdate(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("SQLCommander.RunInsertUpdate: run insert update")
+        End Function
     End Class
 
 End Namespace

@@ -10,6 +10,8 @@ Namespace BO
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("SimpleInfo: building a simple info from given values")
         End Sub
+
+        Public Property Code As Object
     End Class
 
 End Namespace

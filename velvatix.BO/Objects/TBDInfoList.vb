@@ -11,6 +11,10 @@ Namespace BO
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("TBDInfoList: building a tbdinfo list from given values")
         End Sub
+
+        Public Shared Function GetDescription(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("TBDInfoList.GetDescription: get description")
+        End Function
     End Class
 
 End Namespace

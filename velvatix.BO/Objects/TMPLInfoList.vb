@@ -11,6 +11,8 @@ Namespace BO
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("TMPLInfoList: building a tmplinfo list from given values")
         End Sub
+
+        Public Shared Property GetTMPLInfoList As Object
     End Class
 
 End Namespace

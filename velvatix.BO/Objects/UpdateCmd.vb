@@ -10,6 +10,18 @@ Namespace BO
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("UpdateCmd: building a update cmd from given values")
         End Sub
+
+        Public Shared Function InsertUpdate(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("UpdateCmd.InsertUpdate: insert update")
+        End Function
+
+        Public Shared Function Update(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("UpdateCmd.Update: update")
+        End Function
+
+        Public Shared Function UpdateObj(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("UpdateCmd.UpdateObj: update obj")
+        End Function
     End Class
 
 End Namespace

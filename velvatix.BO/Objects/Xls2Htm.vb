@@ -10,6 +10,10 @@ Namespace BO
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("Xls2Htm: building a xls2 htm from given values")
         End Sub
+
+        Public Function BuildHtmlForm(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("Xls2Htm.BuildHtmlForm: build html form")
+        End Function
     End Class
 
 End Namespace

@@ -10,6 +10,10 @@ Namespace BO
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("velvatixParse: building a velvatix parse from given values")
         End Sub
+
+        Public Function Parse(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("velvatixParse.Parse: parse")
+        End Function
     End Class
 
 End Namespace

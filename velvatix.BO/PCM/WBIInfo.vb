@@ -10,6 +10,8 @@ Namespace BO.PCM
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("WBIInfo: building a wbiinfo from given values")
         End Sub
+
+        Public Property Level As Object
     End Class
 
 End Namespace

@@ -10,6 +10,20 @@ Namespace BO.PI
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("MI: building a mi from given values")
         End Sub
+
+        Public Property Count As Object
+
+        Public Property Hold As Object
+
+        Public Shared Function Import(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("MI.Import: import")
+        End Function
+
+        Public Property IsValid As Object
+
+        Public Function Post(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("MI.Post: post")
+        End Function
     End Class
 
 End Namespace

@@ -10,6 +10,10 @@ Namespace BO.PI
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("MIWrapper: building a miwrapper from given values")
         End Sub
+
+        Public Property _MI As Object
+
+        Public Property _Source As Object
     End Class
 
 End Namespace

@@ -10,6 +10,12 @@ Namespace BO.PO
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("POH: building a poh from given values")
         End Sub
+
+        Public Shared Function ImportFromDataTable(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("POH.ImportFromDataTable: import from data table")
+        End Function
+
+        Public Property IsValid As Object
     End Class
 
 End Namespace

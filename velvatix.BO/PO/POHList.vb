@@ -11,6 +11,10 @@ Namespace BO.PO
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("POHList: building a pohlist from given values")
         End Sub
+
+        Public Function PostRevision(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("POHList.PostRevision: post revision")
+        End Function
     End Class
 
 End Namespace

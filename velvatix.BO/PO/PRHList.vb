@@ -11,6 +11,10 @@ Namespace BO.PO
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("PRHList: building a prhlist from given values")
         End Sub
+
+        Public Shared Function PostRevision(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("PRHList.PostRevision: post revision")
+        End Function
     End Class
 
 End Namespace

@@ -11,6 +11,10 @@ Namespace BO.PO
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("RQHList: building a rqhlist from given values")
         End Sub
+
+        Public Shared Function PostRevision(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("RQHList.PostRevision: post revision")
+        End Function
     End Class
 
 End Namespace

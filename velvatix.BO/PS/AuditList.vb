@@ -11,6 +11,10 @@ Namespace BO.PS
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("AuditList: building a audit list from given values")
         End Sub
+
+        Public Shared Function Audit(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("AuditList.Audit: audit")
+        End Function
     End Class
 
 End Namespace

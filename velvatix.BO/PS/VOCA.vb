@@ -10,6 +10,12 @@ Namespace BO.PS
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("VOCA: building a voca from given values")
         End Sub
+
+        Public Shared Function DeleteVOCA(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("VOCA.DeleteVOCA: delete voca")
+        End Function
+
+        Public Property VocaItem As Object
     End Class
 
 End Namespace

@@ -11,6 +11,22 @@ Namespace BO.PS
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("VOCAs: building a vocas from given values")
         End Sub
+
+        Public Shared Property EmptyVOCAs As Object
+
+        Public Shared Function GetVOCAs(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("VOCAs.GetVOCAs: get vocas")
+        End Function
+
+        Public Shared Function InvalidateCache(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("VOCAs.InvalidateCache: invalidate cache")
+        End Function
+
+        Public Shared Function ReadVocas(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("VOCAs.ReadVocas: read vocas")
+        End Function
+
+        Public Property ToXML As Object
     End Class
 
 End Namespace

@@ -10,6 +10,10 @@ Namespace BO.SMS
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("SMDInfo: building a smdinfo from given values")
         End Sub
+
+        Public Function Run(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("SMDInfo.Run: run")
+        End Function
     End Class
 
 End Namespace

@@ -11,6 +11,10 @@ Namespace BO.SMS
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("SMDInfoList: building a smdinfo list from given values")
         End Sub
+
+        Public Shared Function GetSMDInfo(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("SMDInfoList.GetSMDInfo: get smdinfo")
+        End Function
     End Class
 
 End Namespace

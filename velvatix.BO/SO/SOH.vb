@@ -10,6 +10,12 @@ Namespace BO.SO
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("SOH: building a soh from given values")
         End Sub
+
+        Public Shared Function ImportFromDataTable(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("SOH.ImportFromDataTable: import from data table")
+        End Function
+
+        Public Property IsValid As Object
     End Class
 
 End Namespace

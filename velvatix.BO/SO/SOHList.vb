@@ -11,6 +11,10 @@ Namespace BO.SO
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("SOHList: building a sohlist from given values")
         End Sub
+
+        Public Function PostRevision(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("SOHList.PostRevision: post revision")
+        End Function
     End Class
 
 End Namespace

@@ -10,6 +10,10 @@ Namespace BO.SQLBuilder
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("QDFactory: building a qdfactory from given values")
         End Sub
+
+        Public Shared Function Load_Query(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("QDFactory.Load_Query: load query")
+        End Function
     End Class
 
 End Namespace

@@ -11,6 +11,10 @@ Namespace BO.SQLBuilder
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("QDInfoList: building a qdinfo list from given values")
         End Sub
+
+        Public Shared Function ContainsCode(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("QDInfoList.ContainsCode: contains code")
+        End Function
     End Class
 
 End Namespace

@@ -342,7 +342,7 @@ Public Class ListGadgetLayoutItem
         Return TryCast(controlCore, ListGadget)
     End Function
 
-    Protected Overrides Function GetGadgetIcon() As Drawing.Image
+    Protected Overrides Function GetGadgetIcon() As System.Drawing.Image
         Return ResourceProxy.GetImg("btnBullet", Nothing)
     End Function
 

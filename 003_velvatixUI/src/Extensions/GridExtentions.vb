@@ -1263,7 +1263,7 @@ Namespace Extensions
             GridView1.OptionsSelection.ShowCheckBoxSelectorInGroupRow = DefaultBoolean.False
         End Sub
 
-        Public Sub GridView_PopupMenuShowing(sender As Object, e As PopupMenuShowingEventArgs)
+        Public Sub GridView_PopupMenuShowing(sender As Object, e As DevExpress.XtraGrid.Views.Grid.PopupMenuShowingEventArgs)
             ' Column-header menus get a Format submenu. Band headers, which have no column, fall
             ' through to the band branch below.
             If e.MenuType = GridMenuType.Column Then

@@ -20,7 +20,7 @@ Namespace Forms
 
 #Region "IpbsEditor Implmentation"
         Private _myCellInfo As CellInfo
-        Public Property MyCellinfo As BO.Forms.CellInfo Implements BO.Forms.IpbsEditor.MyCellinfo
+        Public Property MyCellinfo As BO.Forms.CellInfo Implements IpbsEditor.MyCellinfo
             Get
                 If (_myCellInfo Is Nothing) Then
                 End If
@@ -32,13 +32,13 @@ Namespace Forms
         End Property
 
 
-        Public Function GetValueID() As String Implements BO.Forms.IpbsEditor.GetValueID
+        Public Function GetValueID() As String Implements IpbsEditor.GetValueID
             ' Without cell info, the ID falls back to ToString and is not tied to a cell name.
             If _myCellInfo Is Nothing Then Return Me.ToString
             Return _myCellInfo.Name
         End Function
 
-        Public Property Value As String Implements BO.Forms.IpbsEditor.Value
+        Public Property Value As String Implements IpbsEditor.Value
             Get
                 ' Indeterminate maps to an empty string, matching the setter, so an empty value
                 ' round-trips to the grayed state.
@@ -67,11 +67,11 @@ Namespace Forms
             End Set
         End Property
 
-        Public Function TextVisible() As Boolean Implements BO.Forms.IpbsEditor.TextVisible
+        Public Function TextVisible() As Boolean Implements IpbsEditor.TextVisible
             Return True
         End Function
 
-        Public Property Editable As Boolean Implements BO.Forms.IpbsEditor.Editable
+        Public Property Editable As Boolean Implements IpbsEditor.Editable
             Get
                 Return Properties.ReadOnly
             End Get
@@ -94,11 +94,11 @@ Namespace Forms
             ShowValidationIcon(Me, MyCellinfo)
         End Sub
 
-        Private Sub IpbsEditor_UpdateControlValue() Implements BO.Forms.IpbsEditor.UpdateControlValue
+        Private Sub IpbsEditor_UpdateControlValue() Implements IpbsEditor.UpdateControlValue
             Me.UpdateControlValue()
         End Sub
 
-        Public Function SaveSettings() As System.Xml.Linq.XElement Implements BO.Forms.IpbsEditor.SaveSettings
+        Public Function SaveSettings() As System.Xml.Linq.XElement Implements IpbsEditor.SaveSettings
             ' MyCellinfo must be non-null here, since CellAddress and MappedToField are read
             ' unconditionally.
             Dim ctlSetting = <velvatixControl id=<%= Me.GetValueID %> type=<%= Me.GetType %> name=<%= MyCellinfo.CellAddress %>
@@ -120,7 +120,7 @@ Namespace Forms
         End Function
 
         Public Sub RestoreSettings(ByVal settingXML As System.Xml.Linq.XElement) _
-            Implements BO.Forms.IpbsEditor.RestoreSettings
+            Implements IpbsEditor.RestoreSettings
             Properties.CheckStyle = StrUtilities.Nz(settingXML.Descendants("CheckStyle").Value, CStr(0)).ToInteger
             Text = StrUtilities.Nz(settingXML.Descendants("Text").Value, String.Empty)
             ' CBool reads the "true" or "false" text that SetElementValue writes for a Boolean.
@@ -141,7 +141,7 @@ Namespace Forms
             If tooltip IsNot Nothing Then Me.SuperTip = tooltip
         End Sub
 
-        Public Sub SettingsAfterRestoring() Implements BO.Forms.IpbsEditor.SettingsAfterRestoring
+        Public Sub SettingsAfterRestoring() Implements IpbsEditor.SettingsAfterRestoring
 
         End Sub
 

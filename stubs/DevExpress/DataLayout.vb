@@ -1,0 +1,14 @@
+' Stand-in for DevExpress.XtraDataLayout: a layout control bound to a data source (the source is kept for the
+' editors the form binds itself).
+Imports System.Windows.Forms
+
+Namespace DevExpress.XtraDataLayout
+    Partial Public Class DataLayoutControl
+        Inherits XtraLayout.LayoutControl
+        Public Property DataSource As Object
+        Public Property DataMember As String
+        Public Property AutoRetrieveFields As Boolean
+        Public Property AllowGeneratingNestedGroups As Utils.DefaultBoolean
+        Public Property AllowGeneratingCollectionProperties As Utils.DefaultBoolean
+    End Class
+End Namespace
