@@ -3,7 +3,7 @@ Module AskImageFile
     ''' Returns Nothing if cancelled or failed; the file stays locked until the returned image is
     ''' disposed.
     ''' </summary>
-    Public Function cn() As System.Drawing.Image
+    Public Function SelectImage() As System.Drawing.Image
         Try
             Dim txt As String = Helper.FileName.AskImportFileName("Image file", "*.png", Helper.SatResourceProxy.ResStr("Select image file"), "")
             If Not String.IsNullOrEmpty(txt) Then

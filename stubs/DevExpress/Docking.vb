@@ -59,8 +59,35 @@ Namespace DevExpress.XtraBars.Docking2010
         Public ReadOnly Property Document As BaseDocument
     End Class
 
+    Public Enum ImageLocation
+        [Default] = 0
+        AboveText = 1
+        BelowText = 2
+        BeforeText = 3
+        AfterText = 4
+    End Enum
+
+    Public Enum ButtonStyle
+        PushButton = 0
+        CheckButton = 1
+    End Enum
+
     Partial Public Class WindowsUIButton
+        Implements XtraEditors.ButtonPanel.IBaseButton
         Public Sub New()
+        End Sub
+        Public Sub New(caption As String, image As Image, imageIndex As Integer, imageLocation As ImageLocation, style As ButtonStyle, toolTip As String,
+                       useCaption As Boolean, groupIndex As Integer, enabled As Boolean, superTip As Object, visible As Boolean, checked As Boolean,
+                       isLeft As Boolean, tag As Object, uri As String, visibleIndex As Integer, isSeparator As Boolean, isShared As Boolean)
+            Me.Caption = caption
+            Me.Image = image
+            Me.Style = style
+            Me.ToolTip = toolTip
+            Me.UseCaption = useCaption
+            Me.Enabled = enabled
+            Me.Visible = visible
+            Me.Checked = checked
+            Me.Tag = tag
         End Sub
         Public Sub New(caption As String, image As Image)
             Me.Caption = caption : Me.Image = image
@@ -73,7 +100,7 @@ Namespace DevExpress.XtraBars.Docking2010
         Public Property Visible As Boolean = True
         Public Property Checked As Boolean
         Public Property UseCaption As Boolean = True
-        Public Property Style As Integer
+        Public Property Style As ButtonStyle
         Public Property ImageUri As String
     End Class
 
@@ -91,6 +118,7 @@ Namespace DevExpress.XtraBars.Docking2010
     Partial Public Class WindowsUIButtonPanel
         Inherits FlowLayoutPanel
         Public ReadOnly Property Buttons As New List(Of Object)
+        Public Property ContentAlignment As ContentAlignment
         Public Property ButtonInterval As Integer
         Public Property UseButtonBackgroundImages As Boolean
         Public ReadOnly Property AppearanceButton As New Object
@@ -728,4 +756,9 @@ Namespace DevExpress.XtraBars.Docking2010.Views.WindowsUI
             Return View IsNot Nothing
         End Function
     End Class
+End Namespace
+
+Namespace DevExpress.XtraEditors.ButtonPanel
+    Public Interface IBaseButton
+    End Interface
 End Namespace

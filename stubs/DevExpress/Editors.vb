@@ -376,6 +376,7 @@ Namespace DevExpress.XtraEditors
 
     Partial Public Class MemoEdit
         Inherits TextEdit
+        Public Property UseOptimizedRendering As Boolean
         Public Sub New()
             Box.Multiline = True
             Box.ScrollBars = ScrollBars.Vertical
@@ -890,6 +891,7 @@ Namespace DevExpress.XtraEditors
 
     Partial Public Class LabelControlAppearanceObject
         Inherits AppearanceObject
+        Public Property HoverImage As Image
         Public Property ImageAlign As ContentAlignment
         Public Property ImageIndex As Integer = -1
         Public Property ImageList As Object
@@ -909,6 +911,8 @@ Namespace DevExpress.XtraEditors
         Public Property PaintStyle As Controls.PaintStyles
         Public Property SuperTip As SuperToolTip
         Public Property ToolTip As String
+        Public Property ToolTipTitle As String
+        Public Property AllowGlyphSkinning As DefaultBoolean
         Public Property StyleController As Object
         Public Property ShowFocusRectangle As DefaultBoolean
         Public Property AllowHtmlDraw As DefaultBoolean
@@ -1816,6 +1820,8 @@ Namespace DevExpress.XtraEditors.Repository
             Buttons.Clear()
         End Sub
         Public Property SingleClick As Boolean
+        Public Property Image As Image
+        Public Property ImageAlignment As HorzAlignment
         Public Property Caption As String
         Public Property LinkColor As Color
         Public Property BrowserWindowStyle As ProcessWindowStyle

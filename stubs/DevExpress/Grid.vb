@@ -749,6 +749,7 @@ Namespace DevExpress.XtraGrid.Views.Base
         Public Property UseIndicatorForSelection As Boolean = True
         Public Property InvertSelection As Boolean
         Public Property ResetSelectionClickOutsideCheckboxSelector As Boolean
+        Public Property ShowCheckBoxSelectorChangesSelectionNavigation As Boolean
     End Class
 
     Partial Public Class ColumnViewOptionsFind
@@ -1371,8 +1372,12 @@ Namespace DevExpress.XtraGrid.Views.Base
         Private _syncing As Boolean
 
         Public Sub New()
-            Columns = New GridColumnCollection(Me)
+            Columns = CreateColumnCollection()
         End Sub
+
+        Protected Overridable Function CreateColumnCollection() As GridColumnCollection
+            Return New GridColumnCollection(Me)
+        End Function
 
         Public ReadOnly Property Columns As GridColumnCollection
         Public ReadOnly Property OptionsBehavior As New ColumnViewOptionsBehavior

@@ -677,7 +677,7 @@ Namespace DevExpress.XtraGrid.Views.BandedGrid
         Public Property AutoFillDown As Boolean
     End Class
 
-    Partial Public Class BandedGridColumnCollection
+    Partial Public Class GridBandColumnCollection
         Inherits System.Collections.ObjectModel.Collection(Of BandedGridColumn)
         Private ReadOnly _band As GridBand
         Public Sub New(band As GridBand)
@@ -694,6 +694,24 @@ Namespace DevExpress.XtraGrid.Views.BandedGrid
         End Sub
     End Class
 
+    ''' <summary>The columns of a banded view (all bands).</summary>
+    Partial Public Class BandedGridColumnCollection
+        Inherits GridColumnCollection
+        Public Sub New(view As ColumnView)
+            MyBase.New(view)
+        End Sub
+        Default Public Overloads ReadOnly Property Item(index As Integer) As BandedGridColumn
+            Get
+                Return CType(MyBase.Item(index), BandedGridColumn)
+            End Get
+        End Property
+        Default Public Overloads ReadOnly Property Item(fieldName As String) As BandedGridColumn
+            Get
+                Return TryCast(ColumnByFieldName(fieldName), BandedGridColumn)
+            End Get
+        End Property
+    End Class
+
     Partial Public Class GridBandOptions
         Public Property AllowMove As Boolean = True
         Public Property AllowSize As Boolean = True
@@ -707,7 +725,7 @@ Namespace DevExpress.XtraGrid.Views.BandedGrid
     ''' <summary>A band: a caption over a group of columns and child bands.</summary>
     Partial Public Class GridBand
         Public Sub New()
-            Columns = New BandedGridColumnCollection(Me)
+            Columns = New GridBandColumnCollection(Me)
             Children = New GridBandCollection(Nothing, Me)
         End Sub
         Public Property Name As String = String.Empty
@@ -726,7 +744,7 @@ Namespace DevExpress.XtraGrid.Views.BandedGrid
         Public Property ToolTip As String
         Public Property ParentBand As GridBand
         Public Property View As BandedGridView
-        Public ReadOnly Property Columns As BandedGridColumnCollection
+        Public ReadOnly Property Columns As GridBandColumnCollection
         Public ReadOnly Property Children As GridBandCollection
         Public ReadOnly Property AppearanceHeader As New AppearanceObject
         Public ReadOnly Property OptionsBand As New GridBandOptions
@@ -771,6 +789,11 @@ Namespace DevExpress.XtraGrid.Views.BandedGrid
                 Add(b)
             Next
         End Sub
+        Public Overloads Function Add() As GridBand
+            Dim b As New GridBand
+            Add(b)
+            Return b
+        End Function
         Public Overloads Function AddBand(caption As String) As GridBand
             Dim b As New GridBand With {.Caption = caption}
             Add(b)
@@ -805,6 +828,14 @@ Namespace DevExpress.XtraGrid.Views.BandedGrid
         End Sub
         Public ReadOnly Property Bands As GridBandCollection
         Public Property BandPanelRowHeight As Integer = -1
+        Protected Overrides Function CreateColumnCollection() As GridColumnCollection
+            Return New BandedGridColumnCollection(Me)
+        End Function
+        Public Shadows ReadOnly Property Columns As BandedGridColumnCollection
+            Get
+                Return CType(MyBase.Columns, BandedGridColumnCollection)
+            End Get
+        End Property
         Public Overrides Function CreateColumn() As GridColumn
             Return New BandedGridColumn
         End Function
@@ -866,9 +897,31 @@ Namespace DevExpress.XtraGrid.Views.BandedGrid
 End Namespace
 
 Namespace DevExpress.XtraGrid.Views.BandedGrid.ViewInfo
+    Public Enum BandedGridHitTest
+        None = 0
+        Column = 1
+        ColumnEdge = 2
+        ColumnPanel = 3
+        RowIndicator = 8
+        RowCell = 9
+        Row = 10
+        EmptyRow = 13
+        Band = 20
+        BandEdge = 21
+        BandPanel = 22
+    End Enum
+
     Public Class BandedGridHitInfo
         Inherits Grid.ViewInfo.GridHitInfo
         Public Property Band As GridBand
+        Public Shadows Property HitTest As BandedGridHitTest
+            Get
+                Return CType(CInt(MyBase.HitTest), BandedGridHitTest)
+            End Get
+            Set(value As BandedGridHitTest)
+                MyBase.HitTest = CType(CInt(value), Grid.ViewInfo.GridHitTest)
+            End Set
+        End Property
         Public ReadOnly Property InBandPanel As Boolean
             Get
                 Return HitTest = Grid.ViewInfo.GridHitTest.Band OrElse HitTest = Grid.ViewInfo.GridHitTest.BandPanel
@@ -898,6 +951,7 @@ Namespace DevExpress.XtraGrid.Views.Layout
         Public Property CardsAlignment As Integer
         Public Property AllowHotTrackFields As Boolean = True
         Public Property ShowCardFieldBorders As Boolean
+        Public Property FocusRectStyle As FocusRectStyle
         Public Property ShowFieldIcons As Boolean
         Public Property AnimationType As Integer
         Public Property PartiallyVisibleCardsFillMode As Integer
@@ -923,7 +977,15 @@ Namespace DevExpress.XtraGrid.Views.Layout
         Public Property AlignMode As Integer
     End Class
 
+    Public Enum FocusRectStyle
+        [Default] = 0
+        None = 1
+        Card = 2
+        Field = 3
+    End Enum
+
     Partial Public Class LayoutViewCard
+        Public ReadOnly Property OptionsItemText As New LayoutViewOptionsItemText
         Public Property Name As String
         Public Property Text As String
         Public Property GroupBordersVisible As Boolean = True
@@ -1050,6 +1112,10 @@ Namespace DevExpress.XtraGrid.Views.WinExplorer
         Public Property MediumImageColumn As GridColumn
         Public Property SmallImageColumn As GridColumn
         Public Property ImageIndexColumn As GridColumn
+        Public Property ExtraLargeImageIndexColumn As GridColumn
+        Public Property LargeImageIndexColumn As GridColumn
+        Public Property MediumImageIndexColumn As GridColumn
+        Public Property SmallImageIndexColumn As GridColumn
         Public Property EnabledColumn As GridColumn
     End Class
 
@@ -1098,6 +1164,10 @@ Namespace DevExpress.XtraGrid.Views.WinExplorer
             GridControl = grid
         End Sub
         Public ReadOnly Property ColumnSet As New WinExplorerViewColumns
+        Public Property ExtraLargeImages As Object
+        Public Property LargeImages As Object
+        Public Property MediumImages As Object
+        Public Property SmallImages As Object
         Public ReadOnly Property OptionsView As New WinExplorerViewOptionsView
         Public ReadOnly Property OptionsViewStyles As New Object
         Public Shadows ReadOnly Property OptionsSelection As New WinExplorerViewOptionsSelection

@@ -203,6 +203,15 @@ Namespace DevExpress.Utils
             OnChanged()
         End Sub
 
+        ''' <summary>Takes the source's settings that this appearance does not set itself.</summary>
+        Public Sub Combine(source As AppearanceObject)
+            If source Is Nothing Then Return
+            If Not Options.UseBackColor AndAlso source.Options.UseBackColor Then BackColor = source.BackColor
+            If Not Options.UseForeColor AndAlso source.Options.UseForeColor Then ForeColor = source.ForeColor
+            If Not Options.UseFont AndAlso source.Options.UseFont Then Font = source.Font
+            If Image Is Nothing Then Image = source.Image
+        End Sub
+
         Public Sub AssignInternal(source As AppearanceObject)
             Assign(source)
         End Sub
@@ -247,8 +256,8 @@ Namespace DevExpress.Utils
     End Class
 
     Partial Public Class AppearanceDefault
-        Public Property ForeColor As Color
-        Public Property BackColor As Color
+        Inherits AppearanceObject
+        Public Shared ReadOnly Property Empty As New AppearanceDefault
     End Class
 
     Public Class DXMouseEventArgs
@@ -304,6 +313,7 @@ Namespace DevExpress.Utils
         Public Property Image As Image
         Public Property LeftIndent As Integer
         Public Property MaxWidth As Integer
+        Public Property Font As Font
         Public Property Icon As Icon
         Public Property ImageToTextDistance As Integer
     End Class
@@ -337,6 +347,14 @@ Namespace DevExpress.Utils
                 Return Items.Count = 0
             End Get
         End Property
+
+        Public Sub Assign(source As SuperToolTip)
+            Items.Clear()
+            If source Is Nothing Then Return
+            Items.AddRange(source.Items)
+            AllowHtmlText = source.AllowHtmlText
+            MaxWidth = source.MaxWidth
+        End Sub
 
         Public Function ToolTipText() As String
             Return String.Join(Environment.NewLine, Items.Where(Function(i) Not TypeOf i Is ToolTipSeparatorItem).Select(Function(i) i.Text))
@@ -791,6 +809,10 @@ Namespace DevExpress.Utils.Menu
             MyBase.New("", click)
         End Sub
         Public Property MenuViewType As MenuViewType
+
+        Public Sub Show(manager As IDXMenuManager, ctrl As Control, pos As Point)
+            ShowPopup(ctrl, pos)
+        End Sub
 
         Public Sub ShowPopup(ctrl As Control, pos As Point)
             Dim cm As New ContextMenuStrip

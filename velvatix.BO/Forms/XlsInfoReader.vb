@@ -18,6 +18,10 @@ Namespace BO.Forms
         Public Function ReadCellInfo(ParamArray args As Object()) As Object
             Throw New NotImplementedException("XlsInfoReader.ReadCellInfo: read cell info")
         End Function
+
+        Public Function ReadValidationRange(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("XlsInfoReader.ReadValidationRange: read validation range")
+        End Function
     End Class
 
 End Namespace

@@ -19,13 +19,13 @@ Namespace BO.Gadget
             Throw New NotImplementedException("DDB.CloneDDB: clone ddb")
         End Function
 
-        Public Property DdbPage As Object
+        Public Property DdbPage As String
 
         Public Function DecoratedDescription(ParamArray args As Object()) As Object
             Throw New NotImplementedException("DDB.DecoratedDescription: decorated description")
         End Function
 
-        Public Property Description As Object
+        Public Property Description As String
 
         Public Function DoShare(ParamArray args As Object()) As Object
             Throw New NotImplementedException("DDB.DoShare: do share")
@@ -43,7 +43,7 @@ Namespace BO.Gadget
             Throw New NotImplementedException("DDB.GetDashboardVariables: get dashboard variables")
         End Function
 
-        Public Property GetLayoutCode As Object
+        Public Property GetLayoutCode As String
 
         Public Property IsNew As Object
 
@@ -51,11 +51,11 @@ Namespace BO.Gadget
             Throw New NotImplementedException("DDB.KeyDuplicatedV45: key duplicated v45")
         End Function
 
-        Public Property L1 As Object
+        Public Property L1 As String
 
         Public Shared Property NotAccessibleDDB As Object
 
-        Public Property Owner As Object
+        Public Property Owner As String
 
         Public Function RestoreParametersFromXML(ParamArray args As Object()) As Object
             Throw New NotImplementedException("DDB.RestoreParametersFromXML: restore parameters from xml")
@@ -69,7 +69,7 @@ Namespace BO.Gadget
 
         Public Property Settings As Object
 
-        Public Property Share As Object
+        Public Property Share As String
 
         Public Function UpdateVariables(ParamArray args As Object()) As Object
             Throw New NotImplementedException("DDB.UpdateVariables: update variables")
@@ -79,11 +79,11 @@ Namespace BO.Gadget
 
         Public Property _IsHiddenBySecuritySetting As Object
 
-        Public Property _ddbLayout As Object
+        Public Property _ddbLayout As String
 
-        Public Property _dirtyVariables As Object
+        Public Property _dirtyVariables As New Dictionary(Of String, String)
 
-        Public Property _gadgets As Object
+        Public Property _gadgets As New Dictionary(Of String, ChildGadget)
 
         Public Property _parametersChanged As Object
 

@@ -4,6 +4,7 @@ Namespace BO
 
     Public Interface IDocLink
         Property Get_DOL_Reference As Object
+        Property Get_TransType As Object
     End Interface
 
 End Namespace

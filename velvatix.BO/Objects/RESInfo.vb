@@ -10,6 +10,10 @@ Namespace BO
         Public Sub New(ParamArray args As Object())
             Throw New NotImplementedException("RESInfo: building a resinfo from given values")
         End Sub
+
+        Public Property Code As Object
+
+        Public Property ResourceType As Object
     End Class
 
 End Namespace

@@ -80,6 +80,7 @@ Namespace BO
         Public Sub SaveToRepositoryWithLookup(pKey As String, pValue As String, pForAllUsers As Boolean, pLookup As String)
             SaveToRepository(pKey, pValue, pForAllUsers)
             If String.IsNullOrEmpty(pLookup) Then Return
+            WriteValue("lookupof_" & pKey, pLookup)
             Dim _lookupKey = "lookup_" & pLookup
             Dim _keys = ReadValue(_lookupKey).Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).ToList()
             If Not _keys.Contains(pKey) Then
@@ -87,6 +88,11 @@ Namespace BO
                 WriteValue(_lookupKey, String.Join(vbLf, _keys))
             End If
         End Sub
+
+        ''' <summary>The lookup code the key was filed under; empty when none.</summary>
+        Public Function ReadLookup(pKey As String) As String
+            Return ReadValue("lookupof_" & pKey)
+        End Function
 
         ''' <summary>The keys filed under a lookup code.</summary>
         Public Function GetKeysByLookup(pLookup As String) As List(Of String)
@@ -138,6 +144,11 @@ Namespace BO
         End Function
 
         Public Sub ResetLayout(pLayoutCode As String)
+            DeleteItem(pLayoutCode)
+        End Sub
+
+        ''' <summary>Removes the stored layout (the part starts again from its default layout).</summary>
+        Public Sub DeleteLayoutFile(pLayoutCode As String)
             DeleteItem(pLayoutCode)
         End Sub
     End Class

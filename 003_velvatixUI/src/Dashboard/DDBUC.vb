@@ -307,7 +307,7 @@ Public Class DDBUC
                     ' The cache is dropped before refreshing, so later previews and exports do not
                     ' reuse workbooks built from old data.
                     InvalidateCache()
-                    For Each gadget In MyGadgets()
+                    For Each gadget As IGadget In MyGadgets()
                         gadget.RefreshGadget()
                     Next
                 Case Else
@@ -320,7 +320,7 @@ Public Class DDBUC
 
     Public Sub ReloadUCPart()
         InvalidateCache()
-        For Each gadget In MyGadgets()
+        For Each gadget As IGadget In MyGadgets()
             gadget.LoadGadget()
         Next
     End Sub
@@ -500,7 +500,7 @@ Public Class DDBUC
                             ' The distance caps only the first item. A vertical splitter with
                             ' distance 250 gives MaxSize (250, 0), limiting width and leaving
                             ' height free; a horizontal one limits height.
-                            item.MaxSize = If(orientF = False, New Drawing.Size(0, distanceF), New Drawing.Size(distanceF, 0))
+                            item.MaxSize = If(orientF = False, New System.Drawing.Size(0, distanceF), New System.Drawing.Size(distanceF, 0))
                         End If
                     End If
 
@@ -556,7 +556,7 @@ Public Class DDBUC
                         Dim item As LayoutControlItem = TryCast(grp1.Items.Item(0), LayoutControlItem)
                         If Not item Is Nothing Then
                             item.SizeConstraintsType = SizeConstraintsType.Custom
-                            item.MaxSize = If(orientF = False, New Drawing.Size(0, distanceF), New Drawing.Size(distanceF, 0))
+                            item.MaxSize = If(orientF = False, New System.Drawing.Size(0, distanceF), New System.Drawing.Size(distanceF, 0))
                         End If
                     End If
                     group1.AddItem(grp1)
@@ -1087,7 +1087,7 @@ Public Class DDBUC
         End If
         Me.Cursor = Cursors.WaitCursor
 
-        For Each gadget In MyGadgets()
+        For Each gadget As IGadget In MyGadgets()
             Dim variables = gadget.GetMonitoringVariables
             TextLogger.Debug("Gadget {0}({1}) monitors variables: {2}", gadget.GetGadgetType, gadget.GadgetID, variables.ConvertToParameter("", ",", ""))
             Dim update As Boolean = False
@@ -1112,7 +1112,7 @@ Public Class DDBUC
 
     Private Function FindGadgetByCode(ByVal pCode As String) As UCGadget
         Dim myGadgetList As List(Of IGadget) = MyGadgets()
-        For Each gadget In myGadgetList
+        For Each gadget As IGadget In myGadgetList
             ' The code comparison is exact and case-sensitive, and the first match wins. A match
             ' that is not a UCGadget gives Nothing.
             If gadget.GadgetCode.Equals(pCode) Then

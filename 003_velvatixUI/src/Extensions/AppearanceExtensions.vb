@@ -20,6 +20,7 @@ Module AppearanceExtensions
     ''' <param name="pView">AppearanceObject</param>
     ''' <param name="controlID">ID to identify child control</param>
     ''' <returns>XML string</returns>
+    <System.Runtime.CompilerServices.Extension()>
     Public Function SaveAppearanceToString(pView As AppearanceObject, controlID As String) As String
         ' A null appearance gives an empty string, and both restore functions return Nothing for
         ' blank input.
@@ -59,6 +60,7 @@ Module AppearanceExtensions
     ''' Returns Nothing for blank input. If parsing fails, the error is logged and Nothing is
     ''' returned. A failure after parsing returns a partly filled AppearanceObject.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Public Function RestoreAppearance(pLayoutString As String) As AppearanceObject
         If String.IsNullOrWhiteSpace(pLayoutString) Then Return Nothing
         Dim vLayout As XElement
@@ -97,6 +99,7 @@ Module AppearanceExtensions
         Return pAppearance
     End Function
     'Ext restore function
+    <System.Runtime.CompilerServices.Extension()>
     Public Function RestoreAppearanceLabelControl(pLayoutString As String) As LabelControlAppearanceObject
         If String.IsNullOrWhiteSpace(pLayoutString) Then Return Nothing
         Dim vLayout As XElement

@@ -65,6 +65,7 @@ Namespace Extensions
         ''' A CustomizationCaption takes precedence. Otherwise the caption is the resource text for
         ''' the field name.
         ''' </summary>
+        <System.Runtime.CompilerServices.Extension()>
         Public Sub Translate(pGrid As DevExpress.XtraGrid.Views.Grid.GridView)
             For Each col As DevExpress.XtraGrid.Columns.GridColumn In pGrid.Columns
                 If String.IsNullOrEmpty(col.CustomizationCaption) Then
@@ -74,6 +75,7 @@ Namespace Extensions
                 End If
             Next
         End Sub
+        <System.Runtime.CompilerServices.Extension()>
         Public Sub Translate(pGrid As DevExpress.XtraGrid.Views.Layout.LayoutView)
             For Each col As DevExpress.XtraGrid.Columns.LayoutViewColumn In pGrid.Columns
                 If String.IsNullOrEmpty(col.CustomizationCaption) Then
@@ -101,6 +103,7 @@ Namespace Extensions
                 TranslateBands(children)
             Next
         End Sub
+        <System.Runtime.CompilerServices.Extension()>
         Public Sub Translate(pGrid As BandedGridView)
             Dim bands As List(Of GridBand) = _
                 pGrid.Bands.Select(Function(b) CType(b, GridBand)).ToList
@@ -121,6 +124,7 @@ Namespace Extensions
         ''' This builds a read-only picker. Code, lookup and description columns go first, and most
         ''' other columns are hidden.
         ''' </summary>
+        <System.Runtime.CompilerServices.Extension()>
         Public Sub Decorate_As_InfoSelector(pGrid As DevExpress.XtraGrid.Views.Grid.GridView)
 
             Decorate_As_SelectorGrid(pGrid)
@@ -159,10 +163,12 @@ Namespace Extensions
             AddHandler pGrid.RowStyle, AddressOf GridView1_RowStyle
             AddHandler pGrid.CustomDrawGroupRow, AddressOf GridView1_CustomDrawGroupRow
         End Sub
+        <System.Runtime.CompilerServices.Extension()>
         Public Sub StartFinding(pGridView As DevExpress.XtraGrid.Views.Grid.GridView)
             pGridView.ShowFindPanel()
             pGridView.ShowFindPanel()
         End Sub
+        <System.Runtime.CompilerServices.Extension()>
         Public Sub Decorate_As_SelectorGrid(pGrid As DevExpress.XtraGrid.Views.Grid.GridView)
 
             pGrid.OptionsView.ShowGroupPanel = False
@@ -185,6 +191,7 @@ Namespace Extensions
         ''' This is a worksheet setup. Columns keep their own widths and scroll horizontally, and
         ''' the find panel opens only on demand.
         ''' </summary>
+        <System.Runtime.CompilerServices.Extension()>
         Public Sub Decorate_As_UCSheet(pGrid As DevExpress.XtraGrid.Views.Grid.GridView)
             pGrid.OptionsView.ColumnAutoWidth = False
             pGrid.OptionsSelection.EnableAppearanceFocusedRow = True
@@ -208,6 +215,7 @@ Namespace Extensions
 
 #Region "    Sub Layout Repositories    "
 #Region "SaveLayout Routing"
+        <System.Runtime.CompilerServices.Extension()>
         Public Sub SaveLayout(pView As DevExpress.XtraGrid.Views.Base.BaseView, pLayoutCode As String)
             Try
                 Dim pGrid As DevExpress.XtraGrid.Views.Grid.GridView
@@ -268,6 +276,7 @@ Namespace Extensions
         ''' <summary>
         ''' Unlike SaveLayout, errors from the store reach the caller here.
         ''' </summary>
+        <System.Runtime.CompilerServices.Extension()>
         Public Sub RestoreLayout(pView As DevExpress.XtraGrid.Views.Base.BaseView, pLayoutCode As String)
             Dim pGrid As DevExpress.XtraGrid.Views.Grid.GridView = TryCast(pView, DevExpress.XtraGrid.Views.Grid.GridView)
             Dim pBandedGrid As DevExpress.XtraGrid.Views.BandedGrid.BandedGridView
@@ -318,6 +327,7 @@ Namespace Extensions
         ''' Only the stored layout is removed. The view on screen keeps its current layout until it
         ''' is rebuilt or restored.
         ''' </summary>
+        <System.Runtime.CompilerServices.Extension()>
         Public Sub ResetLayout(pView As DevExpress.XtraGrid.Views.Base.BaseView, pLayoutCode As String)
             Try
                 Dim pGrid As DevExpress.XtraGrid.Views.Grid.GridView = TryCast(pView, DevExpress.XtraGrid.Views.Grid.GridView)
@@ -337,6 +347,7 @@ Namespace Extensions
 #End Region
 
 #Region "SaveLayoutToStream()"
+        <System.Runtime.CompilerServices.Extension()>
         Public Function SaveLayoutToString(pView As DevExpress.XtraGrid.Views.Base.BaseView) As String
             Dim pGrid As DevExpress.XtraGrid.Views.Grid.GridView = TryCast(pView, DevExpress.XtraGrid.Views.Grid.GridView)
             Dim pBandedGrid As DevExpress.XtraGrid.Views.BandedGrid.BandedGridView
@@ -383,6 +394,7 @@ Namespace Extensions
                 Return GZip.Stream2String(ms)
             End Using
         End Function
+        <System.Runtime.CompilerServices.Extension()>
         Public Sub RestoreLayoutFromString(pView As DevExpress.XtraGrid.Views.Base.BaseView, pLayoutString As String)
 
             ' A blank string leaves the view's current layout unchanged.
@@ -528,6 +540,7 @@ Namespace Extensions
         ''' The first column wins for each field name, and later duplicates are dropped. Keys are
         ''' case-sensitive.
         ''' </summary>
+        <System.Runtime.CompilerServices.Extension()>
         Public Function MyColumns(pView As DevExpress.XtraGrid.Views.Grid.GridView) As Dictionary(Of String, GridColumn)
             Dim result = New Dictionary(Of String, GridColumn)
             For Each col As GridColumn In pView.Columns
@@ -536,6 +549,7 @@ Namespace Extensions
 
             Return result
         End Function
+        <System.Runtime.CompilerServices.Extension()>
         Public Function HavingColumns(pView As GridView, cols As List(Of String)) As Boolean
             ' A null or empty list counts as not having the columns.
             If cols Is Nothing OrElse cols.Count = 0 Then Return False
@@ -551,6 +565,7 @@ Namespace Extensions
             Return True
         End Function
 
+        <System.Runtime.CompilerServices.Extension()>
         Public Function SaveCustomEditorsToString(pView As DevExpress.XtraGrid.Views.Grid.GridView) As String
             Dim cols As GridColumnCollection = pView.Columns
 
@@ -644,6 +659,7 @@ Namespace Extensions
 
             Return repositories.ToString
         End Function
+        <System.Runtime.CompilerServices.Extension()>
         Public Sub RestoreCustomEditorsFromString(pView As GridView, pLayoutString As String)
             If String.IsNullOrWhiteSpace(pLayoutString) Then Exit Sub
 
@@ -836,6 +852,7 @@ Namespace Extensions
                 End If
             Next
         End Sub
+        <System.Runtime.CompilerServices.Extension()>
         Public Sub RestoreBandImages(pView As BandedGridView, pimages As String)
             If String.IsNullOrWhiteSpace(pimages) Then Exit Sub
 
@@ -896,6 +913,7 @@ Namespace Extensions
                 End If
             Next
         End Sub
+        <System.Runtime.CompilerServices.Extension()>
         Public Function SaveBandImages(pView As BandedGridView) As String
             If pView Is Nothing Then Return String.Empty
 
@@ -1752,6 +1770,7 @@ Namespace Extensions
             ' EditForm mode edits rows in a form rather than in-place in the cells.
             GridView1.OptionsBehavior.EditingMode = GridEditingMode.EditForm
         End Sub
+        <System.Runtime.CompilerServices.Extension()>
         Public Sub SplitVertial(grid As GridControl)
             If grid Is Nothing Then Exit Sub
 
@@ -1763,6 +1782,7 @@ Namespace Extensions
                 splc.ShowSplitView()
             End If
         End Sub
+        <System.Runtime.CompilerServices.Extension()>
         Public Sub SplitHorizontal(grid As GridControl)
             If grid Is Nothing Then Exit Sub
 
@@ -1779,6 +1799,7 @@ Namespace Extensions
         End Sub
 
 
+        <System.Runtime.CompilerServices.Extension()>
         Public Function GetCurrentDataItem(Of T)(pView As DevExpress.XtraGrid.Views.Grid.GridView) As T
             Dim vItem = pView.GetFocusedRow()
 
@@ -1789,6 +1810,7 @@ Namespace Extensions
             End If
             Return Nothing
         End Function
+        <System.Runtime.CompilerServices.Extension()>
         Public Function GetSelectedDataItems(Of T)(pView As DevExpress.XtraGrid.Views.Grid.GridView) As List(Of T)
 
             Dim returnList = New List(Of T)
@@ -1819,6 +1841,7 @@ Namespace Extensions
             Return returnList
         End Function
 
+        <System.Runtime.CompilerServices.Extension()>
         Public Function GetCurrentDataItem(Of T)(pView As DevExpress.XtraGrid.Views.Layout.LayoutView) As T
             Dim vItem = pView.GetFocusedRow()
 
@@ -1827,6 +1850,7 @@ Namespace Extensions
             End If
             Return Nothing
         End Function
+        <System.Runtime.CompilerServices.Extension()>
         Public Function GetSelectedDataItems(Of T)(pView As DevExpress.XtraGrid.Views.Layout.LayoutView) As List(Of T)
 
             Dim returnList = New List(Of T)

@@ -6,6 +6,7 @@ Imports System.Xml.Linq
 
 Namespace Extensions
   Friend Module SuperToolTipExtension
+    <System.Runtime.CompilerServices.Extension()>
     Public Function SaveToolTipToString(stool As SuperToolTip) As String
       If stool Is Nothing Then Return String.Empty
       ' Saving seriallized XMLDocument as a string

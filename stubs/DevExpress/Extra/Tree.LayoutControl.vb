@@ -1,0 +1,35 @@
+' Stand-in for DevExpress.XtraLayout (members core needed on tree's LayoutControl / LayoutControlGroup).
+Namespace DevExpress.XtraLayout
+    Partial Public Class LayoutControl
+        ''' <summary>Adds a group to the root group.</summary>
+        Public Function AddGroup(group As LayoutGroup) As LayoutGroup
+            Root.AddItem(group)
+            Return group
+        End Function
+    End Class
+End Namespace
+
+Namespace DevExpress.XtraLayout
+    Partial Public Class LayoutControlItem
+        Public Property ControlMinSize As Size
+        Public Property ControlMaxSize As Size
+        Public Property ImageAlignment As ContentAlignment
+        Public Property ImageToTextDistance As Integer = 5
+    End Class
+
+    Partial Public Class LayoutControlGroup
+        Public Sub BeginUpdate()
+        End Sub
+        Public Sub EndUpdate()
+        End Sub
+    End Class
+
+    Partial Public Class LayoutAppearance
+        Public Sub Assign(source As LayoutAppearance)
+            If source Is Nothing Then Return
+            Font = source.Font
+            ForeColor = source.ForeColor
+            BackColor = source.BackColor
+        End Sub
+    End Class
+End Namespace
