@@ -77,6 +77,13 @@ Namespace DevExpress.XtraLayout
         ReadOnly Property CustomizationImage As Image
     End Interface
 
+    ''' <summary>Caption colours and font (item appearances are AppearanceObject; this one is kept for Extra/Tree.LayoutControl.vb).</summary>
+    Partial Public Class LayoutAppearance
+        Public Property Font As Font
+        Public Property ForeColor As Color = Color.Empty
+        Public Property BackColor As Color = Color.Empty
+    End Class
+
     ''' <summary>Common part of layout items and groups: name, caption, bounds, size limits and visibility.</summary>
     <DesignTimeVisible(False), ToolboxItem(False)>
     Partial Public Class BaseLayoutItem
@@ -107,8 +114,6 @@ Namespace DevExpress.XtraLayout
         Public Property Owner As ILayoutControl
         Public Property Parent As LayoutGroup
         Public ReadOnly Property AppearanceItemCaption As New DevExpress.Utils.AppearanceObject
-        Public Property ImageAlignment As ContentAlignment = ContentAlignment.MiddleLeft
-        Public Property ImageToTextDistance As Integer = 5
 
         Public Overridable ReadOnly Property TypeName As String
             Get
@@ -254,8 +259,6 @@ Namespace DevExpress.XtraLayout
         Public Property ControlAlignment As ContentAlignment = ContentAlignment.TopLeft
         ''' <summary>False: the control keeps its own size inside the item instead of filling it.</summary>
         Public Property FillControlToClientArea As Boolean = True
-        Public Property ControlMinSize As Size
-        Public Property ControlMaxSize As Size
 
         Public Property Control As Control
             Get

@@ -104,10 +104,6 @@ Namespace DevExpress.XtraLayout
             Return Root.AddGroup(text)
         End Function
 
-        Public Function AddGroup(group As LayoutGroup) As LayoutGroup
-            Return Root.AddGroup(group)
-        End Function
-
         Public Function AddGroup(group As LayoutGroup, baseItem As BaseLayoutItem, insertType As InsertType) As LayoutGroup
             Return If(baseItem?.Parent, Root).AddItem(group, baseItem, insertType)
         End Function
