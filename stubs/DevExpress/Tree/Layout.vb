@@ -335,27 +335,44 @@ Namespace DevExpress.XtraLayout
             Return AddItem(New LayoutControlItem With {.Text = text, .Control = control, .Name = If(control?.Name, "") & "item"})
         End Function
 
-        ''' <summary>Adds an item beside baseItem: it takes the half of baseItem's place on the insertType side.</summary>
+        ''' <summary>
+        ''' Adds an item beside baseItem, taking half of baseItem's place on the insertType side (a splitter takes a thin
+        ''' strip). Beside a splitter, the item takes half of the item on the splitter's other side, and the splitter moves.
+        ''' </summary>
         Public Function AddItem(item As BaseLayoutItem, baseItem As BaseLayoutItem, insertType As InsertType) As BaseLayoutItem
             If item.Parent IsNot Nothing Then item.Parent.Remove(item)
-            If baseItem IsNot Nothing AndAlso Items.Contains(baseItem) Then
-                Dim _b = baseItem.Bounds
-                Select Case insertType
-                    Case InsertType.Left, InsertType.Right
-                        Dim _w = _b.Width \ 2
-                        baseItem.Bounds = New Rectangle(If(insertType = InsertType.Right, _b.X, _b.X + _w), _b.Y, _b.Width - _w, _b.Height)
-                        item.Bounds = New Rectangle(If(insertType = InsertType.Right, _b.X + _b.Width - _w, _b.X), _b.Y, _w, _b.Height)
-                    Case Else
-                        Dim _h = _b.Height \ 2
-                        baseItem.Bounds = New Rectangle(_b.X, If(insertType = InsertType.Bottom, _b.Y, _b.Y + _h), _b.Width, _b.Height - _h)
-                        item.Bounds = New Rectangle(_b.X, If(insertType = InsertType.Bottom, _b.Y + _b.Height - _h, _b.Y), _b.Width, _h)
-                End Select
-                item.HasBounds = True
-                Items.Insert(Items.IndexOf(baseItem) + If(insertType = InsertType.Right OrElse insertType = InsertType.Bottom, 1, 0), item)
-            Else
+            If baseItem Is Nothing OrElse Not Items.Contains(baseItem) Then
                 item.HasBounds = False
                 Items.Add(item)
+                Return item
             End If
+            Dim _horz = insertType = InsertType.Left OrElse insertType = InsertType.Right
+            Dim _after = insertType = InsertType.Right OrElse insertType = InsertType.Bottom
+            Dim _t = Function(r As Rectangle) If(_horz, r, New Rectangle(r.Y, r.X, r.Height, r.Width))
+            If Not baseItem.HasBounds Then
+                Dim _bounded = Items.ToList().Where(Function(i) i.HasBounds).ToList()
+                baseItem.Bounds = New Rectangle(0, _bounded.Select(Function(i) i.Bounds.Bottom).DefaultIfEmpty(0).Max(), Math.Max(400, _bounded.Select(Function(i) i.Bounds.Right).DefaultIfEmpty(0).Max()), 300)
+                baseItem.HasBounds = True
+            End If
+            Dim _s = _t(baseItem.Bounds)
+            Dim _from = baseItem
+            If TypeOf baseItem Is SplitterItem Then
+                _from = If(Items.ToList().FirstOrDefault(Function(i) i IsNot baseItem AndAlso i.HasBounds AndAlso If(_after, _t(i.Bounds).Right = _s.Left, _t(i.Bounds).Left = _s.Right)), baseItem)
+            End If
+            Dim _b = _t(_from.Bounds)
+            Dim _size = If(TypeOf item Is SplitterItem, 6, _b.Width \ 2)
+            Dim _new As Rectangle
+            If _from Is baseItem Then
+                _from.Bounds = _t(New Rectangle(If(_after, _b.X, _b.X + _size), _b.Y, _b.Width - _size, _b.Height))
+                _new = New Rectangle(If(_after, _b.Right - _size, _b.X), _b.Y, _size, _b.Height)
+            Else
+                _from.Bounds = _t(New Rectangle(If(_after, _b.X, _b.X + _size), _b.Y, _b.Width - _size, _b.Height))
+                baseItem.Bounds = _t(New Rectangle(_s.X + If(_after, -_size, _size), _s.Y, _s.Width, _s.Height))
+                _new = New Rectangle(If(_after, _s.Right - _size, _s.X), _s.Y, _size, _s.Height)
+            End If
+            item.Bounds = _t(_new)
+            item.HasBounds = True
+            Items.Insert(Items.IndexOf(baseItem) + If(_after, 1, 0), item)
             Return item
         End Function
 
