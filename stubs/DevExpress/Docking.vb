@@ -410,7 +410,7 @@ Namespace DevExpress.XtraBars.Docking2010.Views.WindowsUI
     Partial Public Class ContentContainerProperties
         Public Property ShowCaption As Utils.DefaultBoolean
         Public Property AllowHtmlDraw As Utils.DefaultBoolean
-        Public Property ItemSize As Integer
+        Public Property ItemSize As XtraEditors.TileItemSize
         Public Property ShowPageHeaders As Utils.DefaultBoolean
         Public Property AllowDrag As Utils.DefaultBoolean
         Public Property ShowGroupText As Utils.DefaultBoolean
@@ -491,12 +491,6 @@ Namespace DevExpress.XtraBars.Docking2010.Views.WindowsUI
         Public Property ShowGroupText As Utils.DefaultBoolean
     End Class
 
-    Partial Public Class TileItemElement
-        Public Property Text As String
-        Public Property Image As Image
-        Public Property TextAlignment As Integer
-        Public Property ImageAlignment As Integer
-    End Class
 
     ''' <summary>A tile: a button on a TileContainer that opens its document or raises Click.</summary>
     Partial Public Class BaseTile
@@ -508,13 +502,15 @@ Namespace DevExpress.XtraBars.Docking2010.Views.WindowsUI
         Public Property Checked As Boolean?
         Public Property ActivationTarget As IContentContainer
         Public ReadOnly Property Properties As New TileProperties
-        Public ReadOnly Property Elements As New List(Of TileItemElement)
+        Public ReadOnly Property Elements As New XtraEditors.TileItemElementCollection
+        Public ReadOnly Property Frames As New XtraEditors.TileItemFrameCollection
+        Public ReadOnly Property Appearances As New XtraEditors.TileItemAppearances
         Public ReadOnly Property AppearanceItem As New Utils.AppearanceObject
         Public Property BackgroundImage As Image
         Public Event Click As TileClickEventHandler
         Public ReadOnly Property Text As String
             Get
-                Return If(Elements.FirstOrDefault()?.Text, Name)
+                Return If(Elements.Cast(Of XtraEditors.TileItemElement)().FirstOrDefault()?.Text, Name)
             End Get
         End Property
         Protected Friend Sub RaiseClick()
@@ -686,8 +682,8 @@ Namespace DevExpress.XtraBars.Docking2010.Views.WindowsUI
                 Dim tiles As New FlowLayoutPanel With {.Dock = DockStyle.Fill, .AutoScroll = True}
                 For Each t In tc.Items.Where(Function(x) x.Visible)
                     Dim tile = t
-                    Dim tb As New Button With {.Text = tile.Text, .Size = New Size(150, 100), .Image = If(tile.Elements.FirstOrDefault()?.Image, Nothing),
-                        .TextImageRelation = TextImageRelation.ImageAboveText, .BackColor = If(tile.AppearanceItem.BackColor.IsEmpty, Color.SteelBlue, tile.AppearanceItem.BackColor), .ForeColor = Color.White}
+                    Dim tb As New Button With {.Text = tile.Text, .Size = New Size(150, 100), .Image = tile.Elements.Cast(Of XtraEditors.TileItemElement)().FirstOrDefault()?.Image,
+                        .TextImageRelation = TextImageRelation.ImageAboveText, .BackColor = If(tile.Appearances.Normal.BackColor.IsEmpty, Color.SteelBlue, tile.Appearances.Normal.BackColor), .ForeColor = Color.White}
                     AddHandler tb.Click, Sub() OnTileClick(tc, tile)
                     tiles.Controls.Add(tb)
                 Next

@@ -108,6 +108,9 @@ Namespace DevExpress.XtraEditors
 
     Partial Public Class TileItemFrame
         Public ReadOnly Property Elements As New TileItemElementCollection
+        Public Property AnimateText As Boolean = True
+        Public Property AnimateImage As Boolean = True
+        Public Property AnimateBackgroundImage As Boolean = True
         Public Property Image As Image
         Public Property Interval As Integer = 3000
         Public Property Animation As TileItemContentAnimationType

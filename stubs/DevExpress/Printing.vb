@@ -222,6 +222,13 @@ Namespace DevExpress.XtraPrinting
             ExportToText(path)
         End Sub
 
+        Public Sub LoadDocument(stream As Stream)
+            Using r As New StreamReader(stream)
+                Lines = r.ReadToEnd().Split({vbCrLf, vbLf}, StringSplitOptions.None).ToList()
+            End Using
+            BuildPages()
+        End Sub
+
         Public Sub LoadDocument(path As String)
             Lines = File.ReadAllLines(path).ToList()
             BuildPages()

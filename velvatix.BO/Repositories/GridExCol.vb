@@ -6,6 +6,7 @@ Namespace BO
     ''' How one grid column shows: its field name, caption (or caption key), format, summary (the grid's summary type
     ''' number: Sum 0, Min 1, Max 2, Count 3, Average 4, None 6), editability, colour, order and visibility.
     ''' </summary>
+    <Serializable()>
     Public Class GridExCol
         Public Name As String = String.Empty
         Public Caption As String = String.Empty
@@ -80,6 +81,7 @@ Namespace BO
     End Class
 
     ''' <summary>An imported document: its header rows and detail rows.</summary>
+    <Serializable()>
     Public Class MasterDetailSet
         Public _master As DataTable
         Public _detail As DataTable

@@ -161,15 +161,14 @@ Namespace BO
             MyBase.New("ColumnSets", "grids")
         End Sub
 
-        Public Sub UploadColumnSet(pCode As String, pColumns As IEnumerable(Of GridExCol))
-            WriteValue(pCode, GridExCol.ToXml(pColumns).ToString())
+        ''' <summary>Stores a column set: a List(Of GridExCol) serialized as base64 text.</summary>
+        Public Sub UploadColumnSet(pCode As String, pColumns As List(Of GridExCol))
+            WriteValue(pCode, pColumns.Base64Serializer())
         End Sub
 
-        ''' <summary>The column set stored under the code; an empty list when none.</summary>
-        Public Function GetColumnSetFromServer(pCode As String) As GridExCol()
-            Dim _s = ReadValue(pCode)
-            If String.IsNullOrEmpty(_s) Then Return New GridExCol() {}
-            Return GridExCol.ListFromXml(XElement.Parse(_s))
+        ''' <summary>The column set stored under the code (base64 text of a List(Of GridExCol)); empty when none.</summary>
+        Public Function GetColumnSetFromServer(pCode As String) As String
+            Return ReadValue(pCode)
         End Function
     End Class
 

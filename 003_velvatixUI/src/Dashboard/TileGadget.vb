@@ -96,7 +96,7 @@ Public Class TileGadget
         ' Any failure while converting the background image is swallowed, so the other settings
         ' are still returned without that element.
         Try
-            Dim back64 As String = TileControl1.BackgroundImage.ToBase64String(Drawing.Imaging.ImageFormat.Png)
+            Dim back64 As String = TileControl1.BackgroundImage.ToBase64String(System.Drawing.Imaging.ImageFormat.Png)
             root.SetElementValue("BackgroundImage", back64)
         Catch ex As Exception
         End Try

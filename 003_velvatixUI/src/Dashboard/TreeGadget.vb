@@ -238,7 +238,7 @@ Public Class TreeGadget
         End If
     End Sub
     Private Sub DecorateGadget()
-        TreeList1.BorderStyle = BorderStyles.NoBorder
+        TreeList1.BorderStyle = DevExpress.XtraEditors.Controls.BorderStyles.NoBorder
         TreeList1.OptionsMenu.EnableFooterMenu = True
         TreeList1.OptionsMenu.EnableColumnMenu = True
         TreeList1.OptionsView.AllowHtmlDrawHeaders = True
@@ -583,7 +583,7 @@ Public Class TreeGadget
             End If
         Catch ex As Exception
             TextLogger.Log(ex)
-            AlertError(Me, ex)
+            ControlExtensions.AlertError(Me, ex)
         End Try
     End Sub
     ''' <summary>

@@ -637,7 +637,7 @@ Partial Public Class velvatixTreeList
             MyUserForm().PrepareAndRunCommand(SelectCommand.CommandText, record)
 
         Catch ex As Exception
-            AlertError(Me, ex)
+            ControlExtensions.AlertError(Me, ex)
         End Try
 
         If e.OldNode Is Nothing Then
@@ -655,7 +655,7 @@ Partial Public Class velvatixTreeList
             MyUserForm().PrepareAndRunCommand(InsertUpdateCommand.CommandText, record)
 
         Catch ex As Exception
-            AlertError(Me, ex)
+            ControlExtensions.AlertError(Me, ex)
         End Try
     End Sub
 
