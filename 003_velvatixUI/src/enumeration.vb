@@ -33,6 +33,8 @@ Public Enum AggregateFunction As Integer
     Count = 3
     None = 6
     Average = 4
+    Min = 1
+    Max = 2
 End Enum
 
 Friend Enum BOEditMode As Integer
@@ -58,6 +60,8 @@ Public Enum LayoutKeeper
     LocalFile
     Entity
     Registry
+    EntityDB
+    SystemRegistry
     NA = 9
 End Enum
 

@@ -41,6 +41,13 @@ Namespace DevExpress.XtraBars
 
     Partial Public Class BarButtonItem
         Inherits BarItem
+        Public Sub New()
+        End Sub
+        ''' <summary>A button of the manager's items with the given caption.</summary>
+        Public Sub New(manager As BarManager, caption As String)
+            Me.Caption = caption
+            manager?.Items.Add(Me)
+        End Sub
     End Class
 
     Partial Public Class BarStaticItem

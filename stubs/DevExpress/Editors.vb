@@ -174,6 +174,19 @@ Namespace DevExpress.XtraEditors
 
         Public Overridable Sub SelectAll()
         End Sub
+        Public Sub BeginUpdate()
+        End Sub
+        Public Sub EndUpdate()
+            ShowValue()
+        End Sub
+        Public Sub UpdateDisplayText()
+            ShowValue()
+        End Sub
+        Public Overridable ReadOnly Property IsPopupOpen As Boolean
+            Get
+                Return False
+            End Get
+        End Property
         Public Overridable Sub Reset()
             EditValue = Nothing
         End Sub
@@ -524,6 +537,27 @@ Namespace DevExpress.XtraEditors
     ''' <summary>A lookup editor over Properties.DataSource with Display/ValueMember.</summary>
     Partial Public Class LookUpEditBase
         Inherits ButtonEdit
+        Implements Utils.Win.IPopupControl
+
+        Public ReadOnly Property PopupWindow As Control Implements Utils.Win.IPopupControl.PopupWindow
+            Get
+                Return _popupWindow
+            End Get
+        End Property
+
+        Public Overrides ReadOnly Property IsPopupOpen As Boolean
+            Get
+                Return _popupWindow IsNot Nothing
+            End Get
+        End Property
+
+        Private Function AllowMouseClick(control As Control, mousePosition As Point) As Boolean Implements Utils.Win.IPopupControl.AllowMouseClick
+            Return True
+        End Function
+
+        Private Sub ClosePopupCore() Implements Utils.Win.IPopupControl.ClosePopup
+            _popupWindow?.Close()
+        End Sub
         Public Event Popup As EventHandler
         Public Event CloseUp As CloseUpEventHandler
         Public Event QueryPopUp As CancelEventHandler
@@ -581,7 +615,7 @@ Namespace DevExpress.XtraEditors
             RaiseEvent QueryPopUp(Me, qe)
             If qe.Cancel Then Return
             Dim p = CType(MyBase.Properties, RepositoryItemLookUpEditBase)
-            Using f As New Form With {.FormBorderStyle = FormBorderStyle.SizableToolWindow, .StartPosition = FormStartPosition.Manual,
+            Using f As New Popup.PopupSearchLookUpEditForm With {.FormBorderStyle = FormBorderStyle.SizableToolWindow, .StartPosition = FormStartPosition.Manual,
                 .Location = PointToScreen(New Point(0, Height)), .Size = If(p.PopupFormSize.IsEmpty, New Size(Math.Max(Width, 300), 250), p.PopupFormSize),
                 .Text = p.NullText}
                 Dim grid As New DataGridView With {.Dock = DockStyle.Fill, .ReadOnly = True, .AllowUserToAddRows = False, .SelectionMode = DataGridViewSelectionMode.FullRowSelect,
@@ -2015,6 +2049,7 @@ Namespace DevExpress.XtraEditors.Repository
         Public Property ShowMenu As Boolean = True
         Public Property ShowZoomSubMenu As DefaultBoolean
         Public Property PictureStoreMode As Integer
+        Public ReadOnly Property Buttons As New EditorButtonCollection
         Public Property CustomHeight As Integer
         ''' <summary>An image from an Image value or image bytes.</summary>
         Public Shared Function ToImage(value As Object) As Image
@@ -2256,6 +2291,7 @@ Namespace DevExpress.XtraEditors.ViewInfo
         Public ReadOnly Property Item As Repository.RepositoryItem
         Public Property Bounds As Rectangle
         Public Property ErrorIconText As String
+        Public Property FillBackground As Boolean
         Public Property ShowErrorIcon As Boolean
         Public Property ErrorIcon As Image
         Public Property EditValue As Object
@@ -2409,5 +2445,12 @@ Namespace DevExpress.XtraEditors.DXErrorProvider
             Me.DataSource = dataSource
             Me.DataMember = dataMember
         End Sub
+    End Class
+End Namespace
+
+Namespace DevExpress.XtraEditors.Popup
+    ''' <summary>The window a lookup editor shows its rows in.</summary>
+    Partial Public Class PopupSearchLookUpEditForm
+        Inherits Form
     End Class
 End Namespace

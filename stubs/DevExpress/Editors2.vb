@@ -465,6 +465,8 @@ Namespace DevExpress.XtraEditors
         Private _dragStart As Integer = -1
 
         Public Property ShowLabels As Boolean = True
+        Public Property BorderStyle As Controls.BorderStyles
+        Public Property VisibleRangeScaleFactor As Double = 1
         Public Property ShowZoomScrollBar As Boolean
         Public Property SelectionType As RangeControlSelectionType
         Public Property AllowRangeSelection As Boolean = True
@@ -580,6 +582,13 @@ Namespace DevExpress.XtraEditors.Controls
         Private ReadOnly _picture As New PictureBox With {.Dock = DockStyle.Fill, .SizeMode = PictureBoxSizeMode.Zoom}
         Private _index As Integer = -1
         Public ReadOnly Property Images As New List(Of Image)
+        Public ReadOnly Property Appearance As New AppearanceObject
+        Public Property StyleController As Object
+        Public Property BorderStyle As BorderStyles
+
+        Public Sub SetCurrentImageIndex(index As Integer)
+            CurrentImageIndex = index
+        End Sub
         Public Property LayoutMode As Utils.Drawing.ImageLayoutMode
         Public Property AllowLooping As Boolean
         Public Property AnimationTime As Integer

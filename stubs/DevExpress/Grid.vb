@@ -169,6 +169,24 @@ Namespace DevExpress.XtraGrid
             MainView.RefreshData()
         End Sub
 
+        Public ReadOnly Property IsSplitGrid As Boolean
+            Get
+                Return TypeOf Parent Is GridSplitContainer
+            End Get
+        End Property
+
+        ''' <summary>Puts the grid into a split container in its place (same parent, dock and bounds).</summary>
+        Public Function CreateSplitContainer() As GridSplitContainer
+            Dim sc As New GridSplitContainer With {.Grid = Me, .Dock = Dock, .Bounds = Bounds}
+            Dim p = Parent
+            If p IsNot Nothing Then
+                p.Controls.Remove(Me)
+                p.Controls.Add(sc)
+            End If
+            sc.Initialize()
+            Return sc
+        End Function
+
         Public Function IsPrintingAvailable() As Boolean
             Return True
         End Function
@@ -1349,7 +1367,7 @@ Namespace DevExpress.XtraGrid.Views.Base
 
     Public Delegate Sub CustomRowCellEditEventHandler(sender As Object, e As CustomRowCellEditEventArgs)
 
-    Partial Public Class BaseHitInfo
+    Partial Public Class BaseHitInfoStandIn
         Public Property HitPoint As Point
         Public Property RowHandle As Integer = Integer.MinValue
         Public Property Column As GridColumn
@@ -2126,5 +2144,12 @@ Namespace DevExpress.XtraGrid
         Public Const InvalidRowHandle As Integer = Integer.MinValue
         Public Const NewItemRowHandle As Integer = Integer.MinValue + 1
         Public Const AutoFilterRowHandle As Integer = Integer.MinValue + 2
+    End Class
+End Namespace
+
+Namespace DevExpress.XtraGrid.Views.Base.ViewInfo
+    ''' <summary>Where a point of a view is: row handle, column, view.</summary>
+    Public Class BaseHitInfo
+        Inherits Global.DevExpress.XtraGrid.Views.Base.BaseHitInfoStandIn
     End Class
 End Namespace

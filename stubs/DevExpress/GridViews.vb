@@ -603,7 +603,7 @@ Namespace DevExpress.XtraGrid.Views.Grid.ViewInfo
     End Enum
 
     Public Class GridHitInfo
-        Inherits BaseHitInfo
+        Inherits Base.ViewInfo.BaseHitInfo
         Public Property HitTest As GridHitTest
         Public ReadOnly Property InRow As Boolean
             Get
@@ -982,6 +982,7 @@ Namespace DevExpress.XtraGrid.Views.Layout
         None = 1
         Card = 2
         Field = 3
+        Solid = 4
     End Enum
 
     Partial Public Class LayoutViewCard
@@ -993,7 +994,7 @@ Namespace DevExpress.XtraGrid.Views.Layout
         Public Property TextVisible As Boolean = True
         Public Property ExpandButtonLocation As Integer
         Public Property CustomizationFormText As String
-        Public Property Padding As Padding
+        Public Property Padding As XtraLayout.Utils.Padding
         Public ReadOnly Property Items As New List(Of Object)
         Public ReadOnly Property AppearanceGroup As New AppearanceObject
     End Class
@@ -1034,7 +1035,7 @@ Namespace DevExpress.XtraGrid.Views.Layout
     End Class
 
     Public Class LayoutViewHitInfo
-        Inherits BaseHitInfo
+        Inherits Base.ViewInfo.BaseHitInfo
         Public Property InCard As Boolean
         Public Property InField As Boolean
         Public Property InFieldValue As Boolean

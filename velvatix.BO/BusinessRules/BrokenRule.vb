@@ -7,7 +7,7 @@ Namespace BO.BusinessRules
         Public Sub New()
         End Sub
 
-        Public Sub New(ParamArray args As Object())
+        Public Sub New(arg0 As Object, ParamArray args As Object())
             Throw New NotImplementedException("BrokenRule: building a broken rule from given values")
         End Sub
 

@@ -3,11 +3,12 @@
 Namespace BO.Forms
 
     Partial Public Class CellInfo
+        Inherits ExcelUIInfo
 
         Public Sub New()
         End Sub
 
-        Public Sub New(ParamArray args As Object())
+        Public Sub New(arg0 As Object, ParamArray args As Object())
             Throw New NotImplementedException("CellInfo: building a cell info from given values")
         End Sub
 

@@ -7,7 +7,7 @@ Namespace BO.Forms
         Public Sub New()
         End Sub
 
-        Public Sub New(ParamArray args As Object())
+        Public Sub New(arg0 As Object, ParamArray args As Object())
             Throw New NotImplementedException("TableRangeInfo: building a table range info from given values")
         End Sub
 

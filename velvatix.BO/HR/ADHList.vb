@@ -8,7 +8,7 @@ Namespace BO.HR
         Public Sub New()
         End Sub
 
-        Public Sub New(ParamArray args As Object())
+        Public Sub New(arg0 As Object, ParamArray args As Object())
             Throw New NotImplementedException("ADHList: building a adhlist from given values")
         End Sub
 

@@ -7,7 +7,7 @@ Namespace BO.LA
         Public Sub New()
         End Sub
 
-        Public Sub New(ParamArray args As Object())
+        Public Sub New(arg0 As Object, ParamArray args As Object())
             Throw New NotImplementedException("J: building a j from given values")
         End Sub
 

@@ -7,7 +7,7 @@ Namespace BO
         Public Sub New()
         End Sub
 
-        Public Sub New(ParamArray args As Object())
+        Public Sub New(arg0 As Object, ParamArray args As Object())
             Throw New NotImplementedException("CONInfo: building a coninfo from given values")
         End Sub
 

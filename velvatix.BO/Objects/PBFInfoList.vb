@@ -8,7 +8,7 @@ Namespace BO
         Public Sub New()
         End Sub
 
-        Public Sub New(ParamArray args As Object())
+        Public Sub New(arg0 As Object, ParamArray args As Object())
             Throw New NotImplementedException("PBFInfoList: building a pbfinfo list from given values")
         End Sub
 

@@ -7,7 +7,7 @@ Namespace BO.PS
         Public Sub New()
         End Sub
 
-        Public Sub New(ParamArray args As Object())
+        Public Sub New(arg0 As Object, ParamArray args As Object())
             Throw New NotImplementedException("VOCA: building a voca from given values")
         End Sub
 

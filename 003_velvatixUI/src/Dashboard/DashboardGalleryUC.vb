@@ -47,7 +47,7 @@ Public Class DashboardGalleryUC : Inherits velvatix.UI.UCBase
     Private Sub DashboardGalleryUC_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Try
             Dim lstdata As New List(Of velvatix.BO.IGalleryItem)
-            For Each layout In DDBInfoList.GetActiveDDBInfoList
+            For Each layout As Object In DDBInfoList.GetActiveDDBInfoList
                 lstdata.Add(layout)
             Next
             ' The saved layout is restored before the items are loaded, so _currentGroups holds
@@ -65,7 +65,7 @@ Public Class DashboardGalleryUC : Inherits velvatix.UI.UCBase
         MyBase.RefreshUCPart()
         Try
             Dim lstdata As New List(Of velvatix.BO.IGalleryItem)
-            For Each layout In DDBInfoList.GetActiveDDBInfoList
+            For Each layout As Object In DDBInfoList.GetActiveDDBInfoList
                 lstdata.Add(layout)
             Next
             Me._gallery.UpdateItems(lstdata, _currentGroups)

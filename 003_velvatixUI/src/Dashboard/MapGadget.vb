@@ -397,7 +397,7 @@ Public Class MapGadget
             Dim returnCmd = _selectionChangedCommand
             ' Every argument written in box brackets, e.g. "[NAME]", is replaced throughout the
             ' command by that attribute from all selected items joined with "|", e.g. "A|B".
-            For Each str In selectionCmds.GetNonEmptyDictionary.Values
+            For Each str As String In selectionCmds.GetNonEmptyDictionary.Values
                 If str.InsideBoxBracket Then
                     Dim replceStr As String = str.RemoveBoxBracket
                     Dim linksField As New List(Of String)

@@ -965,6 +965,7 @@ Namespace Extensions
         ''' This rebuilds column visibility and order from ColSet. It does nothing when ColSet is
         ''' Nothing or when the view has no columns.
         ''' </summary>
+        <System.Runtime.CompilerServices.Extension()>
         Public Sub ArrangeMyColumnsWithLayout(ByRef GridEx1 As DevExpress.XtraGrid.Views.Grid.GridView, ByVal ColSet As IEnumerable(Of GridExCol))
 
             If ColSet Is Nothing Then Exit Sub
@@ -1029,6 +1030,7 @@ Namespace Extensions
 
         End Sub
 
+        <System.Runtime.CompilerServices.Extension()>
         Public Sub DecorateMeWithLayout(ByRef GridEx1 As DevExpress.XtraGrid.Views.Grid.GridView, ByVal ColSet As IEnumerable(Of GridExCol))
             If ColSet Is Nothing Then Exit Sub
             If (GridEx1 Is Nothing OrElse GridEx1.Columns Is Nothing OrElse (GridEx1.Columns IsNot Nothing AndAlso GridEx1.Columns.Count = 0)) Then
@@ -1267,6 +1269,7 @@ Namespace Extensions
                 End Try
             End If
         End Sub
+        <System.Runtime.CompilerServices.Extension()>
         Public Sub ShowSelectColumn(ByRef GridView1 As DevExpress.XtraGrid.Views.Grid.GridView)
             GridView1.OptionsSelection.MultiSelect = True
             GridView1.OptionsSelection.MultiSelectMode = DevExpress.XtraGrid.Views.Grid.GridMultiSelectMode.CheckBoxRowSelect
@@ -1274,6 +1277,7 @@ Namespace Extensions
             GridView1.OptionsSelection.ShowCheckBoxSelectorInGroupRow = DefaultBoolean.True
             GridView1.OptionsSelection.CheckBoxSelectorColumnWidth = 30
         End Sub
+        <System.Runtime.CompilerServices.Extension()>
         Public Sub HideSelectColumn(ByRef GridView1 As DevExpress.XtraGrid.Views.Grid.GridView)
             GridView1.OptionsSelection.MultiSelect = False
             GridView1.OptionsSelection.MultiSelectMode = DevExpress.XtraGrid.Views.Grid.GridMultiSelectMode.CellSelect
@@ -1761,6 +1765,7 @@ Namespace Extensions
 
 #End Region
 
+        <System.Runtime.CompilerServices.Extension()>
         Public Sub UCSheet_InsertDelete(ByVal GridView1 As DevExpress.XtraGrid.Views.Grid.GridView)
 
             GridView1.OptionsBehavior.AllowAddRows = DefaultBoolean.True

@@ -29,6 +29,7 @@ Namespace Extensions
         End Sub
 
 
+        <System.Runtime.CompilerServices.Extension()>
         Public Sub SaveLayout(ByVal PivotGrid As Global.DevExpress.XtraPivotGrid.PivotGridControl, ByVal pLayoutCode As String, Optional ByVal persistent As LayoutKeeper = LayoutKeeper.NA)
             Try
                 ' NA resolves to the module-wide default. Any value other than EntityDB or
@@ -58,6 +59,7 @@ Namespace Extensions
         ''' <param name="pLayoutCode">Layout Code</param>
         ''' <param name="persistent">Layout Repository</param>
         ''' <remarks></remarks>
+        <System.Runtime.CompilerServices.Extension()>
         Public Sub RestoreLayout(ByVal PivotGrid As Global.DevExpress.XtraPivotGrid.PivotGridControl, ByVal pLayoutCode As String, Optional ByVal persistent As LayoutKeeper = LayoutKeeper.NA)
             Try
                 If (persistent = LayoutKeeper.NA) Then persistent = _layoutRepository
@@ -83,6 +85,7 @@ Namespace Extensions
         ''' <param name="pLayoutCode"></param>
         ''' <param name="persistent"></param>
         ''' <remarks></remarks>
+        <System.Runtime.CompilerServices.Extension()>
         Public Sub ResetLayout(ByVal PivotGrid As Global.DevExpress.XtraPivotGrid.PivotGridControl, ByVal pLayoutCode As String, Optional ByVal persistent As LayoutKeeper = LayoutKeeper.NA)
             Try
                 If (persistent = LayoutKeeper.NA) Then persistent = _layoutRepository
@@ -243,6 +246,7 @@ Namespace Extensions
         ''' </summary>
         ''' <param name="PivotGrid"></param>
         ''' <remarks></remarks>
+        <System.Runtime.CompilerServices.Extension()>
         Public Function SaveLayoutToString(ByVal PivotGrid As Global.DevExpress.XtraPivotGrid.PivotGridControl) As String
             Using vMem As New IO.MemoryStream
                 PivotGrid.SaveLayoutToStream(vMem)
@@ -250,6 +254,7 @@ Namespace Extensions
             End Using
         End Function
 
+        <System.Runtime.CompilerServices.Extension()>
         Public Function SaveCollapsedStateToString(ByVal PivotGrid As Global.DevExpress.XtraPivotGrid.PivotGridControl) As String
             ' save collapsed state
             Using vMem As New IO.MemoryStream 'load the stream with the class
@@ -268,6 +273,7 @@ Namespace Extensions
         ''' <param name="PivotGrid"></param>
         ''' <param name="pLayoutString"></param>
         ''' <remarks></remarks>
+        <System.Runtime.CompilerServices.Extension()>
         Public Sub RestoreLayoutFromString(ByVal PivotGrid As Global.DevExpress.XtraPivotGrid.PivotGridControl, ByVal pLayoutString As String)
             ' An empty or whitespace string leaves the current layout untouched.
             If String.IsNullOrWhiteSpace(pLayoutString) Then Exit Sub
@@ -293,6 +299,7 @@ Namespace Extensions
         End Sub
 
 
+        <System.Runtime.CompilerServices.Extension()>
         Public Sub RestoreCollapsedStateFromString(ByVal PivotGrid As Global.DevExpress.XtraPivotGrid.PivotGridControl, ByVal pState As String)
             Try
                 ' A blank string leaves the grid unchanged. Text that is not valid Base64 throws,

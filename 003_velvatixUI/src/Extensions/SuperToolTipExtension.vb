@@ -27,7 +27,7 @@ Namespace Extensions
         v = <tti/>
         v.Add(New XAttribute("type", "title"))
         v.Add(<Text><%= tt.Text %></Text>)
-        v.Add(<Image><%= tt.Image.ToBase64String(Drawing.Imaging.ImageFormat.Png) %></Image>)
+        v.Add(<Image><%= tt.Image.ToBase64String(System.Drawing.Imaging.ImageFormat.Png) %></Image>)
         v.Add(<ImageToTextDistance><%= tt.ImageToTextDistance %></ImageToTextDistance>)
         v.Add(<Font><%= tt.Font.ToText() %></Font>)
         v.Add(<AllowHtmlText><%= tt.AllowHtmlText %></AllowHtmlText>)
@@ -37,7 +37,7 @@ Namespace Extensions
         v = <tti/>
         v.Add(New XAttribute("type", "body"))
         v.Add(<Text><%= tt.Text %></Text>)
-        v.Add(<Image><%= tt.Image.ToBase64String(Drawing.Imaging.ImageFormat.Png) %></Image>)
+        v.Add(<Image><%= tt.Image.ToBase64String(System.Drawing.Imaging.ImageFormat.Png) %></Image>)
         v.Add(<ImageToTextDistance><%= tt.ImageToTextDistance %></ImageToTextDistance>)
         v.Add(<Font><%= tt.Font.ToText() %></Font>)
         v.Add(<AllowHtmlText><%= tt.AllowHtmlText %></AllowHtmlText>)
@@ -54,6 +54,7 @@ Namespace Extensions
       Return Nothing
     End Function
 
+    <System.Runtime.CompilerServices.Extension()>
     Public Function RestoreToolTipFromString(ByVal toolDef As String) As SuperToolTip
       ' Empty input gives Nothing, not an empty tooltip.
       If String.IsNullOrEmpty(toolDef) Then Return Nothing

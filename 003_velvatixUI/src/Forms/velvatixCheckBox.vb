@@ -83,7 +83,7 @@ Namespace Forms
         Friend Sub UpdateControlValue()
             ' Visibility from the conditional format is applied before the value and colours.
             ' MyCellinfo must be set, because it is dereferenced without a check.
-            SetVisibilityBaseOnConditionalFormat(Me, MyCellinfo)
+            FormControlExtrension.SetVisibilityBaseOnConditionalFormat(Me, MyCellinfo)
             Value = MyCellinfo.Text
             ' Colours are overwritten only when the cell has a new conditional format; otherwise
             ' the previous colours stay.
@@ -91,7 +91,7 @@ Namespace Forms
                 Properties.Appearance.BackColor = MyCellinfo.BackColor
                 Properties.Appearance.ForeColor = MyCellinfo.ForeColor
             End If
-            ShowValidationIcon(Me, MyCellinfo)
+            FormControlExtrension.ShowValidationIcon(Me, MyCellinfo)
         End Sub
 
         Private Sub IpbsEditor_UpdateControlValue() Implements IpbsEditor.UpdateControlValue

@@ -299,7 +299,7 @@ Public Class WorkSheetUserForm
             Case "Excel", "ExcelF"
                 Dim retName As String = velvatix.BO.FlexcelRepository.GetReportFileNameWithTimeStamp(String.Format("{0}#{1}", info.PbfCode, info.FormRange), False)
                 Me._workSheet.SaveDocument(retName)
-                Dim pParent As velvatix.UI.Forms.UCBase = Me.GetParent(Of UCBase)()
+                Dim pParent As velvatix.UI.UCBase = Me.GetParent(Of UCBase)()
                 If pParent IsNot Nothing Then
                     pParent.Alert(velvatix.Helper.velvatixCmdArgs.NewFileAlert(retName))
                 Else

@@ -24,12 +24,21 @@ Namespace DevExpress.XtraLayout
         End Sub
     End Class
 
+    ''' <summary>A layout item's caption appearance is an AppearanceObject for the callers (assign, save, restore).</summary>
     Partial Public Class LayoutAppearance
-        Public Sub Assign(source As LayoutAppearance)
+        Inherits DevExpress.Utils.AppearanceObject
+        Public Overloads Sub Assign(source As LayoutAppearance)
             If source Is Nothing Then Return
             Font = source.Font
             ForeColor = source.ForeColor
             BackColor = source.BackColor
         End Sub
+    End Class
+End Namespace
+
+Namespace DevExpress.XtraLayout
+    Partial Public Class LayoutControlItem
+        ''' <summary>Whether the control fills the item's whole client area (no caption space).</summary>
+        Public Property FillControlToClientArea As Boolean
     End Class
 End Namespace

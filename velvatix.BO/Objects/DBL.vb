@@ -1,0 +1,19 @@
+' velvatix.BO core: DBL as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+
+Namespace BO
+
+    Partial Public Class DBL
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(arg0 As Object, ParamArray args As Object())
+            Throw New NotImplementedException("DBL: building a dbl from given values")
+        End Sub
+
+        Public Shared Function DeleteDBL(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("DBL.DeleteDBL: delete dbl")
+        End Function
+    End Class
+
+End Namespace
