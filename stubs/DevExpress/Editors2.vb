@@ -549,18 +549,23 @@ Namespace DevExpress.XtraEditors
         End Sub
     End Class
 
-    ''' <summary>Shows a small line chart of its numeric EditValue (an array of values).</summary>
+    ''' <summary>Shows a small chart of its Data values in the view of its Properties (line, area, bar...).</summary>
     Partial Public Class SparklineEdit
         Inherits BaseEdit
         Public Property Data As Double()
-        Public ReadOnly Property ViewProperties As New Object
+        Protected Overrides Function CreateRepositoryItem() As Repository.RepositoryItem
+            Return New Repository.RepositoryItemSparklineEdit
+        End Function
+        Public Shadows ReadOnly Property Properties As Repository.RepositoryItemSparklineEdit
+            Get
+                Return CType(MyBase.Properties, Repository.RepositoryItemSparklineEdit)
+            End Get
+        End Property
         Protected Overrides Sub OnPaint(e As PaintEventArgs)
             MyBase.OnPaint(e)
             Dim d = If(Data, New Double() {})
             If d.Length < 2 Then Return
-            Dim mn = d.Min(), mx = d.Max(), span = If(mx - mn = 0, 1, mx - mn)
-            Dim pts = d.Select(Function(v, i) New PointF(CSng(i * (Width - 1) / (d.Length - 1)), CSng((Height - 1) * (1 - (v - mn) / span)))).ToArray()
-            e.Graphics.DrawLines(Pens.SteelBlue, pts)
+            Properties.View?.Draw(e.Graphics, ClientRectangle, d)
         End Sub
     End Class
 End Namespace
@@ -642,5 +647,12 @@ Namespace DevExpress.XtraEditors.Controls
         Public Sub EndInit()
             If _index < 0 AndAlso Images.Count > 0 Then CurrentImageIndex = 0
         End Sub
+    End Class
+End Namespace
+
+Namespace DevExpress.XtraEditors.Repository
+    Partial Public Class RepositoryItemSparklineEdit
+        Inherits RepositoryItem
+        Public Property View As DevExpress.Sparkline.SparklineViewBase = New DevExpress.Sparkline.LineSparklineView
     End Class
 End Namespace

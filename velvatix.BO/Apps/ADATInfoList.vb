@@ -16,7 +16,7 @@ Namespace BO.Apps
             Throw New NotImplementedException("ADATInfoList.GetADATInfo: get adatinfo")
         End Function
 
-        Public Shared Function GetADATInfoList(ParamArray args As Object()) As Object
+        Public Shared Function GetADATInfoList(ParamArray args As Object()) As List(Of Object)
             Throw New NotImplementedException("ADATInfoList.GetADATInfoList: get adatinfo list")
         End Function
 

@@ -11,7 +11,11 @@ Namespace BO
             Throw New NotImplementedException("CMDInfo: building a cmdinfo from given values")
         End Sub
 
+        Public Property ButtonName As Object
+
         Public Property CallingPoint As Object
+
+        Public Property CanExecute As Object
 
         Public Shared Property CanRunScript As Object
 
@@ -38,6 +42,10 @@ Namespace BO
         End Function
 
         Public Property GetTemplateName As Object
+
+        Public Property IconName As Object
+
+        Public Property IsSuspended As Object
 
         Public Function Log(ParamArray args As Object()) As Object
             Throw New NotImplementedException("CMDInfo.Log: log")

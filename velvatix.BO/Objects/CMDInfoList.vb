@@ -3,7 +3,7 @@
 Namespace BO
 
     Partial Public Class CMDInfoList
-        Inherits List(Of Object)
+        Inherits List(Of CMDInfo)
 
         Public Sub New()
         End Sub
@@ -20,11 +20,11 @@ Namespace BO
             Throw New NotImplementedException("CMDInfoList.GetCMDInfoByID: get cmdinfo by id")
         End Function
 
-        Public Shared Function GetCMDInfoListByObjType(ParamArray args As Object()) As Object
+        Public Shared Function GetCMDInfoListByObjType(ParamArray args As Object()) As CMDInfoList
             Throw New NotImplementedException("CMDInfoList.GetCMDInfoListByObjType: get cmdinfo list by obj type")
         End Function
 
-        Public Shared Function GetSubCMDInfos(ParamArray args As Object()) As Object
+        Public Shared Function GetSubCMDInfos(ParamArray args As Object()) As CMDInfoList
             Throw New NotImplementedException("CMDInfoList.GetSubCMDInfos: get sub cmdinfos")
         End Function
     End Class

@@ -17,7 +17,7 @@ Namespace BO
             Throw New NotImplementedException("ExcelReader.GetMapFields: get map fields")
         End Function
 
-        Public Property GetNameInfos As Object
+        Public Property GetNameInfos As List(Of Object)
 
         Public Function GetNameInfos_FormControl(ParamArray args As Object()) As Object
             Throw New NotImplementedException("ExcelReader.GetNameInfos_FormControl: get name infos form control")

@@ -12,7 +12,7 @@ Namespace BO
             Throw New NotImplementedException("TMPLInfoList: building a tmplinfo list from given values")
         End Sub
 
-        Public Shared Property GetTMPLInfoList As Object
+        Public Shared Property GetTMPLInfoList As List(Of Object)
     End Class
 
 End Namespace

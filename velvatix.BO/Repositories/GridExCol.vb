@@ -29,6 +29,12 @@ Namespace BO
             Editable = pEditable
         End Sub
 
+        Public Sub New(pName As String, pCaption As String, pEditable As Boolean)
+            Name = pName
+            Caption = pCaption
+            Editable = pEditable
+        End Sub
+
         Public Sub New(pName As String, pCaption As String, pFormat As String, pAggregate As Integer, pEditable As Boolean)
             Name = pName
             Caption = pCaption

@@ -33,7 +33,7 @@ Namespace BO.SQLBuilder
             Throw New NotImplementedException("QD.Extract: extract")
         End Function
 
-        Public Property Filters As Object
+        Public Property Filters As List(Of Object)
 
         Public Shared Function GetQD(ParamArray args As Object()) As Object
             Throw New NotImplementedException("QD.GetQD: get qd")

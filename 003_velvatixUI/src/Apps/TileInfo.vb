@@ -409,7 +409,7 @@ Namespace Apps
                     ElseIf Grp.Group.Count > 1 Then
                         Dim tile As TileInfo = NewTileInfo(Grp.Group(0).row, cols)
                         rs.Add(tile)
-                        For Each item In Grp.Group
+                        For Each item As Object In Grp.Group
                             Dim frame = TileFrameInfo.NewTileFrameInfo(item.row, cols)
                             tile.MyFrames.Add(frame)
                         Next

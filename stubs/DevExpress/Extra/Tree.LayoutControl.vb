@@ -42,3 +42,18 @@ Namespace DevExpress.XtraLayout
         Public Property FillControlToClientArea As Boolean
     End Class
 End Namespace
+
+Namespace DevExpress.XtraLayout
+    ''' <summary>The layout control an item belongs to is a control with a parent.</summary>
+    Partial Public Interface ILayoutControl
+        ReadOnly Property Parent As Control
+    End Interface
+
+    Partial Public Class LayoutControl
+        Private ReadOnly Property ILayoutControl_Parent As Control Implements ILayoutControl.Parent
+            Get
+                Return Parent
+            End Get
+        End Property
+    End Class
+End Namespace
