@@ -77,21 +77,11 @@ Namespace DevExpress.XtraLayout
         ReadOnly Property CustomizationImage As Image
     End Interface
 
-    Public Class AppearanceOptions
-        Public Property UseFont As Boolean
-        Public Property UseForeColor As Boolean
-        Public Property UseBackColor As Boolean
-        Public Property UseTextOptions As Boolean
-        Public Property UseImage As Boolean
-    End Class
-
-    ''' <summary>Caption appearance of an item or group (font and colours are applied to the caption label).</summary>
-    Public Class LayoutAppearance
+    ''' <summary>Caption colours and font (item appearances are AppearanceObject; this one is kept for Extra/Tree.LayoutControl.vb).</summary>
+    Partial Public Class LayoutAppearance
         Public Property Font As Font
         Public Property ForeColor As Color = Color.Empty
         Public Property BackColor As Color = Color.Empty
-        Public ReadOnly Property Options As New AppearanceOptions
-        Public ReadOnly Property TextOptions As New Dictionary(Of String, Object)
     End Class
 
     ''' <summary>Common part of layout items and groups: name, caption, bounds, size limits and visibility.</summary>
@@ -108,7 +98,7 @@ Namespace DevExpress.XtraLayout
 
         Public Property Name As String = String.Empty
         Public Property Tag As Object
-        Public Property TextLocation As Object
+        Public Property TextLocation As DevExpress.Utils.Locations
         Public Property TextSize As Size
         Public Property TextToControlDistance As Integer = 5
         Public Property TextAlignMode As TextAlignModeItem
@@ -123,7 +113,7 @@ Namespace DevExpress.XtraLayout
         Public Property Image As Image
         Public Property Owner As ILayoutControl
         Public Property Parent As LayoutGroup
-        Public ReadOnly Property AppearanceItemCaption As New LayoutAppearance
+        Public ReadOnly Property AppearanceItemCaption As New DevExpress.Utils.AppearanceObject
 
         Public Overridable ReadOnly Property TypeName As String
             Get
@@ -251,7 +241,7 @@ Namespace DevExpress.XtraLayout
         End Sub
 
         Public Overrides Function ToString() As String
-            Return If(String.IsNullOrEmpty(CustomizationFormText), If(String.IsNullOrEmpty(Text), Name, Text), CustomizationFormText)
+            Return {CustomizationFormText, Text, Name, TypeName}.First(Function(t) Not String.IsNullOrEmpty(t))
         End Function
     End Class
 
@@ -267,6 +257,8 @@ Namespace DevExpress.XtraLayout
         Friend ReadOnly CaptionLabel As New Label With {.AutoEllipsis = True, .TextAlign = ContentAlignment.MiddleLeft}
 
         Public Property ControlAlignment As ContentAlignment = ContentAlignment.TopLeft
+        ''' <summary>False: the control keeps its own size inside the item instead of filling it.</summary>
+        Public Property FillControlToClientArea As Boolean = True
 
         Public Property Control As Control
             Get
@@ -318,7 +310,7 @@ Namespace DevExpress.XtraLayout
         Public Property ExpandButtonVisible As Boolean
         Public Property Expanded As Boolean = True
         Public Property DefaultLayoutType As Object
-        Public ReadOnly Property AppearanceGroup As New LayoutAppearance
+        Public ReadOnly Property AppearanceGroup As New DevExpress.Utils.AppearanceObject
 
         Public Property CaptionImage As Image
             Get
@@ -343,27 +335,44 @@ Namespace DevExpress.XtraLayout
             Return AddItem(New LayoutControlItem With {.Text = text, .Control = control, .Name = If(control?.Name, "") & "item"})
         End Function
 
-        ''' <summary>Adds an item beside baseItem: it takes the half of baseItem's place on the insertType side.</summary>
+        ''' <summary>
+        ''' Adds an item beside baseItem, taking half of baseItem's place on the insertType side (a splitter takes a thin
+        ''' strip). Beside a splitter, the item takes half of the item on the splitter's other side, and the splitter moves.
+        ''' </summary>
         Public Function AddItem(item As BaseLayoutItem, baseItem As BaseLayoutItem, insertType As InsertType) As BaseLayoutItem
             If item.Parent IsNot Nothing Then item.Parent.Remove(item)
-            If baseItem IsNot Nothing AndAlso Items.Contains(baseItem) Then
-                Dim _b = baseItem.Bounds
-                Select Case insertType
-                    Case InsertType.Left, InsertType.Right
-                        Dim _w = _b.Width \ 2
-                        baseItem.Bounds = New Rectangle(If(insertType = InsertType.Right, _b.X, _b.X + _w), _b.Y, _b.Width - _w, _b.Height)
-                        item.Bounds = New Rectangle(If(insertType = InsertType.Right, _b.X + _b.Width - _w, _b.X), _b.Y, _w, _b.Height)
-                    Case Else
-                        Dim _h = _b.Height \ 2
-                        baseItem.Bounds = New Rectangle(_b.X, If(insertType = InsertType.Bottom, _b.Y, _b.Y + _h), _b.Width, _b.Height - _h)
-                        item.Bounds = New Rectangle(_b.X, If(insertType = InsertType.Bottom, _b.Y + _b.Height - _h, _b.Y), _b.Width, _h)
-                End Select
-                item.HasBounds = True
-                Items.Insert(Items.IndexOf(baseItem) + If(insertType = InsertType.Right OrElse insertType = InsertType.Bottom, 1, 0), item)
-            Else
+            If baseItem Is Nothing OrElse Not Items.Contains(baseItem) Then
                 item.HasBounds = False
                 Items.Add(item)
+                Return item
             End If
+            Dim _horz = insertType = InsertType.Left OrElse insertType = InsertType.Right
+            Dim _after = insertType = InsertType.Right OrElse insertType = InsertType.Bottom
+            Dim _t = Function(r As Rectangle) If(_horz, r, New Rectangle(r.Y, r.X, r.Height, r.Width))
+            If Not baseItem.HasBounds Then
+                Dim _bounded = Items.ToList().Where(Function(i) i.HasBounds).ToList()
+                baseItem.Bounds = New Rectangle(0, _bounded.Select(Function(i) i.Bounds.Bottom).DefaultIfEmpty(0).Max(), Math.Max(400, _bounded.Select(Function(i) i.Bounds.Right).DefaultIfEmpty(0).Max()), 300)
+                baseItem.HasBounds = True
+            End If
+            Dim _s = _t(baseItem.Bounds)
+            Dim _from = baseItem
+            If TypeOf baseItem Is SplitterItem Then
+                _from = If(Items.ToList().FirstOrDefault(Function(i) i IsNot baseItem AndAlso i.HasBounds AndAlso If(_after, _t(i.Bounds).Right = _s.Left, _t(i.Bounds).Left = _s.Right)), baseItem)
+            End If
+            Dim _b = _t(_from.Bounds)
+            Dim _size = If(TypeOf item Is SplitterItem, 6, _b.Width \ 2)
+            Dim _new As Rectangle
+            If _from Is baseItem Then
+                _from.Bounds = _t(New Rectangle(If(_after, _b.X, _b.X + _size), _b.Y, _b.Width - _size, _b.Height))
+                _new = New Rectangle(If(_after, _b.Right - _size, _b.X), _b.Y, _size, _b.Height)
+            Else
+                _from.Bounds = _t(New Rectangle(If(_after, _b.X, _b.X + _size), _b.Y, _b.Width - _size, _b.Height))
+                baseItem.Bounds = _t(New Rectangle(_s.X + If(_after, -_size, _size), _s.Y, _s.Width, _s.Height))
+                _new = New Rectangle(If(_after, _s.Right - _size, _s.X), _s.Y, _size, _s.Height)
+            End If
+            item.Bounds = _t(_new)
+            item.HasBounds = True
+            Items.Insert(Items.IndexOf(baseItem) + If(_after, 1, 0), item)
             Return item
         End Function
 
@@ -373,6 +382,10 @@ Namespace DevExpress.XtraLayout
 
         Public Function AddGroup(text As String) As LayoutControlGroup
             Return AddItem(New LayoutControlGroup With {.Text = text, .Name = text})
+        End Function
+
+        Public Function AddGroup(group As LayoutGroup) As LayoutGroup
+            Return AddItem(group)
         End Function
 
         Public Function AddGroup(group As LayoutGroup, baseItem As BaseLayoutItem, insertType As InsertType) As LayoutGroup
@@ -402,7 +415,7 @@ Namespace DevExpress.XtraLayout
     End Class
 
     ''' <summary>The items of a group; For Each yields Object (late-bound members such as item.Control work).</summary>
-    Public Class LayoutGroupItemCollection
+    Partial Public Class LayoutGroupItemCollection
         Implements IEnumerable
 
         Private ReadOnly _group As LayoutGroup
@@ -472,7 +485,7 @@ Namespace DevExpress.XtraLayout
     End Class
 
     ''' <summary>All items of a layout control (nested ones included, hidden ones too); For Each yields Object.</summary>
-    Public Class ReadOnlyItemCollection
+    Partial Public Class ReadOnlyItemCollection
         Implements IEnumerable
 
         Private ReadOnly _list As List(Of BaseLayoutItem)
@@ -502,27 +515,26 @@ Namespace DevExpress.XtraLayout
         End Function
     End Class
 
-    Public Class LayoutHitInfo
+    Partial Public Class LayoutHitInfo
         Public Property Item As BaseLayoutItem
         Public Property HitPoint As Point
     End Class
 
-    Public Class PopupMenuShowingEventArgs
+    Partial Public Class PopupMenuShowingEventArgs
         Inherits EventArgs
-        Public Sub New(menu As Object, hitInfo As LayoutHitInfo, point As Point)
+        Public Sub New(menu As DevExpress.Utils.Menu.DXPopupMenu, hitInfo As LayoutHitInfo, point As Point)
             Me.Menu = menu
             Me.HitInfo = hitInfo
             Me.Point = point
         End Sub
-        ''' <summary>The menu (a DXPopupMenu) the handlers fill.</summary>
-        Public Property Menu As Object
+        Public Property Menu As DevExpress.Utils.Menu.DXPopupMenu
         Public ReadOnly Property HitInfo As LayoutHitInfo
         Public ReadOnly Property Point As Point
         Public Property Allow As Boolean = True
     End Class
     Public Delegate Sub PopupMenuShowingEventHandler(sender As Object, e As PopupMenuShowingEventArgs)
 
-    Public Class OptionsCustomizationForm
+    Partial Public Class OptionsCustomizationForm
         Public Property DesignTimeCustomizationFormPositionAndSize As Rectangle
         Public Property ShowPropertyGrid As Boolean
         Public Property ShowLoadButton As Boolean = True
@@ -533,7 +545,7 @@ Namespace DevExpress.XtraLayout
         Public Property AllowHandleDeleteKey As Boolean = True
     End Class
 
-    Public Class OptionsSerialization
+    Partial Public Class OptionsSerialization
         Public Property DiscardOldItems As Boolean
         Public Property RestoreAppearanceItemCaption As Boolean
         Public Property RestoreAppearanceTabPage As Boolean
@@ -551,7 +563,7 @@ Namespace DevExpress.XtraLayout
         Public Property RestoreTextToControlDistance As Boolean
     End Class
 
-    Public Class OptionsView
+    Partial Public Class OptionsView
         Public Property UseDefaultDragAndDropRendering As Boolean = True
         Public Property AllowItemSkinning As Boolean = True
         Public Property ShareLookAndFeelWithChildren As Boolean = True
@@ -560,12 +572,12 @@ Namespace DevExpress.XtraLayout
         Public Property HighlightFocusedItem As Boolean
     End Class
 
-    Public Class OptionsItemText
+    Partial Public Class OptionsItemText
         Public Property TextAlignMode As Object
         Public Property TextToControlDistance As Integer = 5
     End Class
 
-    Public Class OptionsFocus
+    Partial Public Class OptionsFocus
         Public Property EnableAutoTabOrder As Boolean = True
     End Class
 

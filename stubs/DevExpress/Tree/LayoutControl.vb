@@ -8,7 +8,7 @@ Imports DevExpress.XtraLayout.Utils
 Namespace DevExpress.XtraLayout
 
     ''' <summary>Object shown in the customization form's property grid in place of a layout item (WrappedObject).</summary>
-    Public Class BasePropertyGridObjectWrapper
+    Partial Public Class BasePropertyGridObjectWrapper
         <Browsable(False)>
         Public Property WrappedObject As Object
         Public Overridable Function Clone() As BasePropertyGridObjectWrapper
@@ -180,15 +180,9 @@ Namespace DevExpress.XtraLayout
         ''' <summary>Raises PopupMenuShowing for an item and shows the menu (a DXPopupMenu) the handlers filled.</summary>
         Friend Sub ShowMenu(pt As Point, item As BaseLayoutItem)
             If Not AllowCustomizationMenu Then Return
-            Dim _menuType = [GetType]().Assembly.GetType("DevExpress.Utils.Menu.DXPopupMenu")
-            Dim _e As New PopupMenuShowingEventArgs(If(_menuType Is Nothing, Nothing, Activator.CreateInstance(_menuType)), New LayoutHitInfo With {.Item = item, .HitPoint = pt}, pt)
+            Dim _e As New PopupMenuShowingEventArgs(New DevExpress.Utils.Menu.DXPopupMenu, New LayoutHitInfo With {.Item = item, .HitPoint = pt}, pt)
             RaiseEvent PopupMenuShowing(Me, _e)
-            If _e.Allow AndAlso _e.Menu IsNot Nothing Then
-                Try
-                    _e.Menu.ShowPopup(Me, pt)
-                Catch ex As MissingMemberException
-                End Try
-            End If
+            If _e.Allow AndAlso _e.Menu IsNot Nothing AndAlso _e.Menu.Items.Count > 0 Then _e.Menu.ShowPopup(Me, pt)
         End Sub
 
         Private Function ItemAt(pt As Point) As BaseLayoutItem
@@ -274,7 +268,7 @@ Namespace DevExpress.XtraLayout
         End Function
 
         Private Shared Function TopText(item As BaseLayoutItem) As Boolean
-            Return item.TextLocation IsNot Nothing AndAlso item.TextLocation.ToString() = "Top"
+            Return item.TextLocation = DevExpress.Utils.Locations.Top
         End Function
 
         ''' <summary>Gives bounds to the group's items that have none (below the others) and returns the group's height.</summary>
@@ -345,8 +339,9 @@ Namespace DevExpress.XtraLayout
                 If _item.TextVisible AndAlso (_item.Control IsNot Nothing OrElse TypeOf _item Is SimpleLabelItem) Then
                     Dim _label = _item.CaptionLabel
                     _label.Text = _item.Text
-                    If _item.AppearanceItemCaption.Font IsNot Nothing Then _label.Font = _item.AppearanceItemCaption.Font
-                    If _item.AppearanceItemCaption.ForeColor <> Color.Empty Then _label.ForeColor = _item.AppearanceItemCaption.ForeColor
+                    Dim _app = _item.AppearanceItemCaption
+                    If _app.Options.UseFont AndAlso _app.Font IsNot Nothing Then _label.Font = _app.Font
+                    If _app.ForeColor <> Color.Empty Then _label.ForeColor = _app.ForeColor
                     If _item.Control Is Nothing Then
                         _label.Bounds = _r
                     ElseIf TopText(_item) Then
@@ -361,6 +356,7 @@ Namespace DevExpress.XtraLayout
                 End If
                 If _item.Control IsNot Nothing Then
                     If _item.Control.Parent IsNot Me Then Controls.Add(_item.Control)
+                    If Not _item.FillControlToClientArea Then _r.Size = New Size(Math.Min(_r.Width, _item.Control.Width), Math.Min(_r.Height, _item.Control.Height))
                     _item.Control.Bounds = _r
                     _item.Control.Visible = True
                 End If

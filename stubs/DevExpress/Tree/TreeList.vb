@@ -36,12 +36,30 @@ Namespace DevExpress.XtraTreeList
         NodeCheckBox = 8
     End Enum
 
-    Public Class TreeListOptionsView
+    Partial Public Class TreeListOptionsView
+        Private _showCheckBoxes As Boolean
         Public Property ShowCheckBoxes As Boolean
+            Get
+                Return _showCheckBoxes
+            End Get
+            Set(value As Boolean)
+                _showCheckBoxes = value
+                Changed?.Invoke()
+            End Set
+        End Property
         Public Property ShowIndicator As Boolean = True
         Public Property ShowHorzLines As Boolean = True
         Public Property ShowVertLines As Boolean = True
-        Public Property ShowColumns As Boolean = True
+        Private _showColumns As Boolean = True
+        Public Property ShowColumns As Boolean
+            Get
+                Return _showColumns
+            End Get
+            Set(value As Boolean)
+                _showColumns = value
+                Changed?.Invoke()
+            End Set
+        End Property
         Public Property ShowRoot As Boolean = True
         Public Property ShowSummaryFooter As Boolean
         Public Property AllowHtmlDrawHeaders As Boolean
@@ -56,8 +74,18 @@ Namespace DevExpress.XtraTreeList
         End Sub
     End Class
 
-    Public Class TreeListOptionsBehavior
-        Public Property Editable As Boolean = True
+    Partial Public Class TreeListOptionsBehavior
+        Private _editable As Boolean = True
+        Public Property Editable As Boolean
+            Get
+                Return _editable
+            End Get
+            Set(value As Boolean)
+                _editable = value
+                Changed?.Invoke()
+            End Set
+        End Property
+        Friend Changed As Action
         Public Property AutoPopulateColumns As Boolean = True
         Public Property PopulateServiceColumns As Boolean
         Public Property EnableFiltering As Boolean
@@ -66,27 +94,37 @@ Namespace DevExpress.XtraTreeList
         Public Property AllowExpandOnDblClick As Boolean = True
     End Class
 
-    Public Class TreeListOptionsFind
+    Partial Public Class TreeListOptionsFind
+        Private _alwaysVisible As Boolean
         Public Property AlwaysVisible As Boolean
+            Get
+                Return _alwaysVisible
+            End Get
+            Set(value As Boolean)
+                _alwaysVisible = value
+                Changed?.Invoke()
+            End Set
+        End Property
+        Friend Changed As Action
         Public Property AllowFindPanel As Boolean = True
     End Class
 
-    Public Class TreeListOptionsFilter
+    Partial Public Class TreeListOptionsFilter
         Public Property FilterMode As FilterMode
     End Class
 
-    Public Class TreeListOptionsMenu
+    Partial Public Class TreeListOptionsMenu
         Public Property EnableFooterMenu As Boolean = True
         Public Property EnableColumnMenu As Boolean = True
         Public Property EnableNodeMenu As Boolean = True
     End Class
 
-    Public Class TreeListOptionsSelection
+    Partial Public Class TreeListOptionsSelection
         Public Property MultiSelect As Boolean
         Public Property EnableAppearanceFocusedCell As Boolean = True
     End Class
 
-    Public Class TreeListOptionsLayout
+    Partial Public Class TreeListOptionsLayout
         Public Property StoreAppearance As Boolean
         Public Property StoreAllOptions As Boolean
         Public Property AddNewColumns As Boolean = True
@@ -94,7 +132,7 @@ Namespace DevExpress.XtraTreeList
     End Class
 
     ''' <summary>What lies under a point of the tree list: node, column and the kind of place.</summary>
-    Public Class TreeListHitInfo
+    Partial Public Class TreeListHitInfo
         Public Property Node As TreeListNode
         Public Property Column As TreeListColumn
         Public Property HitInfoType As HitInfoType
@@ -105,7 +143,7 @@ Namespace DevExpress.XtraTreeList
         End Property
     End Class
 
-    Public Class NodeEventArgs
+    Partial Public Class NodeEventArgs
         Inherits EventArgs
         Public Sub New(node As TreeListNode)
             Me.Node = node
@@ -114,7 +152,7 @@ Namespace DevExpress.XtraTreeList
     End Class
     Public Delegate Sub NodeEventHandler(sender As Object, e As NodeEventArgs)
 
-    Public Class FocusedNodeChangedEventArgs
+    Partial Public Class FocusedNodeChangedEventArgs
         Inherits NodeEventArgs
         Public Sub New(oldNode As TreeListNode, node As TreeListNode)
             MyBase.New(node)
@@ -124,7 +162,7 @@ Namespace DevExpress.XtraTreeList
     End Class
     Public Delegate Sub FocusedNodeChangedEventHandler(sender As Object, e As FocusedNodeChangedEventArgs)
 
-    Public Class CheckNodeEventArgs
+    Partial Public Class CheckNodeEventArgs
         Inherits NodeEventArgs
         Public Sub New(node As TreeListNode, prevState As CheckState, state As CheckState)
             MyBase.New(node)
@@ -137,7 +175,7 @@ Namespace DevExpress.XtraTreeList
     End Class
     Public Delegate Sub CheckNodeEventHandler(sender As Object, e As CheckNodeEventArgs)
 
-    Public Class CellValueChangedEventArgs
+    Partial Public Class CellValueChangedEventArgs
         Inherits NodeEventArgs
         Public Sub New(node As TreeListNode, column As TreeListColumn, value As Object)
             MyBase.New(node)
@@ -149,7 +187,7 @@ Namespace DevExpress.XtraTreeList
     End Class
     Public Delegate Sub CellValueChangedEventHandler(sender As Object, e As CellValueChangedEventArgs)
 
-    Public Class ValidateNodeEventArgs
+    Partial Public Class ValidateNodeEventArgs
         Inherits NodeEventArgs
         Public Sub New(node As TreeListNode)
             MyBase.New(node)
@@ -159,7 +197,7 @@ Namespace DevExpress.XtraTreeList
     End Class
     Public Delegate Sub ValidateNodeEventHandler(sender As Object, e As ValidateNodeEventArgs)
 
-    Public Class GetNodeDisplayValueEventArgs
+    Partial Public Class GetNodeDisplayValueEventArgs
         Inherits NodeEventArgs
         Public Sub New(node As TreeListNode, column As TreeListColumn, value As Object)
             MyBase.New(node)
@@ -171,20 +209,20 @@ Namespace DevExpress.XtraTreeList
     End Class
     Public Delegate Sub GetNodeDisplayValueEventHandler(sender As Object, e As GetNodeDisplayValueEventArgs)
 
-    ''' <summary>Per-cell style: Appearance is the cell's appearance object (BackColor, ForeColor, Font are applied).</summary>
-    Public Class GetCustomNodeCellStyleEventArgs
+    ''' <summary>Per-cell style: the colours and font a handler sets on Appearance are applied to the cell.</summary>
+    Partial Public Class GetCustomNodeCellStyleEventArgs
         Inherits NodeEventArgs
-        Public Sub New(node As TreeListNode, column As TreeListColumn, appearance As Object)
+        Public Sub New(node As TreeListNode, column As TreeListColumn, appearance As DevExpress.Utils.AppearanceObject)
             MyBase.New(node)
             Me.Column = column
             Me.Appearance = appearance
         End Sub
         Public ReadOnly Property Column As TreeListColumn
-        Public ReadOnly Property Appearance As Object
+        Public ReadOnly Property Appearance As DevExpress.Utils.AppearanceObject
     End Class
     Public Delegate Sub GetCustomNodeCellStyleEventHandler(sender As Object, e As GetCustomNodeCellStyleEventArgs)
 
-    Public Class CustomDrawNodeCellEventArgs
+    Partial Public Class CustomDrawNodeCellEventArgs
         Inherits NodeEventArgs
         Public Sub New(node As TreeListNode, column As TreeListColumn, graphics As Graphics, bounds As Rectangle, cellText As String)
             MyBase.New(node)
@@ -198,12 +236,12 @@ Namespace DevExpress.XtraTreeList
         Public ReadOnly Property Bounds As Rectangle
         Public Property CellText As String
         Public Property Handled As Boolean
-        ''' <summary>The cell's editor view info (error icon, text); the stand-in keeps whatever a handler puts here.</summary>
-        Public Property EditViewInfo As Object
+        ''' <summary>The cell's editor view info: an error icon a handler sets on it is drawn in the cell.</summary>
+        Public Property EditViewInfo As XtraEditors.ViewInfo.BaseEditViewInfo
     End Class
     Public Delegate Sub CustomDrawNodeCellEventHandler(sender As Object, e As CustomDrawNodeCellEventArgs)
 
-    Public Class PopupMenuShowingEventArgs
+    Partial Public Class PopupMenuShowingEventArgs
         Inherits EventArgs
         Public Sub New(menu As Menu.TreeListMenu, point As Point, hitInfo As TreeListHitInfo)
             Me.Menu = menu
@@ -225,12 +263,14 @@ Namespace DevExpress.XtraTreeList
     <DefaultEvent("FocusedNodeChanged")>
     Partial Public Class TreeList
         Inherits Control
-        Implements ISupportInitialize
+        Implements ISupportInitialize, XtraPrinting.IPrintable
 
         Friend ReadOnly Grid As New DataGridView With {.Dock = DockStyle.Fill, .AllowUserToAddRows = False,
             .AllowUserToDeleteRows = False, .RowHeadersVisible = False, .SelectionMode = DataGridViewSelectionMode.CellSelect,
             .MultiSelect = False, .BackgroundColor = SystemColors.Window, .AllowUserToResizeRows = False,
             .EditMode = DataGridViewEditMode.EditOnKeystrokeOrF2}
+        ''' <summary>The find panel (OptionsFind.AlwaysVisible): shows only nodes whose text, or a child's, contains its text.</summary>
+        Friend ReadOnly FindBox As New TextBox With {.Dock = DockStyle.Top, .Visible = False}
         Private ReadOnly _checkColumn As New DataGridViewCheckBoxColumn With {.Name = "__check", .HeaderText = "", .Width = 24, .ThreeState = True}
         Private _dataSource As Object
         Private _records As IList
@@ -243,8 +283,14 @@ Namespace DevExpress.XtraTreeList
 
         Public Sub New()
             Nodes = New TreeListNodes(Me, Nothing)
+            OptionsView.Changed = AddressOf RefreshView
+            OptionsBehavior.Changed = AddressOf RefreshView
+            OptionsFind.Changed = AddressOf RefreshView
             Columns = New TreeListColumnCollection(Me)
             Controls.Add(Grid)
+            Controls.Add(FindBox)
+            AddHandler FindBox.TextChanged, Sub() RefreshView()
+            AddHandler Grid.ColumnHeaderMouseClick, AddressOf Grid_ColumnHeaderMouseClick
             AddHandler Grid.CellContentClick, AddressOf Grid_CellContentClick
             AddHandler Grid.CellMouseDown, AddressOf Grid_CellMouseDown
             AddHandler Grid.CurrentCellChanged, AddressOf Grid_CurrentCellChanged
@@ -259,7 +305,7 @@ Namespace DevExpress.XtraTreeList
             AddHandler Grid.MouseDoubleClick, Sub(s, e)
                                                   Dim _e = ToMe(e)
                                                   OnMouseDoubleClick(_e)
-                                                  OnDoubleClick(_e)
+                                                  OnDoubleClick(New DevExpress.Utils.DXMouseEventArgs(_e.Button, _e.Clicks, _e.X, _e.Y, _e.Delta))
                                               End Sub
         End Sub
 
@@ -278,15 +324,10 @@ Namespace DevExpress.XtraTreeList
         Public ReadOnly Property OptionsSelection As New TreeListOptionsSelection
         Public ReadOnly Property OptionsLayout As New TreeListOptionsLayout
         ''' <summary>In-place editors the columns use (ColumnEdit).</summary>
-        Public ReadOnly Property RepositoryItems As New List(Of Object)
+        Public ReadOnly Property RepositoryItems As New XtraEditors.Repository.RepositoryItemCollection
         Public Property RootValue As Object
         Public Property BestFitVisibleOnly As Boolean
         Public Property DataMember As String = String.Empty
-        Public Property MenuManager As Object
-        Public Property StateImageList As Object
-        Public Property SelectImageList As Object
-        Public Property ImageIndexFieldName As String = String.Empty
-        Public Property ActiveFilterString As String = String.Empty
 
         Public Property BorderStyle As XtraEditors.Controls.BorderStyles
             Get
@@ -334,12 +375,6 @@ Namespace DevExpress.XtraTreeList
         Private Sub Source_ListChanged(sender As Object, e As ListChangedEventArgs)
             If e.ListChangedType <> ListChangedType.ItemChanged Then RefreshDataSource() Else RefreshView()
         End Sub
-
-        Public ReadOnly Property IsLoading As Boolean
-            Get
-                Return _updates > 0
-            End Get
-        End Property
 
         ''' <summary>Number of nodes at all levels.</summary>
         Public ReadOnly Property AllNodesCount As Integer
@@ -399,11 +434,6 @@ Namespace DevExpress.XtraTreeList
             End Set
         End Property
 
-        Public ReadOnly Property Selection As List(Of TreeListNode)
-            Get
-                Return If(_focusedNode Is Nothing, New List(Of TreeListNode), New List(Of TreeListNode) From {_focusedNode})
-            End Get
-        End Property
 #End Region
 
 #Region "Events"
@@ -418,11 +448,10 @@ Namespace DevExpress.XtraTreeList
         Public Event CustomDrawNodeCell As CustomDrawNodeCellEventHandler
         Public Event BeforeCheckNode As CheckNodeEventHandler
         Public Event AfterCheckNode As NodeEventHandler
-        Public Event BeforeExpand As NodeEventHandler
         Public Event AfterExpand As NodeEventHandler
         Public Event AfterCollapse As NodeEventHandler
-        ''' <summary>Raised when an edited value cannot be stored (e: exception and ExceptionMode).</summary>
-        Public Event InvalidValueException As EventHandler
+        ''' <summary>Raised when an edited value cannot be stored; ExceptionMode DisplayError (default) shows ErrorText.</summary>
+        Public Event InvalidValueException As XtraEditors.Controls.InvalidValueExceptionEventHandler
 #End Region
 
 #Region "Data"
@@ -432,7 +461,11 @@ Namespace DevExpress.XtraTreeList
         End Function
 
         Private Function RecordProperties() As PropertyDescriptorCollection
-            Return ListBindingHelper.GetListItemProperties(_dataSource, DataMember, Nothing)
+            Dim _list = RecordList()
+            If TypeOf _list Is ITypedList Then Return CType(_list, ITypedList).GetItemProperties(Nothing)
+            If _list IsNot Nothing AndAlso _list.Count > 0 AndAlso _list(0) IsNot Nothing Then Return TypeDescriptor.GetProperties(_list(0))
+            Dim _type = ListBindingHelper.GetListItemType(If(_list, _dataSource))
+            Return If(_type Is Nothing, Nothing, TypeDescriptor.GetProperties(_type))
         End Function
 
         ''' <summary>Value of a field of a data record (DataRowView column or object property).</summary>
@@ -542,15 +575,6 @@ Namespace DevExpress.XtraTreeList
             Return node?.Record
         End Function
 
-        Public Function GetNodeByVisibleIndex(index As Integer) As TreeListNode
-            Return If(index >= 0 AndAlso index < Grid.Rows.Count, TryCast(Grid.Rows(index).Tag, TreeListNode), Nothing)
-        End Function
-
-        Public Function GetVisibleIndexByNode(node As TreeListNode) As Integer
-            Dim _row = RowOf(node)
-            Return If(_row Is Nothing, -1, _row.Index)
-        End Function
-
         ''' <summary>The node of the data record at this index of the data source (node.Id).</summary>
         Public Function FindNodeByID(id As Integer) As TreeListNode
             Dim _found As TreeListNode = Nothing
@@ -576,16 +600,6 @@ Namespace DevExpress.XtraTreeList
             NodesIterator.DoOperation(Sub(n) If n.Checked Then _list.Add(n))
             Return _list
         End Function
-
-        Public Sub CheckAll()
-            NodesIterator.DoOperation(Sub(n) n.CheckStateCore = CheckState.Checked)
-            RefreshView()
-        End Sub
-
-        Public Sub UncheckAll()
-            NodesIterator.DoOperation(Sub(n) n.CheckStateCore = CheckState.Unchecked)
-            RefreshView()
-        End Sub
 
         ''' <summary>Removes the node's record (and its children's) from the data source.</summary>
         Public Sub DeleteNode(node As TreeListNode)
@@ -620,22 +634,6 @@ Namespace DevExpress.XtraTreeList
         Public Sub EndUpdate()
             If _updates > 0 Then _updates -= 1
             If _updates = 0 Then RefreshView()
-        End Sub
-
-        Public Sub BeginUnboundLoad()
-            BeginUpdate()
-        End Sub
-
-        Public Sub EndUnboundLoad()
-            EndUpdate()
-        End Sub
-
-        Public Sub LayoutChanged()
-            RefreshView()
-        End Sub
-
-        Public Sub RefreshNode(node As TreeListNode)
-            RefreshView()
         End Sub
 
         Public Overrides Sub Refresh()
@@ -682,15 +680,14 @@ Namespace DevExpress.XtraTreeList
                 Grid.SuspendLayout()
                 Grid.Rows.Clear()
                 Grid.ColumnHeadersVisible = OptionsView.ShowColumns
+                FindBox.Visible = OptionsFind.AlwaysVisible
                 Grid.RowHeadersVisible = OptionsView.ShowIndicator
                 Grid.CellBorderStyle = If(OptionsView.ShowHorzLines, DataGridViewCellBorderStyle.Single, DataGridViewCellBorderStyle.None)
                 Dim _wanted = VisibleColumns
                 If Not Grid.Columns.Contains(_checkColumn) Then Grid.Columns.Add(_checkColumn)
                 _checkColumn.Visible = OptionsView.ShowCheckBoxes
-                _checkColumn.DisplayIndex = 0
-                For Each _gc In Grid.Columns.Cast(Of DataGridViewColumn).Where(Function(c) c IsNot _checkColumn AndAlso Not _wanted.Contains(TryCast(c.Tag, TreeListColumn))).ToList()
-                    Grid.Columns.Remove(_gc)
-                Next
+                Dim _shown = Grid.Columns.Cast(Of DataGridViewColumn).Where(Function(c) c IsNot _checkColumn).ToList()
+                If Not _shown.Select(Function(c) c.Tag).SequenceEqual(_wanted) Then _shown.ForEach(Sub(c) Grid.Columns.Remove(c))
                 For i = 0 To _wanted.Count - 1
                     Dim _tc = _wanted(i)
                     Dim _gc = Grid.Columns.Cast(Of DataGridViewColumn).FirstOrDefault(Function(c) c.Tag Is _tc)
@@ -702,7 +699,6 @@ Namespace DevExpress.XtraTreeList
                     _gc.Width = Math.Max(_tc.Width, 5)
                     _gc.ToolTipText = _tc.ToolTip
                     _gc.ReadOnly = Not (OptionsBehavior.Editable AndAlso _tc.OptionsColumn.AllowEdit AndAlso Not _tc.OptionsColumn.ReadOnly)
-                    _gc.DisplayIndex = i + 1
                 Next
                 Dim _rows As New List(Of DataGridViewRow)
                 AddRows(Nodes, _rows)
@@ -718,9 +714,26 @@ Namespace DevExpress.XtraTreeList
             End Try
         End Sub
 
+        ''' <summary>True when the node or one of its descendants shows the find panel's text.</summary>
+        Private Function MatchesFind(node As TreeListNode) As Boolean
+            Dim _text = FindBox.Text.Trim()
+            If Not FindBox.Visible OrElse _text = "" Then Return True
+            If VisibleColumns.Any(Function(c) node.GetDisplayText(c).IndexOf(_text, StringComparison.CurrentCultureIgnoreCase) >= 0) Then Return True
+            Return node.Nodes.Any(AddressOf MatchesFind)
+        End Function
+
         Private Sub AddRows(list As TreeListNodes, rows As List(Of DataGridViewRow))
-            For Each _n In list
-                If Not _n.Visible Then Continue For
+            Dim _sort = Columns.FirstOrDefault(Function(c) c.SortOrder <> SortOrder.None)
+            Dim _nodes As IEnumerable(Of TreeListNode) = list
+            If _sort IsNot Nothing Then
+                Dim _key = Function(n As TreeListNode) As IComparable
+                               Dim _v = n.GetValue(_sort)
+                               Return If(TypeOf _v Is IComparable AndAlso TypeOf _v IsNot DBNull, CType(_v, IComparable), "")
+                           End Function
+                _nodes = If(_sort.SortOrder = SortOrder.Ascending, _nodes.OrderBy(_key, Comparer(Of IComparable).Create(AddressOf CompareValues)), _nodes.OrderByDescending(_key, Comparer(Of IComparable).Create(AddressOf CompareValues)))
+            End If
+            For Each _n In _nodes
+                If Not _n.Visible OrElse Not MatchesFind(_n) Then Continue For
                 Dim _row As New DataGridViewRow With {.Tag = _n}
                 _row.CreateCells(Grid)
                 _row.Cells(_checkColumn.Index).Value = _n.CheckState
@@ -729,14 +742,35 @@ Namespace DevExpress.XtraTreeList
                     If _tc IsNot Nothing Then _row.Cells(_gc.Index).Value = _n.GetDisplayText(_tc)
                 Next
                 rows.Add(_row)
-                If _n.Expanded Then AddRows(_n.Nodes, rows)
+                If _n.Expanded OrElse (FindBox.Visible AndAlso FindBox.Text.Trim() <> "") Then AddRows(_n.Nodes, rows)
             Next
         End Sub
 
+        Private Shared Function CompareValues(a As IComparable, b As IComparable) As Integer
+            If a.GetType() Is b.GetType() Then Return a.CompareTo(b)
+            Return String.Compare(a.ToString(), b.ToString(), StringComparison.CurrentCulture)
+        End Function
+
+        ''' <summary>A header click sorts the nodes of each level by that column (ascending, descending, none).</summary>
+        Private Sub Grid_ColumnHeaderMouseClick(sender As Object, e As DataGridViewCellMouseEventArgs)
+            Dim _tc = TryCast(Grid.Columns(e.ColumnIndex).Tag, TreeListColumn)
+            If e.Button <> MouseButtons.Left OrElse _tc Is Nothing OrElse Not _tc.OptionsColumn.AllowSort Then Return
+            Dim _next = If(_tc.SortOrder = SortOrder.None, SortOrder.Ascending, If(_tc.SortOrder = SortOrder.Ascending, SortOrder.Descending, SortOrder.None))
+            For Each _c In Columns
+                _c.SortOrder = SortOrder.None
+            Next
+            _tc.SortOrder = _next
+            RefreshView()
+            Grid.Columns(e.ColumnIndex).HeaderCell.SortGlyphDirection = _next
+        End Sub
+
         Private Function IsFirstColumn(gc As DataGridViewColumn) As Boolean
-            Return gc IsNot _checkColumn AndAlso Grid.Columns.GetFirstColumn(DataGridViewElementStates.Visible) IsNot Nothing AndAlso
-                (Grid.Columns.GetFirstColumn(DataGridViewElementStates.Visible) Is gc OrElse
-                 (Grid.Columns.GetFirstColumn(DataGridViewElementStates.Visible) Is _checkColumn AndAlso Grid.Columns.GetNextColumn(_checkColumn, DataGridViewElementStates.Visible, DataGridViewElementStates.None) Is gc))
+            Return gc.Tag IsNot Nothing AndAlso gc.Tag Is VisibleColumns.FirstOrDefault()
+        End Function
+
+        ''' <summary>Indent and expand mark (+ / -) shown before a node's text in the first column.</summary>
+        Private Shared Function TreePrefix(node As TreeListNode) As String
+            Return New String(ChrW(&HA0), node.Level * 4) & If(node.HasChildren, If(node.Expanded, "-" & ChrW(&HA0), "+" & ChrW(&HA0)), New String(ChrW(&HA0), 3))
         End Function
 
         ''' <summary>The first shown column is indented by level and carries the expand button (+/-).</summary>
@@ -746,14 +780,15 @@ Namespace DevExpress.XtraTreeList
             Dim _gc = Grid.Columns(e.ColumnIndex)
             If _n Is Nothing Then Return
             If IsFirstColumn(_gc) Then
-                e.CellStyle.Padding = New Padding(_n.Level * 16 + 16, 0, 0, 0)
+                e.Value = TreePrefix(_n) & CStr(e.Value)
+                e.FormattingApplied = True
             End If
             Dim _tc = TryCast(_gc.Tag, TreeListColumn)
-            Dim _style As New TreeListCellAppearance
+            Dim _style As New DevExpress.Utils.AppearanceObject
             RaiseEvent NodeCellStyle(Me, New GetCustomNodeCellStyleEventArgs(_n, _tc, _style))
             If _style.BackColor <> Color.Empty Then e.CellStyle.BackColor = _style.BackColor
             If _style.ForeColor <> Color.Empty Then e.CellStyle.ForeColor = _style.ForeColor
-            If _style.Font IsNot Nothing Then e.CellStyle.Font = _style.Font
+            If _style.Options.UseFont AndAlso _style.Font IsNot Nothing Then e.CellStyle.Font = _style.Font
         End Sub
 
         Private Sub Grid_CellPainting(sender As Object, e As DataGridViewCellPaintingEventArgs)
@@ -763,18 +798,18 @@ Namespace DevExpress.XtraTreeList
             If _n Is Nothing Then Return
             Dim _tc = TryCast(_gc.Tag, TreeListColumn)
             If _tc IsNot Nothing Then
-                Dim _args As New CustomDrawNodeCellEventArgs(_n, _tc, e.Graphics, e.CellBounds, CStr(e.FormattedValue))
+                Dim _args As New CustomDrawNodeCellEventArgs(_n, _tc, e.Graphics, e.CellBounds, CStr(e.FormattedValue)) With {
+                    .EditViewInfo = New XtraEditors.ViewInfo.BaseEditViewInfo(_tc.ColumnEdit) With {.Bounds = e.CellBounds, .EditValue = _n.GetValue(_tc), .DisplayText = CStr(e.FormattedValue)}}
                 RaiseEvent CustomDrawNodeCell(Me, _args)
                 If _args.Handled Then e.Handled = True : Return
-            End If
-            If IsFirstColumn(_gc) AndAlso _n.HasChildren Then
-                e.Paint(e.CellBounds, DataGridViewPaintParts.All)
-                Dim _r As New Rectangle(e.CellBounds.X + _n.Level * 16 + 3, e.CellBounds.Y + (e.CellBounds.Height - 9) \ 2, 9, 9)
-                e.Graphics.FillRectangle(SystemBrushes.Window, _r)
-                e.Graphics.DrawRectangle(SystemPens.ControlDark, _r)
-                e.Graphics.DrawLine(SystemPens.ControlText, _r.X + 2, _r.Y + 4, _r.Right - 2, _r.Y + 4)
-                If Not _n.Expanded Then e.Graphics.DrawLine(SystemPens.ControlText, _r.X + 4, _r.Y + 2, _r.X + 4, _r.Bottom - 2)
-                e.Handled = True
+                If _args.EditViewInfo.ShowErrorIcon Then
+                    e.Paint(e.CellBounds, DataGridViewPaintParts.All)
+                    Dim _icon = If(_args.EditViewInfo.ErrorIcon, SystemIcons.Error.ToBitmap())
+                    e.Graphics.DrawImage(_icon, New Rectangle(e.CellBounds.Right - e.CellBounds.Height + 2, e.CellBounds.Top + 2, e.CellBounds.Height - 4, e.CellBounds.Height - 4))
+                    Grid.Rows(e.RowIndex).Cells(e.ColumnIndex).ToolTipText = _args.EditViewInfo.ErrorIconText
+                    e.Handled = True
+                    Return
+                End If
             End If
         End Sub
 
@@ -788,7 +823,7 @@ Namespace DevExpress.XtraTreeList
                 Grid.CurrentCell = Grid.Rows(e.RowIndex).Cells(If(Grid.Columns(e.ColumnIndex).Visible, e.ColumnIndex, 0))
                 Dim _cellRect = Grid.GetCellDisplayRectangle(e.ColumnIndex, e.RowIndex, False)
                 ShowMenu(New Point(_cellRect.X + e.X, _cellRect.Y + e.Y))
-            ElseIf e.Button = MouseButtons.Left AndAlso _n IsNot Nothing AndAlso _n.HasChildren AndAlso IsFirstColumn(Grid.Columns(e.ColumnIndex)) AndAlso e.X < _n.Level * 16 + 16 Then
+            ElseIf e.Button = MouseButtons.Left AndAlso _n IsNot Nothing AndAlso _n.HasChildren AndAlso IsFirstColumn(Grid.Columns(e.ColumnIndex)) AndAlso e.X < TextRenderer.MeasureText(TreePrefix(_n), Grid.Font).Width + 4 Then
                 _n.Expanded = Not _n.Expanded
             End If
         End Sub
@@ -798,6 +833,12 @@ Namespace DevExpress.XtraTreeList
             Dim _pt As New Point(gridPoint.X + Grid.Left, gridPoint.Y + Grid.Top)
             Dim _hit = CalcHitInfo(_pt)
             Dim _menu As New Menu.TreeListMenu(Me) With {.HitInfo = _hit}
+            If _hit.HitInfoType = HitInfoType.Column AndAlso _hit.Column IsNot Nothing AndAlso OptionsMenu.EnableColumnMenu Then
+                Dim _col = _hit.Column
+                _menu.Items.Add(New DevExpress.Utils.Menu.DXMenuItem("Best Fit", Sub() BestFitColumns()))
+                _menu.Items.Add(New DevExpress.Utils.Menu.DXMenuItem("Hide This Column", Sub() _col.Visible = False))
+                _menu.Items.Add(New DevExpress.Utils.Menu.DXMenuItem("Show All Columns", Sub() Columns.Where(Function(c) Not c.Visible AndAlso c.OptionsColumn.ShowInCustomizationForm).ToList().ForEach(Sub(c) c.Visible = True)))
+            End If
             Dim _e As New PopupMenuShowingEventArgs(_menu, _pt, _hit)
             RaiseEvent PopupMenuShowing(Me, _e)
             If _e.Allow AndAlso _e.Menu IsNot Nothing Then _e.Menu.Show(Me, _pt)
@@ -839,6 +880,9 @@ Namespace DevExpress.XtraTreeList
             Try
                 _n.SetValue(_tc, _value)
             Catch ex As Exception
+                Dim _e As New XtraEditors.Controls.InvalidValueExceptionEventArgs(ex.Message, _value) With {.Exception = ex}
+                RaiseEvent InvalidValueException(Me, _e)
+                If _e.ExceptionMode = XtraEditors.Controls.ExceptionMode.DisplayError Then MessageBox.Show(FindForm(), _e.ErrorText, If(_e.WindowCaption, "Error"))
                 Grid.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = _n.GetDisplayText(_tc)
                 Return
             End Try
@@ -936,10 +980,6 @@ Namespace DevExpress.XtraTreeList
         End Sub
 #End Region
 
-        Public Sub ForceInitialize()
-            RefreshView()
-        End Sub
-
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit
             BeginUpdate()
         End Sub
@@ -948,51 +988,17 @@ Namespace DevExpress.XtraTreeList
             EndUpdate()
         End Sub
 
-        ''' <summary>Shows a print preview of the tree's rows (the rows as shown, as text).</summary>
-        Public Sub ShowPrintPreview()
-            Dim _text As New Text.StringBuilder
+        ''' <summary>The shown rows as text lines (indented by level, cells separated by tabs) for printing.</summary>
+        Public Function GetPrintLines() As List(Of String) Implements XtraPrinting.IPrintable.GetPrintLines
+            Dim _lines As New List(Of String) From {String.Join(vbTab, VisibleColumns.Select(Function(c) c.GetCaption()))}
             For Each _r As DataGridViewRow In Grid.Rows
                 Dim _n = CType(_r.Tag, TreeListNode)
-                _text.AppendLine(New String(" "c, _n.Level * 4) & String.Join(vbTab, VisibleColumns.Select(Function(c) _n.GetDisplayText(c))))
+                _lines.Add(New String(" "c, _n.Level * 4) & String.Join(vbTab, VisibleColumns.Select(Function(c) _n.GetDisplayText(c))))
             Next
-            Dim _lines = _text.ToString().Split({vbCrLf}, StringSplitOptions.None)
-            Dim _at As Integer
-            Using _doc As New Drawing.Printing.PrintDocument, _dlg As New PrintPreviewDialog With {.Document = _doc}
-                AddHandler _doc.PrintPage, Sub(s, e)
-                                               Dim _y = e.MarginBounds.Top
-                                               While _at < _lines.Length AndAlso _y < e.MarginBounds.Bottom
-                                                   e.Graphics.DrawString(_lines(_at), Font, Brushes.Black, e.MarginBounds.Left, _y)
-                                                   _y += Font.Height : _at += 1
-                                               End While
-                                               e.HasMorePages = _at < _lines.Length
-                                           End Sub
-                _dlg.ShowDialog(FindForm())
-            End Using
-        End Sub
-
-        Public Sub Print()
-            ShowPrintPreview()
-        End Sub
+            Return _lines
+        End Function
     End Class
 
-    ''' <summary>Colours and font a NodeCellStyle handler sets for a cell (AssignInternal copies them from an appearance).</summary>
-    Public Class TreeListCellAppearance
-        Public Property BackColor As Color = Color.Empty
-        Public Property ForeColor As Color = Color.Empty
-        Public Property Font As Font
-        Public Sub AssignInternal(source As Object)
-            Assign(source)
-        End Sub
-        Public Sub Assign(source As Object)
-            If source Is Nothing Then Return
-            Try
-                BackColor = source.BackColor
-                ForeColor = source.ForeColor
-                Font = source.Font
-            Catch ex As MissingMemberException
-            End Try
-        End Sub
-    End Class
 
 
 End Namespace

@@ -7,7 +7,7 @@ Imports System.Windows.Forms
 Namespace DevExpress.XtraTreeList.Nodes
 
     ''' <summary>A node of a TreeList: one data record (Id = its index in the data source) and its child nodes.</summary>
-    Public Class TreeListNode
+    Partial Public Class TreeListNode
         Private _expanded As Boolean
         Private _checkState As CheckState
 
@@ -37,25 +37,10 @@ Namespace DevExpress.XtraTreeList.Nodes
             End Get
         End Property
 
-        Public ReadOnly Property RootNode As TreeListNode
-            Get
-                Return If(ParentNode Is Nothing, Me, ParentNode.RootNode)
-            End Get
-        End Property
-
         Public ReadOnly Property Focused As Boolean
             Get
                 Return TreeList IsNot Nothing AndAlso TreeList.FocusedNode Is Me
             End Get
-        End Property
-
-        Public Property Selected As Boolean
-            Get
-                Return Focused
-            End Get
-            Set(value As Boolean)
-                If value AndAlso TreeList IsNot Nothing Then TreeList.FocusedNode = Me
-            End Set
         End Property
 
         Friend Property ExpandedCore As Boolean
@@ -151,31 +136,15 @@ Namespace DevExpress.XtraTreeList.Nodes
             If _col Is Nothing AndAlso TreeList IsNot Nothing Then _col = TreeList.Columns.ColumnByFieldName(FieldOf(column))
             Dim _value = If(_col IsNot Nothing AndAlso TreeList IsNot Nothing, TreeList.DisplayValue(Me, _col), GetValue(column))
             If _value Is Nothing OrElse TypeOf _value Is DBNull Then Return String.Empty
-            Dim _format = _col?.Format.FormatString
-            If Not String.IsNullOrEmpty(_format) AndAlso TypeOf _value Is IFormattable Then Return CType(_value, IFormattable).ToString(_format, Nothing)
-            If Not String.IsNullOrEmpty(_format) AndAlso TypeOf _value Is String AndAlso IsNumeric(_value) Then Return CDec(_value).ToString(_format)
-            Return _value.ToString()
+            If _col Is Nothing OrElse String.IsNullOrEmpty(_col.Format.FormatString) Then Return _value.ToString()
+            If TypeOf _value Is String AndAlso IsNumeric(_value) Then _value = CDec(_value)
+            Return _col.Format.GetDisplayText(_value)
         End Function
 
-        Public ReadOnly Property PrevNode As TreeListNode
-            Get
-                Dim _list = If(ParentNode Is Nothing, TreeList?.Nodes, ParentNode.Nodes)
-                Dim i = If(_list Is Nothing, -1, _list.IndexOf(Me))
-                Return If(i > 0, _list(i - 1), Nothing)
-            End Get
-        End Property
-
-        Public ReadOnly Property NextNode As TreeListNode
-            Get
-                Dim _list = If(ParentNode Is Nothing, TreeList?.Nodes, ParentNode.Nodes)
-                Dim i = If(_list Is Nothing, -1, _list.IndexOf(Me))
-                Return If(i >= 0 AndAlso i < _list.Count - 1, _list(i + 1), Nothing)
-            End Get
-        End Property
     End Class
 
     ''' <summary>The child nodes of a node (or the root nodes of a tree list).</summary>
-    Public Class TreeListNodes
+    Partial Public Class TreeListNodes
         Inherits ReadOnlyCollection(Of TreeListNode)
 
         Public Sub New(treeList As TreeList, owner As TreeListNode)
@@ -186,18 +155,6 @@ Namespace DevExpress.XtraTreeList.Nodes
 
         Public ReadOnly Property TreeList As TreeList
         Public ReadOnly Property ParentNode As TreeListNode
-
-        Public ReadOnly Property FirstNode As TreeListNode
-            Get
-                Return If(Count > 0, Me(0), Nothing)
-            End Get
-        End Property
-
-        Public ReadOnly Property LastNode As TreeListNode
-            Get
-                Return If(Count > 0, Me(Count - 1), Nothing)
-            End Get
-        End Property
 
         Friend Sub AddCore(node As TreeListNode)
             node.ParentNode = ParentNode
@@ -214,7 +171,7 @@ End Namespace
 Namespace DevExpress.XtraTreeList.Nodes.Operations
 
     ''' <summary>An operation run on each node by TreeListNodesIterator.</summary>
-    Public MustInherit Class TreeListOperation
+    Partial Public MustInherit Class TreeListOperation
         Public MustOverride Sub Execute(node As TreeListNode)
         Public Overridable Function NeedsVisitChildren(node As TreeListNode) As Boolean
             Return True
@@ -222,7 +179,7 @@ Namespace DevExpress.XtraTreeList.Nodes.Operations
     End Class
 
     ''' <summary>Visits every node of a tree list, parents before their children.</summary>
-    Public Class TreeListNodesIterator
+    Partial Public Class TreeListNodesIterator
         Private ReadOnly _treeList As TreeList
 
         Public Sub New(treeList As TreeList)
@@ -256,7 +213,7 @@ End Namespace
 
 Namespace DevExpress.XtraTreeList.Columns
 
-    Public Class OptionsColumn
+    Partial Public Class OptionsColumn
         Public Property AllowEdit As Boolean = True
         Public Property [ReadOnly] As Boolean
         Public Property AllowSort As Boolean = True
@@ -265,12 +222,6 @@ Namespace DevExpress.XtraTreeList.Columns
         Public Property FixedWidth As Boolean
         Public Property ShowInCustomizationForm As Boolean = True
         Public Property AllowFocus As Boolean = True
-    End Class
-
-    ''' <summary>How a column formats its values (FormatString as for String.Format, FormatType kept).</summary>
-    Public Class FormatInfo
-        Public Property FormatString As String = String.Empty
-        Public Property FormatType As Object
     End Class
 
     ''' <summary>A column of a TreeList: the data field it shows, its caption, visibility, position and width.</summary>
@@ -287,14 +238,13 @@ Namespace DevExpress.XtraTreeList.Columns
         Public Property Name As String = String.Empty
         Public Property Tag As Object
         Public Property ToolTip As String = String.Empty
-        ''' <summary>The in-place editor (a repository item) of the column's cells.</summary>
-        Public Property ColumnEdit As Object
+        Public Property ColumnEdit As XtraEditors.Repository.RepositoryItem
         Public Property SortOrder As SortOrder
         Public Property SortIndex As Integer = -1
         Public Property UnboundType As Object
         Public Property MinWidth As Integer = 20
         Public ReadOnly Property OptionsColumn As New OptionsColumn
-        Public ReadOnly Property Format As New FormatInfo
+        Public ReadOnly Property Format As New DevExpress.Utils.FormatInfo
 
         Public Property FieldName As String
             Get
@@ -391,7 +341,7 @@ Namespace DevExpress.XtraTreeList.Columns
     End Class
 
     ''' <summary>The columns of a TreeList; the string indexer finds a column by FieldName.</summary>
-    Public Class TreeListColumnCollection
+    Partial Public Class TreeListColumnCollection
         Inherits Collection(Of TreeListColumn)
 
         Private ReadOnly _treeList As TreeList
@@ -463,11 +413,9 @@ End Namespace
 
 Namespace DevExpress.XtraTreeList.Menu
 
-    ''' <summary>
-    ''' The popup menu a TreeList offers in PopupMenuShowing; handlers add items to it (it is a DXPopupMenu in the
-    ''' suite). The tree list shows it at the clicked point through its ShowPopup(control, point).
-    ''' </summary>
+    ''' <summary>The popup menu a TreeList offers in PopupMenuShowing; handlers add items, the tree list shows it.</summary>
     Partial Public Class TreeListMenu
+        Inherits DevExpress.Utils.Menu.DXPopupMenu
         Public Sub New(treeList As TreeList)
             Me.TreeList = treeList
         End Sub
@@ -476,10 +424,7 @@ Namespace DevExpress.XtraTreeList.Menu
         Public Property HitInfo As TreeListHitInfo
 
         Friend Sub Show(owner As Control, pt As Point)
-            Try
-                CObj(Me).ShowPopup(owner, pt)
-            Catch ex As MissingMemberException
-            End Try
+            If Items.Count > 0 Then ShowPopup(owner, pt)
         End Sub
     End Class
 
