@@ -2292,6 +2292,10 @@ Namespace DevExpress.XtraEditors.ViewInfo
         Public Property Bounds As Rectangle
         Public Property ErrorIconText As String
         Public Property FillBackground As Boolean
+
+        ''' <summary>Lays out the editor's parts for drawing (the stand-in draws with the control's own layout).</summary>
+        Public Sub CalcViewInfo(g As Graphics)
+        End Sub
         Public Property ShowErrorIcon As Boolean
         Public Property ErrorIcon As Image
         Public Property EditValue As Object

@@ -43,7 +43,7 @@ Public Class velvatixEditorFactory
         ' The caption on the next lines is looked up from this same text, so the two always change
         ' together.
         result.CustomizationFormText = StrUtilities.Nz(info.MappedToField, info.Name)
-        CType(result.AppearanceItemCaption, AppearanceObject).TextOptions.VAlignment = VertAlignment.Top
+        result.AppearanceItemCaption.TextOptions.VAlignment = VertAlignment.Top
         result.Text = SatResourceProxy.ResStr(result.CustomizationFormText)
         result.Control = editor
         ' Whether the caption shows is decided by the editor, not by the layout item.

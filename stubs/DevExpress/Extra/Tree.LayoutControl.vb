@@ -37,10 +37,6 @@ Namespace DevExpress.XtraLayout
 End Namespace
 
 Namespace DevExpress.XtraLayout
-    Partial Public Class LayoutControlItem
-        ''' <summary>Whether the control fills the item's whole client area (no caption space).</summary>
-        Public Property FillControlToClientArea As Boolean
-    End Class
 End Namespace
 
 Namespace DevExpress.XtraLayout
