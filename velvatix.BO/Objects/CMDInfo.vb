@@ -4,13 +4,6 @@ Namespace BO
 
     Partial Public Class CMDInfo
 
-        Public Sub New()
-        End Sub
-
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("CMDInfo: building a cmdinfo from given values")
-        End Sub
-
         Public Property ButtonName As Object
 
         Public Property CallingPoint As Object
