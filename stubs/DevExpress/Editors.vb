@@ -985,6 +985,11 @@ Namespace DevExpress.XtraEditors
 
     Partial Public Class PanelControl
         Inherits Panel
+        Implements ISupportInitialize
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
         Public ReadOnly Property Appearance As New AppearanceObject
         Public ReadOnly Property LookAndFeel As New LookAndFeel.UserLookAndFeel(Me)
         Public Shadows Property BorderStyle As BorderStyles
@@ -1051,6 +1056,7 @@ Namespace DevExpress.XtraEditors
     ''' <summary>Two panels side by side (or one above the other when Horizontal is False).</summary>
     Partial Public Class SplitContainerControl
         Inherits Control
+        Implements ISupportInitialize
         Private ReadOnly _split As New SplitContainer With {.Dock = DockStyle.Fill}
         Public ReadOnly Property Panel1 As New SplitGroupPanel
         Public ReadOnly Property Panel2 As New SplitGroupPanel
@@ -1105,9 +1111,9 @@ Namespace DevExpress.XtraEditors
                 If CollapsePanel = SplitCollapsePanel.Panel2 Then _split.Panel2Collapsed = value Else _split.Panel1Collapsed = value
             End Set
         End Property
-        Public Sub BeginInit()
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
         End Sub
-        Public Sub EndInit()
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
         End Sub
     End Class
 
@@ -1669,6 +1675,7 @@ Namespace DevExpress.XtraEditors.Repository
     ''' <summary>The settings of an editor; grids use it as a column editor and CreateEditor builds the editor.</summary>
     Partial Public Class RepositoryItem
         Inherits Component
+        Implements ISupportInitialize
         Friend OwnerEdit As BaseEdit
         Private _readOnly As Boolean
 
@@ -1760,9 +1767,9 @@ Namespace DevExpress.XtraEditors.Repository
         End Sub
         Public Sub EndUpdate()
         End Sub
-        Public Sub BeginInit()
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
         End Sub
-        Public Sub EndInit()
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
         End Sub
         Public Sub CancelUpdate()
         End Sub

@@ -260,6 +260,12 @@ Namespace DevExpress.XtraEditors
     ''' <summary>Groups of tiles shown as buttons in a flow panel; raises ItemClick / ItemDoubleClick / SelectedItemChanged.</summary>
     Partial Public Class TileControl
         Inherits Control
+        Implements ISupportInitialize
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+            RebuildTiles()
+        End Sub
         Private ReadOnly _panel As New FlowLayoutPanel With {.Dock = DockStyle.Fill, .AutoScroll = True}
         Private _selected As TileItem
 
@@ -460,7 +466,7 @@ Namespace DevExpress.XtraEditors
     ''' <summary>Shows its client's content and a selected range between two values; dragging selects a new range.</summary>
     Partial Public Class RangeControl
         Inherits Control
-        Implements IRangeControl
+        Implements IRangeControl, ISupportInitialize
         Private _client As IRangeControlClient
         Private _dragStart As Integer = -1
 
@@ -543,9 +549,9 @@ Namespace DevExpress.XtraEditors
             Invalidate()
         End Sub
 
-        Public Sub BeginInit()
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
         End Sub
-        Public Sub EndInit()
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
         End Sub
     End Class
 
@@ -584,6 +590,7 @@ Namespace DevExpress.XtraEditors.Controls
     ''' <summary>Shows one of its Images at a time with previous/next buttons.</summary>
     Partial Public Class ImageSlider
         Inherits Control
+        Implements ISupportInitialize
         Private ReadOnly _picture As New PictureBox With {.Dock = DockStyle.Fill, .SizeMode = PictureBoxSizeMode.Zoom}
         Private _index As Integer = -1
         Public ReadOnly Property Images As New List(Of Image)
@@ -642,9 +649,9 @@ Namespace DevExpress.XtraEditors.Controls
             CurrentImageIndex = 0
         End Sub
 
-        Public Sub BeginInit()
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
         End Sub
-        Public Sub EndInit()
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
             If _index < 0 AndAlso Images.Count > 0 Then CurrentImageIndex = 0
         End Sub
     End Class

@@ -986,6 +986,11 @@ Namespace DevExpress.XtraGrid.Views.Layout
     End Enum
 
     Partial Public Class LayoutViewCard
+        Implements ISupportInitialize
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
         Public ReadOnly Property OptionsItemText As New LayoutViewOptionsItemText
         Public Property Name As String
         Public Property Text As String
