@@ -146,7 +146,7 @@ Namespace DevExpress.XtraBars
 End Namespace
 
 Namespace DevExpress.XtraBars.Helpers
-    Public Class SkinHelper
+    Partial Public Class SkinHelper
         ''' <summary>Fills a gallery with one item per known skin; clicking an item sets the default skin.</summary>
         Public Shared Sub InitSkinGallery(gallery As Ribbon.GalleryControl, useDefaultCustomSkins As Boolean, useSkinGroups As Boolean)
             Dim g As New Ribbon.GalleryItemGroup With {.Caption = "Skins"}
@@ -253,7 +253,7 @@ Namespace DevExpress.XtraBars.Ribbon
         End Sub
     End Class
 
-    Public Class GalleryItemClickEventArgs
+    Partial Public Class GalleryItemClickEventArgs
         Inherits EventArgs
         Public Sub New(gallery As Object, item As GalleryItem)
             Me.Gallery = gallery : Me.Item = item

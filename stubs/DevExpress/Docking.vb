@@ -104,7 +104,7 @@ Namespace DevExpress.XtraBars.Docking2010
         Public Property ImageUri As String
     End Class
 
-    Public Class ButtonEventArgs
+    Partial Public Class ButtonEventArgs
         Inherits EventArgs
         Public Sub New(button As Object)
             Me.Button = button
@@ -217,7 +217,7 @@ Namespace DevExpress.XtraBars.Docking2010.Views
         Public Property ShowInDocumentSelector As Utils.DefaultBoolean
     End Class
 
-    Public Class QueryControlEventArgs
+    Partial Public Class QueryControlEventArgs
         Inherits EventArgs
         Public Sub New(document As BaseDocument)
             Me.Document = document
@@ -228,7 +228,7 @@ Namespace DevExpress.XtraBars.Docking2010.Views
 
     Public Delegate Sub QueryControlEventHandler(sender As Object, e As QueryControlEventArgs)
 
-    Public Class DocumentEventArgs
+    Partial Public Class DocumentEventArgs
         Inherits EventArgs
         Public Sub New(document As BaseDocument)
             Me.Document = document
@@ -276,7 +276,7 @@ Namespace DevExpress.XtraBars.Docking2010.Views.WindowsUI
         ReadOnly Property NavigationMode As NavigationMode
     End Interface
 
-    Public Class NavigationArgs
+    Partial Public Class NavigationArgs
         Implements INavigationArgs
         Public Sub New(source As IContentContainer, target As IContentContainer, mode As NavigationMode)
             Me.Source = source : Me.Target = target : Me.NavigationMode = mode
@@ -523,7 +523,7 @@ Namespace DevExpress.XtraBars.Docking2010.Views.WindowsUI
         Public Property Document As BaseDocument
     End Class
 
-    Public Class TileClickEventArgs
+    Partial Public Class TileClickEventArgs
         Inherits EventArgs
         Public Sub New(tile As BaseTile)
             Me.Tile = tile
@@ -557,7 +557,7 @@ Namespace DevExpress.XtraBars.Docking2010.Views.WindowsUI
         End Property
     End Class
 
-    Public Class NavigationEventArgs
+    Partial Public Class NavigationEventArgs
         Inherits EventArgs
         Public Sub New(source As IContentContainer, target As IContentContainer)
             Me.Source = source : Me.Target = target

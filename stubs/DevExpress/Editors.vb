@@ -1236,7 +1236,7 @@ Namespace DevExpress.XtraEditors
         End Function
     End Class
 
-    Public Class ChangingEventArgs
+    Partial Public Class ChangingEventArgs
         Inherits CancelEventArgs
         Public Sub New(oldValue As Object, newValue As Object)
             Me.OldValue = oldValue
@@ -1431,7 +1431,7 @@ Namespace DevExpress.XtraEditors.Controls
         End Sub
     End Class
 
-    Public Class ButtonPressedEventArgs
+    Partial Public Class ButtonPressedEventArgs
         Inherits EventArgs
         Public Sub New(button As EditorButton)
             Me.Button = button
@@ -1441,7 +1441,7 @@ Namespace DevExpress.XtraEditors.Controls
 
     Public Delegate Sub ButtonPressedEventHandler(sender As Object, e As ButtonPressedEventArgs)
 
-    Public Class OpenLinkEventArgs
+    Partial Public Class OpenLinkEventArgs
         Inherits EventArgs
         Public Sub New(editValue As Object)
             Me.EditValue = editValue
@@ -1452,7 +1452,7 @@ Namespace DevExpress.XtraEditors.Controls
 
     Public Delegate Sub OpenLinkEventHandler(sender As Object, e As OpenLinkEventArgs)
 
-    Public Class CloseUpEventArgs
+    Partial Public Class CloseUpEventArgs
         Inherits EventArgs
         Public Sub New(value As Object, accept As Boolean)
             Me.Value = value
@@ -1465,19 +1465,19 @@ Namespace DevExpress.XtraEditors.Controls
 
     Public Delegate Sub CloseUpEventHandler(sender As Object, e As CloseUpEventArgs)
 
-    Public Class ConvertEditValueEventArgs
+    Partial Public Class ConvertEditValueEventArgs
         Inherits EventArgs
         Public Property Value As Object
         Public Property Handled As Boolean
     End Class
 
-    Public Class CustomDisplayTextEventArgs
+    Partial Public Class CustomDisplayTextEventArgs
         Inherits EventArgs
         Public Property Value As Object
         Public Property DisplayText As String
     End Class
 
-    Public Class ExceptionEventArgs
+    Partial Public Class ExceptionEventArgs
         Inherits EventArgs
         Public Sub New(errorText As String, ex As Exception)
             Me.ErrorText = errorText
@@ -1489,7 +1489,7 @@ Namespace DevExpress.XtraEditors.Controls
         Public Property WindowCaption As String
     End Class
 
-    Public Class InvalidValueExceptionEventArgs
+    Partial Public Class InvalidValueExceptionEventArgs
         Inherits ExceptionEventArgs
         Public Sub New(errorText As String, value As Object)
             MyBase.New(errorText, Nothing)
@@ -1500,7 +1500,7 @@ Namespace DevExpress.XtraEditors.Controls
 
     Public Delegate Sub InvalidValueExceptionEventHandler(sender As Object, e As InvalidValueExceptionEventArgs)
 
-    Public Class EditorValueException
+    Partial Public Class EditorValueException
         Inherits Exception
         Public Sub New(message As String)
             MyBase.New(message)
@@ -2268,7 +2268,7 @@ Namespace DevExpress.Utils
 End Namespace
 
 Namespace DevExpress.XtraEditors.Drawing
-    Public Class EditorButtonObjectInfoArgs
+    Partial Public Class EditorButtonObjectInfoArgs
         Public Sub New(button As Controls.EditorButton, backAppearance As AppearanceObject)
             Me.Button = button
             Me.BackAppearance = backAppearance
@@ -2370,7 +2370,7 @@ Namespace DevExpress.XtraEditors.Registrator
 
     ''' <summary>Marks a repository item class as a user-defined one.</summary>
     <AttributeUsage(AttributeTargets.Class)>
-    Public Class UserRepositoryItem
+    Partial Public Class UserRepositoryItem
         Inherits Attribute
         Public Sub New(registerMethodName As String)
             Me.RegisterMethodName = registerMethodName

@@ -123,7 +123,7 @@ Namespace DevExpress.XtraEditors
         Inherits System.Collections.ObjectModel.Collection(Of TileItemFrame)
     End Class
 
-    Public Class TileItemEventArgs
+    Partial Public Class TileItemEventArgs
         Inherits EventArgs
         Public Sub New(item As TileItem)
             Me.Item = item
@@ -367,7 +367,7 @@ Namespace DevExpress.XtraEditors
         Flag = 1
     End Enum
 
-    Public Class RangeControlRange
+    Partial Public Class RangeControlRange
         Public Sub New()
         End Sub
         Public Sub New(min As Object, max As Object)
@@ -378,7 +378,7 @@ Namespace DevExpress.XtraEditors
         Public Property Owner As Object
     End Class
 
-    Public Class RangeControlRangeEventArgs
+    Partial Public Class RangeControlRangeEventArgs
         Inherits EventArgs
         Public Property Range As RangeControlRange
         Public Property Sender As Object
@@ -386,7 +386,7 @@ Namespace DevExpress.XtraEditors
 
     Public Delegate Sub RangeChangedEventHandler(sender As Object, e As RangeControlRangeEventArgs)
 
-    Public Class RangeControlClientRangeEventArgs
+    Partial Public Class RangeControlClientRangeEventArgs
         Inherits EventArgs
         Public Property Range As RangeControlRange
         Public Property InvalidateContent As Boolean
@@ -394,23 +394,23 @@ Namespace DevExpress.XtraEditors
 
     Public Delegate Sub ClientRangeChangedEventHandler(sender As Object, e As RangeControlClientRangeEventArgs)
 
-    Public Class RangeControlHitInfo
+    Partial Public Class RangeControlHitInfo
         Public Property HitPoint As Point
         Public Property HitObject As Object
     End Class
 
-    Public Class NormalizedRangeInfo
+    Partial Public Class NormalizedRangeInfo
         Public Property Range As RangeControlRange = New RangeControlRange(0.0, 1.0)
         Public Property Type As Integer
     End Class
 
-    Public Class RulerInfoArgs
+    Partial Public Class RulerInfoArgs
         Public Property MinValue As Object
         Public Property MaxValue As Object
         Public Property RulerDelta As Object
     End Class
 
-    Public Class RangeControlPaintEventArgs
+    Partial Public Class RangeControlPaintEventArgs
         Inherits EventArgs
         Public Property Graphics As Graphics
         Public Property Cache As Utils.Drawing.GraphicsCache
@@ -577,7 +577,7 @@ Namespace DevExpress.XtraEditors
 End Namespace
 
 Namespace DevExpress.XtraEditors.Controls
-    Public Class ImageSliderCurrentImageIndexChangedEventArgs
+    Partial Public Class ImageSliderCurrentImageIndexChangedEventArgs
         Inherits EventArgs
         Public Sub New(index As Integer)
             CurrentIndex = index

@@ -2149,7 +2149,7 @@ End Namespace
 
 Namespace DevExpress.XtraGrid.Views.Base.ViewInfo
     ''' <summary>Where a point of a view is: row handle, column, view.</summary>
-    Public Class BaseHitInfo
+    Partial Public Class BaseHitInfo
         Inherits Global.DevExpress.XtraGrid.Views.Base.BaseHitInfoStandIn
     End Class
 End Namespace

@@ -193,7 +193,7 @@ Namespace DevExpress.XtraGrid.Views.Grid
         End Sub
     End Class
 
-    Public Class PopupMenuShowingEventArgs
+    Partial Public Class PopupMenuShowingEventArgs
         Inherits EventArgs
         Public Sub New(menuType As GridMenuType, menu As GridViewMenu, hitInfo As ViewInfo.GridHitInfo, allow As Boolean)
             Me.MenuType = menuType : Me.Menu = menu : Me.HitInfo = hitInfo : Me.Allow = allow
@@ -211,7 +211,7 @@ Namespace DevExpress.XtraGrid.Views.Grid
 
     Public Delegate Sub PopupMenuShowingEventHandler(sender As Object, e As PopupMenuShowingEventArgs)
 
-    Public Class RowStyleEventArgs
+    Partial Public Class RowStyleEventArgs
         Inherits EventArgs
         Public Sub New(rowHandle As Integer, appearance As AppearanceObject)
             Me.RowHandle = rowHandle : Me.Appearance = appearance
@@ -224,7 +224,7 @@ Namespace DevExpress.XtraGrid.Views.Grid
 
     Public Delegate Sub RowStyleEventHandler(sender As Object, e As RowStyleEventArgs)
 
-    Public Class RowCellStyleEventArgs
+    Partial Public Class RowCellStyleEventArgs
         Inherits EventArgs
         Public Sub New(rowHandle As Integer, column As GridColumn, appearance As AppearanceObject)
             Me.RowHandle = rowHandle : Me.Column = column : Me.Appearance = appearance
@@ -237,7 +237,7 @@ Namespace DevExpress.XtraGrid.Views.Grid
 
     Public Delegate Sub RowCellStyleEventHandler(sender As Object, e As RowCellStyleEventArgs)
 
-    Public Class GroupLevelStyleEventArgs
+    Partial Public Class GroupLevelStyleEventArgs
         Inherits EventArgs
         Public Sub New(level As Integer, appearance As AppearanceObject)
             Me.Level = level : LevelAppearance = appearance
@@ -248,14 +248,14 @@ Namespace DevExpress.XtraGrid.Views.Grid
 
     Public Delegate Sub GroupLevelStyleEventHandler(sender As Object, e As GroupLevelStyleEventArgs)
 
-    Public Class CustomRowCellEditEventArgs
+    Partial Public Class CustomRowCellEditEventArgs
         Inherits Base.CustomRowCellEditEventArgs
         Public Sub New(rowHandle As Integer, column As GridColumn, item As XtraEditors.Repository.RepositoryItem)
             MyBase.New(rowHandle, column, item)
         End Sub
     End Class
 
-    Public Class RowClickEventArgs
+    Partial Public Class RowClickEventArgs
         Inherits MouseEventArgs
         Public Sub New(e As MouseEventArgs, rowHandle As Integer)
             MyBase.New(e.Button, e.Clicks, e.X, e.Y, e.Delta)
@@ -265,7 +265,7 @@ Namespace DevExpress.XtraGrid.Views.Grid
         Public Property Handled As Boolean
     End Class
 
-    Public Class RowCellClickEventArgs
+    Partial Public Class RowCellClickEventArgs
         Inherits RowClickEventArgs
         Public Sub New(e As MouseEventArgs, rowHandle As Integer, column As GridColumn)
             MyBase.New(e, rowHandle)
@@ -275,7 +275,7 @@ Namespace DevExpress.XtraGrid.Views.Grid
         Public Property CellValue As Object
     End Class
 
-    Public Class CalcRowHeightEventArgs
+    Partial Public Class CalcRowHeightEventArgs
         Inherits EventArgs
         Public Property RowHandle As Integer
         Public Property RowHeight As Integer
@@ -562,7 +562,7 @@ Namespace DevExpress.XtraGrid.Views.Grid
         End Property
     End Class
 
-    Public Class GridCell
+    Partial Public Class GridCell
         Public Sub New(rowHandle As Integer, column As GridColumn)
             Me.RowHandle = rowHandle : Me.Column = column
         End Sub
@@ -602,7 +602,7 @@ Namespace DevExpress.XtraGrid.Views.Grid.ViewInfo
         Caption = 26
     End Enum
 
-    Public Class GridHitInfo
+    Partial Public Class GridHitInfo
         Inherits Base.ViewInfo.BaseHitInfo
         Public Property HitTest As GridHitTest
         Public ReadOnly Property InRow As Boolean
@@ -648,7 +648,7 @@ Namespace DevExpress.XtraGrid.Views.Grid.ViewInfo
     End Class
 
     ''' <summary>What a group row shows; setting GroupText changes its text.</summary>
-    Public Class GridGroupRowInfo
+    Partial Public Class GridGroupRowInfo
         Public Property GroupText As String
         Public Property EditValue As Object
         Public Property Column As GridColumn
@@ -659,7 +659,7 @@ Namespace DevExpress.XtraGrid.Views.Grid.ViewInfo
         Public Property ButtonBounds As Rectangle
     End Class
 
-    Public Class GridViewInfo
+    Partial Public Class GridViewInfo
         Public Property View As GridView
         Public Function GetGridRowInfo(rowHandle As Integer) As Object
             Return Nothing
@@ -911,7 +911,7 @@ Namespace DevExpress.XtraGrid.Views.BandedGrid.ViewInfo
         BandPanel = 22
     End Enum
 
-    Public Class BandedGridHitInfo
+    Partial Public Class BandedGridHitInfo
         Inherits Grid.ViewInfo.GridHitInfo
         Public Property Band As GridBand
         Public Shadows Property HitTest As BandedGridHitTest
@@ -1039,14 +1039,14 @@ Namespace DevExpress.XtraGrid.Views.Layout
         End Function
     End Class
 
-    Public Class LayoutViewHitInfo
+    Partial Public Class LayoutViewHitInfo
         Inherits Base.ViewInfo.BaseHitInfo
         Public Property InCard As Boolean
         Public Property InField As Boolean
         Public Property InFieldValue As Boolean
     End Class
 
-    Public Class LayoutViewPopupMenuShowingEventArgs
+    Partial Public Class LayoutViewPopupMenuShowingEventArgs
         Inherits EventArgs
         Public Property Menu As DXPopupMenu
         Public Property HitInfo As LayoutViewHitInfo
@@ -1143,7 +1143,7 @@ Namespace DevExpress.XtraGrid.Views.WinExplorer
         Public Property ItemSelectionMode As Integer
     End Class
 
-    Public Class WinExplorerViewItemClickEventArgs
+    Partial Public Class WinExplorerViewItemClickEventArgs
         Inherits EventArgs
         Public Sub New(rowHandle As Integer, mouseInfo As MouseEventArgs)
             Me.ItemInfo = New WinExplorerItemViewInfo With {.Row = New WinExplorerRow With {.RowHandle = rowHandle}}
@@ -1153,11 +1153,11 @@ Namespace DevExpress.XtraGrid.Views.WinExplorer
         Public ReadOnly Property MouseInfo As MouseEventArgs
     End Class
 
-    Public Class WinExplorerItemViewInfo
+    Partial Public Class WinExplorerItemViewInfo
         Public Property Row As WinExplorerRow
     End Class
 
-    Public Class WinExplorerRow
+    Partial Public Class WinExplorerRow
         Public Property RowHandle As Integer
     End Class
 

@@ -99,11 +99,38 @@ Namespace DevExpress.XtraPrinting
     Partial Public Class Page
         Public Property Index As Integer
         Public ReadOnly Property Lines As New List(Of String)
+        Private _image As Byte()
+
+        ''' <summary>The page as a PNG image: its lines drawn on an A4-proportioned page, or the image set for it.</summary>
+        Public Property ImageBytes As Byte()
+            Get
+                If _image IsNot Nothing Then Return _image
+                Using bmp As New Bitmap(595, 842)
+                    Using g = Graphics.FromImage(bmp)
+                        g.Clear(Color.White)
+                        Dim y As Single = 40
+                        Using f As New Font(FontFamily.GenericMonospace, 8)
+                            For Each l In Lines
+                                g.DrawString(l.Replace(vbTab, "  "), f, Brushes.Black, 36, y)
+                                y += 11
+                            Next
+                        End Using
+                    End Using
+                    Using ms As New MemoryStream
+                        bmp.Save(ms, Imaging.ImageFormat.Png)
+                        Return ms.ToArray()
+                    End Using
+                End Using
+            End Get
+            Set(value As Byte())
+                _image = value
+            End Set
+        End Property
     End Class
 
-    Partial Public Class PageList
+    Partial Public Class Pages
         Inherits List(Of Page)
-        Public Overloads Sub AddRange(pages As PageList)
+        Public Overloads Sub AddRange(pages As Pages)
             MyBase.AddRange(pages)
         End Sub
     End Class
@@ -112,7 +139,7 @@ Namespace DevExpress.XtraPrinting
         Public Property ScaleFactor As Single = 1
         Public Property AutoFitToPagesWidth As Integer
         Public Property Name As String
-        Public ReadOnly Property Pages As New PageList
+        Public ReadOnly Property Pages As New Pages
         Public ReadOnly Property PageCount As Integer
             Get
                 Return Pages.Count
@@ -138,7 +165,7 @@ Namespace DevExpress.XtraPrinting
         Public ReadOnly Property PageSettings As New XtraPageSettings
         Public ReadOnly Property Watermark As New Watermark
         Public ReadOnly Property Document As New Document
-        Public ReadOnly Property Pages As PageList
+        Public ReadOnly Property Pages As Pages
             Get
                 Return Document.Pages
             End Get
@@ -149,6 +176,29 @@ Namespace DevExpress.XtraPrinting
         Public Property ExportOptions As New Object
         Friend Lines As New List(Of String)
         Friend Title As String
+
+        Private _building As Boolean
+
+        ''' <summary>Starts adding pages by hand (AddPSPage); End finishes.</summary>
+        Public Sub Begin()
+            _building = True
+        End Sub
+
+        Public Sub [End]()
+            _building = False
+        End Sub
+
+        Public Sub AddPSPage(page As Page)
+            page.Index = Document.Pages.Count
+            Document.Pages.Add(page)
+        End Sub
+
+        ''' <summary>Calls the handler for each page with the pages and the page count.</summary>
+        Public Sub ProcessPages(handler As Action(Of Pages, Page, Integer))
+            For Each pg In Document.Pages.ToList()
+                handler(Document.Pages, pg, Document.Pages.Count)
+            Next
+        End Sub
 
         Public Sub ClearContent()
             Lines.Clear()
@@ -437,6 +487,12 @@ Namespace DevExpress.XtraPrinting
             MyBase.New(ps)
         End Sub
         Public Property Component As IPrintable
+
+        ''' <summary>Binds the link to the printing system before its pages are built.</summary>
+        Public Sub PrepareComponent(ps As PrintingSystemBase)
+            PrintingSystem = ps
+        End Sub
+
         Protected Overrides Function GetLines() As List(Of String)
             Return If(Component?.GetPrintLines(), New List(Of String))
         End Function

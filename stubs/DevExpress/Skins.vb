@@ -172,7 +172,7 @@ Namespace DevExpress.Skins
         End Function
     End Module
 
-    Public Class CommonSkins
+    Partial Public Class CommonSkins
         Public Const SkinLabel As String = "Label"
         Public Const SkinButton As String = "Button"
         Public Shared Function GetSkin(provider As Object) As Skin
@@ -180,31 +180,31 @@ Namespace DevExpress.Skins
         End Function
     End Class
 
-    Public Class MetroUISkins
+    Partial Public Class MetroUISkins
         Public Shared Function GetSkin(provider As Object) As Skin
             Return SkinStore.GetSkin("MetroUI")
         End Function
     End Class
 
-    Public Class GridSkins
+    Partial Public Class GridSkins
         Public Shared Function GetSkin(provider As Object) As Skin
             Return SkinStore.GetSkin("Grid")
         End Function
     End Class
 
-    Public Class EditorsSkins
+    Partial Public Class EditorsSkins
         Public Shared Function GetSkin(provider As Object) As Skin
             Return SkinStore.GetSkin("Editors")
         End Function
     End Class
 
-    Public Class RibbonSkins
+    Partial Public Class RibbonSkins
         Public Shared Function GetSkin(provider As Object) As Skin
             Return SkinStore.GetSkin("Ribbon")
         End Function
     End Class
 
-    Public Class SkinManager
+    Partial Public Class SkinManager
         Public Shared ReadOnly Property [Default] As New SkinManager
         Public Shared Sub EnableFormSkins()
         End Sub
@@ -225,7 +225,7 @@ Namespace DevExpress.Skins
 End Namespace
 
 Namespace DevExpress.UserSkins
-    Public Class BonusSkins
+    Partial Public Class BonusSkins
         Public Shared Sub Register()
         End Sub
     End Class

@@ -4,7 +4,7 @@ Imports System.Windows.Forms
 
 Namespace DevExpress.XtraSplashScreen
 
-    Public Class SplashScreenManager
+    Partial Public Class SplashScreenManager
         Private Shared _default As SplashScreenManager
         Private _form As Form
         Private ReadOnly _caption As New Label With {.Dock = DockStyle.Top, .Height = 28,

@@ -260,7 +260,7 @@ Namespace DevExpress.Utils
         Public Shared ReadOnly Property Empty As New AppearanceDefault
     End Class
 
-    Public Class DXMouseEventArgs
+    Partial Public Class DXMouseEventArgs
         Inherits MouseEventArgs
         Public Sub New(buttons As MouseButtons, clicks As Integer, x As Integer, y As Integer, delta As Integer)
             MyBase.New(buttons, clicks, x, y, delta)
@@ -297,7 +297,7 @@ Namespace DevExpress.Utils
         Public Property RemoveOldColumns As Boolean = True
     End Class
 
-    Public Class KeyShortcut
+    Partial Public Class KeyShortcut
         Public Sub New(key As Keys)
             Me.Key = key
         End Sub
@@ -376,7 +376,7 @@ Namespace DevExpress.Utils
         Public Property AllowHtmlText As DefaultBoolean
     End Class
 
-    Public Class HyperlinkClickEventArgs
+    Partial Public Class HyperlinkClickEventArgs
         Inherits EventArgs
         Public Property Link As String
         Public Property Text As String
@@ -482,11 +482,11 @@ Namespace DevExpress.Utils
     End Class
 
     ' ---- flyout panel ----
-    Public Class FlyoutPanelEventArgs
+    Partial Public Class FlyoutPanelEventArgs
         Inherits EventArgs
     End Class
 
-    Public Class FlyoutPanelHidingEventArgs
+    Partial Public Class FlyoutPanelHidingEventArgs
         Inherits System.ComponentModel.CancelEventArgs
     End Class
 
@@ -501,7 +501,7 @@ Namespace DevExpress.Utils
         Public Property VertIndent As Integer
     End Class
 
-    Public Class ToolFormObjectInfo
+    Partial Public Class ToolFormObjectInfo
         Public Property Form As Form
     End Class
 
@@ -841,7 +841,7 @@ Namespace DevExpress.Utils.Menu
 End Namespace
 
 Namespace DevExpress.Utils.Helpers
-    Public Class FileSystemHelper
+    Partial Public Class FileSystemHelper
         Public Shared Function IsDirExists(path As String) As Boolean
             Return IO.Directory.Exists(path)
         End Function
@@ -892,7 +892,7 @@ End Namespace
 
 Namespace DevExpress.Utils
     ''' <summary>The current skin's system colours (here the Windows system colours).</summary>
-    Public NotInheritable Class DXSystemColors
+    Partial Public NotInheritable Class DXSystemColors
         Private Sub New()
         End Sub
         Public Shared ReadOnly Property Control As Color = SystemColors.Control
