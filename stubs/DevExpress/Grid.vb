@@ -69,7 +69,7 @@ Namespace DevExpress.XtraGrid
         Public ReadOnly Property RepositoryItems As New RepositoryItemCollection
         Public Property ExternalRepository As PersistentRepository
         Public ReadOnly Property LevelTree As New GridLevelNode
-        Public ReadOnly Property EmbeddedNavigator As New Object
+        Public ReadOnly Property EmbeddedNavigator As New GridEmbeddedNavigator
         Public ReadOnly Property LookAndFeel As New LookAndFeel.UserLookAndFeel(Me)
 
         Public Property MainView As BaseView
@@ -227,6 +227,12 @@ Namespace DevExpress.XtraGrid
     End Class
 
     ''' <summary>Splits a grid into two panes sharing one view (here the second pane stays hidden).</summary>
+    Partial Public Class GridEmbeddedNavigator
+        Public Property TextLocation As XtraEditors.NavigatorButtonsTextLocation
+        Public Property TextStringFormat As String = "{0} / {1}"
+        Public Property Visible As Boolean
+    End Class
+
     Partial Public Class GridSplitContainer
         Inherits Control
         Public Property Grid As GridControl

@@ -1016,9 +1016,9 @@ Namespace DevExpress.XtraGrid.Views.Layout
         Public ReadOnly Property OptionsCarouselMode As New LayoutViewOptionsCarouselMode
         Public ReadOnly Property OptionsItemText As New LayoutViewOptionsItemText
         Public ReadOnly Property OptionsCustomization As New Grid.GridOptionsCustomization
-        Public ReadOnly Property OptionsHeaderPanel As New Object
-        Public ReadOnly Property OptionsSingleRecordMode As New Object
-        Public ReadOnly Property OptionsMultiRecordMode As New Object
+        Public ReadOnly Property OptionsHeaderPanel As New LayoutViewOptionsHeaderPanel
+        Public ReadOnly Property OptionsSingleRecordMode As New LayoutViewOptionsSingleRecordMode
+        Public ReadOnly Property OptionsMultiRecordMode As New LayoutViewOptionsMultiRecordMode
         Public Property TemplateCard As LayoutViewCard = New LayoutViewCard
         Public Property CardMinSize As Size
         Public Property CardHorzInterval As Integer
@@ -1037,6 +1037,30 @@ Namespace DevExpress.XtraGrid.Views.Layout
         Public Function CalcHitInfo(pt As Point) As LayoutViewHitInfo
             Return New LayoutViewHitInfo With {.HitPoint = pt, .View = Me, .RowHandle = FocusedRowHandle}
         End Function
+    End Class
+
+    Partial Public Class LayoutViewOptionsHeaderPanel
+        Public Property ShowCustomizeButton As Boolean = True
+        Public Property ShowSingleModeButton As Boolean = True
+        Public Property ShowRowModeButton As Boolean = True
+        Public Property ShowColumnModeButton As Boolean = True
+        Public Property ShowMultiRowModeButton As Boolean = True
+        Public Property ShowMultiColumnModeButton As Boolean = True
+        Public Property ShowCarouselModeButton As Boolean = True
+        Public Property ShowPanButton As Boolean = True
+        Public Property EnableCustomizeButton As Boolean = True
+    End Class
+
+    Partial Public Class LayoutViewOptionsSingleRecordMode
+        Public Property StretchCardToViewHeight As Boolean
+        Public Property StretchCardToViewWidth As Boolean
+        Public Property CardAlignment As Integer
+    End Class
+
+    Partial Public Class LayoutViewOptionsMultiRecordMode
+        Public Property StretchCardToViewHeight As Boolean
+        Public Property StretchCardToViewWidth As Boolean
+        Public Property MultiColumnScrollBarOrientation As Integer
     End Class
 
     Partial Public Class LayoutViewHitInfo
@@ -1137,6 +1161,27 @@ Namespace DevExpress.XtraGrid.Views.WinExplorer
         Public Property ShowDescription As DefaultBoolean
     End Class
 
+    Partial Public Class WinExplorerViewStyleOptions
+        Public Property ItemWidth As Integer
+        Public Property ImageSize As Size
+        Public Property ItemHeight As Integer
+        Public Property SelectionDrawMode As Integer
+        Public Property ShowDescription As DefaultBoolean
+        Public Property GroupCaptionButtonIndent As Padding
+    End Class
+
+    ''' <summary>The item options of each view style.</summary>
+    Partial Public Class WinExplorerViewStyleOptionsCollection
+        Public ReadOnly Property ExtraLarge As New WinExplorerViewStyleOptions
+        Public ReadOnly Property Large As New WinExplorerViewStyleOptions
+        Public ReadOnly Property Medium As New WinExplorerViewStyleOptions
+        Public ReadOnly Property Small As New WinExplorerViewStyleOptions
+        Public ReadOnly Property Tiles As New WinExplorerViewStyleOptions
+        Public ReadOnly Property List As New WinExplorerViewStyleOptions
+        Public ReadOnly Property Content As New WinExplorerViewStyleOptions
+        Public ReadOnly Property [Default] As New WinExplorerViewStyleOptions
+    End Class
+
     Partial Public Class WinExplorerViewOptionsSelection
         Inherits ColumnViewOptionsSelection
         Public Property AllowMarqueeSelection As Boolean
@@ -1175,7 +1220,7 @@ Namespace DevExpress.XtraGrid.Views.WinExplorer
         Public Property MediumImages As Object
         Public Property SmallImages As Object
         Public ReadOnly Property OptionsView As New WinExplorerViewOptionsView
-        Public ReadOnly Property OptionsViewStyles As New Object
+        Public ReadOnly Property OptionsViewStyles As New WinExplorerViewStyleOptionsCollection
         Public Shadows ReadOnly Property OptionsSelection As New WinExplorerViewOptionsSelection
         Public Event ItemClick As EventHandler(Of WinExplorerViewItemClickEventArgs)
         Public Event ItemDoubleClick As EventHandler(Of WinExplorerViewItemClickEventArgs)
