@@ -356,9 +356,9 @@ Namespace DevExpress.XtraEditors
             RebuildButtons()
         End Sub
 
-        Private _shownButtons As Integer = -1
+        Private _shownButtons As String
         Friend Sub RebuildButtons()
-            Dim sig = Properties.Buttons.Sum(Function(b) b.GetHashCode() Xor If(b.Visible, 1, 0))
+            Dim sig = String.Join(",", Properties.Buttons.Select(Function(b) String.Format("{0}:{1}:{2}:{3}", b.GetHashCode(), b.Visible, b.Enabled, b.Caption)))
             If sig = _shownButtons AndAlso _buttonPanel.Controls.Count > 0 Then Return
             _shownButtons = sig
             _buttonPanel.Controls.Clear()
