@@ -174,6 +174,19 @@ Namespace DevExpress.XtraEditors
 
         Public Overridable Sub SelectAll()
         End Sub
+        Public Sub BeginUpdate()
+        End Sub
+        Public Sub EndUpdate()
+            ShowValue()
+        End Sub
+        Public Sub UpdateDisplayText()
+            ShowValue()
+        End Sub
+        Public Overridable ReadOnly Property IsPopupOpen As Boolean
+            Get
+                Return False
+            End Get
+        End Property
         Public Overridable Sub Reset()
             EditValue = Nothing
         End Sub
@@ -343,9 +356,9 @@ Namespace DevExpress.XtraEditors
             RebuildButtons()
         End Sub
 
-        Private _shownButtons As Integer = -1
+        Private _shownButtons As String
         Friend Sub RebuildButtons()
-            Dim sig = Properties.Buttons.Sum(Function(b) b.GetHashCode() Xor If(b.Visible, 1, 0))
+            Dim sig = String.Join(",", Properties.Buttons.Select(Function(b) String.Format("{0}:{1}:{2}:{3}", b.GetHashCode(), b.Visible, b.Enabled, b.Caption)))
             If sig = _shownButtons AndAlso _buttonPanel.Controls.Count > 0 Then Return
             _shownButtons = sig
             _buttonPanel.Controls.Clear()
@@ -524,6 +537,27 @@ Namespace DevExpress.XtraEditors
     ''' <summary>A lookup editor over Properties.DataSource with Display/ValueMember.</summary>
     Partial Public Class LookUpEditBase
         Inherits ButtonEdit
+        Implements Utils.Win.IPopupControl
+
+        Public ReadOnly Property PopupWindow As Control Implements Utils.Win.IPopupControl.PopupWindow
+            Get
+                Return _popupWindow
+            End Get
+        End Property
+
+        Public Overrides ReadOnly Property IsPopupOpen As Boolean
+            Get
+                Return _popupWindow IsNot Nothing
+            End Get
+        End Property
+
+        Private Function AllowMouseClick(control As Control, mousePosition As Point) As Boolean Implements Utils.Win.IPopupControl.AllowMouseClick
+            Return True
+        End Function
+
+        Private Sub ClosePopupCore() Implements Utils.Win.IPopupControl.ClosePopup
+            _popupWindow?.Close()
+        End Sub
         Public Event Popup As EventHandler
         Public Event CloseUp As CloseUpEventHandler
         Public Event QueryPopUp As CancelEventHandler
@@ -581,7 +615,7 @@ Namespace DevExpress.XtraEditors
             RaiseEvent QueryPopUp(Me, qe)
             If qe.Cancel Then Return
             Dim p = CType(MyBase.Properties, RepositoryItemLookUpEditBase)
-            Using f As New Form With {.FormBorderStyle = FormBorderStyle.SizableToolWindow, .StartPosition = FormStartPosition.Manual,
+            Using f As New Popup.PopupSearchLookUpEditForm With {.FormBorderStyle = FormBorderStyle.SizableToolWindow, .StartPosition = FormStartPosition.Manual,
                 .Location = PointToScreen(New Point(0, Height)), .Size = If(p.PopupFormSize.IsEmpty, New Size(Math.Max(Width, 300), 250), p.PopupFormSize),
                 .Text = p.NullText}
                 Dim grid As New DataGridView With {.Dock = DockStyle.Fill, .ReadOnly = True, .AllowUserToAddRows = False, .SelectionMode = DataGridViewSelectionMode.FullRowSelect,
@@ -951,6 +985,11 @@ Namespace DevExpress.XtraEditors
 
     Partial Public Class PanelControl
         Inherits Panel
+        Implements ISupportInitialize
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
         Public ReadOnly Property Appearance As New AppearanceObject
         Public ReadOnly Property LookAndFeel As New LookAndFeel.UserLookAndFeel(Me)
         Public Shadows Property BorderStyle As BorderStyles
@@ -1017,6 +1056,7 @@ Namespace DevExpress.XtraEditors
     ''' <summary>Two panels side by side (or one above the other when Horizontal is False).</summary>
     Partial Public Class SplitContainerControl
         Inherits Control
+        Implements ISupportInitialize
         Private ReadOnly _split As New SplitContainer With {.Dock = DockStyle.Fill}
         Public ReadOnly Property Panel1 As New SplitGroupPanel
         Public ReadOnly Property Panel2 As New SplitGroupPanel
@@ -1071,9 +1111,9 @@ Namespace DevExpress.XtraEditors
                 If CollapsePanel = SplitCollapsePanel.Panel2 Then _split.Panel2Collapsed = value Else _split.Panel1Collapsed = value
             End Set
         End Property
-        Public Sub BeginInit()
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
         End Sub
-        Public Sub EndInit()
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
         End Sub
     End Class
 
@@ -1196,7 +1236,7 @@ Namespace DevExpress.XtraEditors
         End Function
     End Class
 
-    Public Class ChangingEventArgs
+    Partial Public Class ChangingEventArgs
         Inherits CancelEventArgs
         Public Sub New(oldValue As Object, newValue As Object)
             Me.OldValue = oldValue
@@ -1391,7 +1431,7 @@ Namespace DevExpress.XtraEditors.Controls
         End Sub
     End Class
 
-    Public Class ButtonPressedEventArgs
+    Partial Public Class ButtonPressedEventArgs
         Inherits EventArgs
         Public Sub New(button As EditorButton)
             Me.Button = button
@@ -1401,7 +1441,7 @@ Namespace DevExpress.XtraEditors.Controls
 
     Public Delegate Sub ButtonPressedEventHandler(sender As Object, e As ButtonPressedEventArgs)
 
-    Public Class OpenLinkEventArgs
+    Partial Public Class OpenLinkEventArgs
         Inherits EventArgs
         Public Sub New(editValue As Object)
             Me.EditValue = editValue
@@ -1412,7 +1452,7 @@ Namespace DevExpress.XtraEditors.Controls
 
     Public Delegate Sub OpenLinkEventHandler(sender As Object, e As OpenLinkEventArgs)
 
-    Public Class CloseUpEventArgs
+    Partial Public Class CloseUpEventArgs
         Inherits EventArgs
         Public Sub New(value As Object, accept As Boolean)
             Me.Value = value
@@ -1425,19 +1465,19 @@ Namespace DevExpress.XtraEditors.Controls
 
     Public Delegate Sub CloseUpEventHandler(sender As Object, e As CloseUpEventArgs)
 
-    Public Class ConvertEditValueEventArgs
+    Partial Public Class ConvertEditValueEventArgs
         Inherits EventArgs
         Public Property Value As Object
         Public Property Handled As Boolean
     End Class
 
-    Public Class CustomDisplayTextEventArgs
+    Partial Public Class CustomDisplayTextEventArgs
         Inherits EventArgs
         Public Property Value As Object
         Public Property DisplayText As String
     End Class
 
-    Public Class ExceptionEventArgs
+    Partial Public Class ExceptionEventArgs
         Inherits EventArgs
         Public Sub New(errorText As String, ex As Exception)
             Me.ErrorText = errorText
@@ -1449,7 +1489,7 @@ Namespace DevExpress.XtraEditors.Controls
         Public Property WindowCaption As String
     End Class
 
-    Public Class InvalidValueExceptionEventArgs
+    Partial Public Class InvalidValueExceptionEventArgs
         Inherits ExceptionEventArgs
         Public Sub New(errorText As String, value As Object)
             MyBase.New(errorText, Nothing)
@@ -1460,7 +1500,7 @@ Namespace DevExpress.XtraEditors.Controls
 
     Public Delegate Sub InvalidValueExceptionEventHandler(sender As Object, e As InvalidValueExceptionEventArgs)
 
-    Public Class EditorValueException
+    Partial Public Class EditorValueException
         Inherits Exception
         Public Sub New(message As String)
             MyBase.New(message)
@@ -1635,6 +1675,7 @@ Namespace DevExpress.XtraEditors.Repository
     ''' <summary>The settings of an editor; grids use it as a column editor and CreateEditor builds the editor.</summary>
     Partial Public Class RepositoryItem
         Inherits Component
+        Implements ISupportInitialize
         Friend OwnerEdit As BaseEdit
         Private _readOnly As Boolean
 
@@ -1726,9 +1767,9 @@ Namespace DevExpress.XtraEditors.Repository
         End Sub
         Public Sub EndUpdate()
         End Sub
-        Public Sub BeginInit()
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
         End Sub
-        Public Sub EndInit()
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
         End Sub
         Public Sub CancelUpdate()
         End Sub
@@ -2015,6 +2056,7 @@ Namespace DevExpress.XtraEditors.Repository
         Public Property ShowMenu As Boolean = True
         Public Property ShowZoomSubMenu As DefaultBoolean
         Public Property PictureStoreMode As Integer
+        Public ReadOnly Property Buttons As New EditorButtonCollection
         Public Property CustomHeight As Integer
         ''' <summary>An image from an Image value or image bytes.</summary>
         Public Shared Function ToImage(value As Object) As Image
@@ -2226,7 +2268,7 @@ Namespace DevExpress.Utils
 End Namespace
 
 Namespace DevExpress.XtraEditors.Drawing
-    Public Class EditorButtonObjectInfoArgs
+    Partial Public Class EditorButtonObjectInfoArgs
         Public Sub New(button As Controls.EditorButton, backAppearance As AppearanceObject)
             Me.Button = button
             Me.BackAppearance = backAppearance
@@ -2256,6 +2298,11 @@ Namespace DevExpress.XtraEditors.ViewInfo
         Public ReadOnly Property Item As Repository.RepositoryItem
         Public Property Bounds As Rectangle
         Public Property ErrorIconText As String
+        Public Property FillBackground As Boolean
+
+        ''' <summary>Lays out the editor's parts for drawing (the stand-in draws with the control's own layout).</summary>
+        Public Sub CalcViewInfo(g As Graphics)
+        End Sub
         Public Property ShowErrorIcon As Boolean
         Public Property ErrorIcon As Image
         Public Property EditValue As Object
@@ -2323,7 +2370,7 @@ Namespace DevExpress.XtraEditors.Registrator
 
     ''' <summary>Marks a repository item class as a user-defined one.</summary>
     <AttributeUsage(AttributeTargets.Class)>
-    Public Class UserRepositoryItem
+    Partial Public Class UserRepositoryItem
         Inherits Attribute
         Public Sub New(registerMethodName As String)
             Me.RegisterMethodName = registerMethodName
@@ -2409,5 +2456,12 @@ Namespace DevExpress.XtraEditors.DXErrorProvider
             Me.DataSource = dataSource
             Me.DataMember = dataMember
         End Sub
+    End Class
+End Namespace
+
+Namespace DevExpress.XtraEditors.Popup
+    ''' <summary>The window a lookup editor shows its rows in.</summary>
+    Partial Public Class PopupSearchLookUpEditForm
+        Inherits Form
     End Class
 End Namespace

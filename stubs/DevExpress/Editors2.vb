@@ -108,6 +108,9 @@ Namespace DevExpress.XtraEditors
 
     Partial Public Class TileItemFrame
         Public ReadOnly Property Elements As New TileItemElementCollection
+        Public Property AnimateText As Boolean = True
+        Public Property AnimateImage As Boolean = True
+        Public Property AnimateBackgroundImage As Boolean = True
         Public Property Image As Image
         Public Property Interval As Integer = 3000
         Public Property Animation As TileItemContentAnimationType
@@ -120,7 +123,7 @@ Namespace DevExpress.XtraEditors
         Inherits System.Collections.ObjectModel.Collection(Of TileItemFrame)
     End Class
 
-    Public Class TileItemEventArgs
+    Partial Public Class TileItemEventArgs
         Inherits EventArgs
         Public Sub New(item As TileItem)
             Me.Item = item
@@ -257,6 +260,12 @@ Namespace DevExpress.XtraEditors
     ''' <summary>Groups of tiles shown as buttons in a flow panel; raises ItemClick / ItemDoubleClick / SelectedItemChanged.</summary>
     Partial Public Class TileControl
         Inherits Control
+        Implements ISupportInitialize
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+            RebuildTiles()
+        End Sub
         Private ReadOnly _panel As New FlowLayoutPanel With {.Dock = DockStyle.Fill, .AutoScroll = True}
         Private _selected As TileItem
 
@@ -358,7 +367,7 @@ Namespace DevExpress.XtraEditors
         Flag = 1
     End Enum
 
-    Public Class RangeControlRange
+    Partial Public Class RangeControlRange
         Public Sub New()
         End Sub
         Public Sub New(min As Object, max As Object)
@@ -369,7 +378,7 @@ Namespace DevExpress.XtraEditors
         Public Property Owner As Object
     End Class
 
-    Public Class RangeControlRangeEventArgs
+    Partial Public Class RangeControlRangeEventArgs
         Inherits EventArgs
         Public Property Range As RangeControlRange
         Public Property Sender As Object
@@ -377,7 +386,7 @@ Namespace DevExpress.XtraEditors
 
     Public Delegate Sub RangeChangedEventHandler(sender As Object, e As RangeControlRangeEventArgs)
 
-    Public Class RangeControlClientRangeEventArgs
+    Partial Public Class RangeControlClientRangeEventArgs
         Inherits EventArgs
         Public Property Range As RangeControlRange
         Public Property InvalidateContent As Boolean
@@ -385,23 +394,23 @@ Namespace DevExpress.XtraEditors
 
     Public Delegate Sub ClientRangeChangedEventHandler(sender As Object, e As RangeControlClientRangeEventArgs)
 
-    Public Class RangeControlHitInfo
+    Partial Public Class RangeControlHitInfo
         Public Property HitPoint As Point
         Public Property HitObject As Object
     End Class
 
-    Public Class NormalizedRangeInfo
+    Partial Public Class NormalizedRangeInfo
         Public Property Range As RangeControlRange = New RangeControlRange(0.0, 1.0)
         Public Property Type As Integer
     End Class
 
-    Public Class RulerInfoArgs
+    Partial Public Class RulerInfoArgs
         Public Property MinValue As Object
         Public Property MaxValue As Object
         Public Property RulerDelta As Object
     End Class
 
-    Public Class RangeControlPaintEventArgs
+    Partial Public Class RangeControlPaintEventArgs
         Inherits EventArgs
         Public Property Graphics As Graphics
         Public Property Cache As Utils.Drawing.GraphicsCache
@@ -457,11 +466,13 @@ Namespace DevExpress.XtraEditors
     ''' <summary>Shows its client's content and a selected range between two values; dragging selects a new range.</summary>
     Partial Public Class RangeControl
         Inherits Control
-        Implements IRangeControl
+        Implements IRangeControl, ISupportInitialize
         Private _client As IRangeControlClient
         Private _dragStart As Integer = -1
 
         Public Property ShowLabels As Boolean = True
+        Public Property BorderStyle As Controls.BorderStyles
+        Public Property VisibleRangeScaleFactor As Double = 1
         Public Property ShowZoomScrollBar As Boolean
         Public Property SelectionType As RangeControlSelectionType
         Public Property AllowRangeSelection As Boolean = True
@@ -538,30 +549,35 @@ Namespace DevExpress.XtraEditors
             Invalidate()
         End Sub
 
-        Public Sub BeginInit()
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
         End Sub
-        Public Sub EndInit()
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
         End Sub
     End Class
 
-    ''' <summary>Shows a small line chart of its numeric EditValue (an array of values).</summary>
+    ''' <summary>Shows a small chart of its Data values in the view of its Properties (line, area, bar...).</summary>
     Partial Public Class SparklineEdit
         Inherits BaseEdit
         Public Property Data As Double()
-        Public ReadOnly Property ViewProperties As New Object
+        Protected Overrides Function CreateRepositoryItem() As Repository.RepositoryItem
+            Return New Repository.RepositoryItemSparklineEdit
+        End Function
+        Public Shadows ReadOnly Property Properties As Repository.RepositoryItemSparklineEdit
+            Get
+                Return CType(MyBase.Properties, Repository.RepositoryItemSparklineEdit)
+            End Get
+        End Property
         Protected Overrides Sub OnPaint(e As PaintEventArgs)
             MyBase.OnPaint(e)
             Dim d = If(Data, New Double() {})
             If d.Length < 2 Then Return
-            Dim mn = d.Min(), mx = d.Max(), span = If(mx - mn = 0, 1, mx - mn)
-            Dim pts = d.Select(Function(v, i) New PointF(CSng(i * (Width - 1) / (d.Length - 1)), CSng((Height - 1) * (1 - (v - mn) / span)))).ToArray()
-            e.Graphics.DrawLines(Pens.SteelBlue, pts)
+            Properties.View?.Draw(e.Graphics, ClientRectangle, d)
         End Sub
     End Class
 End Namespace
 
 Namespace DevExpress.XtraEditors.Controls
-    Public Class ImageSliderCurrentImageIndexChangedEventArgs
+    Partial Public Class ImageSliderCurrentImageIndexChangedEventArgs
         Inherits EventArgs
         Public Sub New(index As Integer)
             CurrentIndex = index
@@ -574,9 +590,17 @@ Namespace DevExpress.XtraEditors.Controls
     ''' <summary>Shows one of its Images at a time with previous/next buttons.</summary>
     Partial Public Class ImageSlider
         Inherits Control
+        Implements ISupportInitialize
         Private ReadOnly _picture As New PictureBox With {.Dock = DockStyle.Fill, .SizeMode = PictureBoxSizeMode.Zoom}
         Private _index As Integer = -1
         Public ReadOnly Property Images As New List(Of Image)
+        Public ReadOnly Property Appearance As New AppearanceObject
+        Public Property StyleController As Object
+        Public Property BorderStyle As BorderStyles
+
+        Public Sub SetCurrentImageIndex(index As Integer)
+            CurrentImageIndex = index
+        End Sub
         Public Property LayoutMode As Utils.Drawing.ImageLayoutMode
         Public Property AllowLooping As Boolean
         Public Property AnimationTime As Integer
@@ -625,10 +649,17 @@ Namespace DevExpress.XtraEditors.Controls
             CurrentImageIndex = 0
         End Sub
 
-        Public Sub BeginInit()
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
         End Sub
-        Public Sub EndInit()
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
             If _index < 0 AndAlso Images.Count > 0 Then CurrentImageIndex = 0
         End Sub
+    End Class
+End Namespace
+
+Namespace DevExpress.XtraEditors.Repository
+    Partial Public Class RepositoryItemSparklineEdit
+        Inherits RepositoryItem
+        Public Property View As DevExpress.Sparkline.SparklineViewBase = New DevExpress.Sparkline.LineSparklineView
     End Class
 End Namespace

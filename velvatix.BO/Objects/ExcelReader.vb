@@ -7,7 +7,7 @@ Namespace BO
         Public Sub New()
         End Sub
 
-        Public Sub New(ParamArray args As Object())
+        Public Sub New(arg0 As Object, ParamArray args As Object())
             Throw New NotImplementedException("ExcelReader: building a excel reader from given values")
         End Sub
 
@@ -17,7 +17,7 @@ Namespace BO
             Throw New NotImplementedException("ExcelReader.GetMapFields: get map fields")
         End Function
 
-        Public Property GetNameInfos As Object
+        Public Property GetNameInfos As List(Of Object)
 
         Public Function GetNameInfos_FormControl(ParamArray args As Object()) As Object
             Throw New NotImplementedException("ExcelReader.GetNameInfos_FormControl: get name infos form control")

@@ -24,12 +24,32 @@ Namespace DevExpress.XtraLayout
         End Sub
     End Class
 
+    ''' <summary>A layout item's caption appearance is an AppearanceObject for the callers (assign, save, restore).</summary>
     Partial Public Class LayoutAppearance
-        Public Sub Assign(source As LayoutAppearance)
+        Inherits DevExpress.Utils.AppearanceObject
+        Public Overloads Sub Assign(source As LayoutAppearance)
             If source Is Nothing Then Return
             Font = source.Font
             ForeColor = source.ForeColor
             BackColor = source.BackColor
         End Sub
+    End Class
+End Namespace
+
+Namespace DevExpress.XtraLayout
+End Namespace
+
+Namespace DevExpress.XtraLayout
+    ''' <summary>The layout control an item belongs to is a control with a parent.</summary>
+    Partial Public Interface ILayoutControl
+        ReadOnly Property Parent As Control
+    End Interface
+
+    Partial Public Class LayoutControl
+        Private ReadOnly Property ILayoutControl_Parent As Control Implements ILayoutControl.Parent
+            Get
+                Return Parent
+            End Get
+        End Property
     End Class
 End Namespace
