@@ -84,6 +84,8 @@ Public Class UCBaseHostingForm : Inherits DevExpress.XtraEditors.XtraForm : Impl
         Try
             If part Is Nothing Then Exit Sub
             part.WireUpTo(Me)
+            part._floatMode = True
+            _part = part
             part.Dock = DockStyle.Fill
             PanelControl1.Controls.Add(part)
 
@@ -133,15 +135,37 @@ Public Class UCBaseHostingForm : Inherits DevExpress.XtraEditors.XtraForm : Impl
     End Function
 
     Public Sub LaunchCmd(ByVal pActivator As Docking2010.Views.WindowsUI.BaseTile) Implements IContainerHost.LaunchCmd
-
+        Dim h As IContainerHost = GetStartForm()
+        If Not h Is Nothing Then h.LaunchCmd(pActivator)
     End Sub
 
+    ''' <summary>"Close" closes this window; any other command goes to the start form.</summary>
     Sub LaunchCmd(ByVal CmdArgs As velvatixCmdArgs, Optional ByVal FormClosingHandler As FormClosingEventHandler = Nothing) Implements IContainerHost.LaunchCmd
-
+        If CmdArgs Is Nothing Then Exit Sub
+        If String.Equals(CmdArgs.ShortCut, "Close", StringComparison.OrdinalIgnoreCase) Then
+            Me.Close()
+            Exit Sub
+        End If
+        Dim h As IContainerHost = GetStartForm()
+        If Not h Is Nothing Then h.LaunchCmd(CmdArgs, FormClosingHandler)
     End Sub
 
     Sub PartClose(ByVal part As Docking2010.Views.WindowsUI.IContentContainer) Implements IContainerHost.PartClose
+        Me.Close()
+    End Sub
 
+    Private _part As UCBase
+
+    ''' <summary>The part leaves (output arguments, layout and variables are kept); its object is what the window returns.</summary>
+    Private Sub UCBaseHostingForm_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+        If _part Is Nothing Then Exit Sub
+        Try
+            _part.OnNavigatedFrom(Nothing)
+            _retObject = _part.ReturnObject()
+        Catch ex As Exception
+            TextLogger.Log(ex)
+        End Try
+        If _callBackDelegate IsNot Nothing Then _callBackDelegate.Invoke()
     End Sub
 
     Private Sub BarButtonItem1_ItemClick(ByVal sender As Object, ByVal e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItem1.ItemClick
