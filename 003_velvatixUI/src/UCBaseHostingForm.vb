@@ -39,8 +39,12 @@ Public Class UCBaseHostingForm : Inherits DevExpress.XtraEditors.XtraForm : Impl
         Try
             Dim ucpart As UCBase = UCPartFactory.GetPart(args)
             If ucpart Is Nothing Then Exit Sub
+            If ucpart.isPermited = False Then
+                GetStartForm()?.Alert(velvatixCmdArgs.NewTextAlert(SatResourceProxy.ResStr("Function : {0} is not accessible."), ucpart.PartTitle))
+                Exit Sub
+            End If
             ' Modal only when the "dialog" value is exactly "Y"; a missing key counts as "N".
-            ShowPart(ucpart, args.GetValueByKey("dialog", "N") = "Y", Nothing, "", handler)
+            ShowPart(ucpart, args.GetValueByKey("dialog", "N") = "Y" OrElse String.Equals(args._window, "Dialog", StringComparison.OrdinalIgnoreCase), Nothing, "", handler)
         Catch ex As Exception
             GetStartForm.Alert(ex.CreateVelvatixCmdArg())
         End Try
