@@ -193,6 +193,8 @@ Partial Public Class UCBase
                     Dim dc As DevExpress.XtraBars.Docking2010.Views.WindowsUI.IContentContainer = GetMyContentContainer()
                     If dc IsNot Nothing Then
                         _host.LaunchCmd(New velvatixCmdArgs("Close", dc.Name), Nothing)
+                    ElseIf _floatMode AndAlso _host IsNot Nothing Then
+                        _host.LaunchCmd(New velvatixCmdArgs("Close", Name), Nothing)
                     End If
                 Case "Refresh"
                     RefreshUCPart()
