@@ -2,12 +2,14 @@ Imports System.Reflection
 
 ''' <summary>
 ''' Builds the part (UCBase) a command opens: a part class of this library whose name is the command's shortcut
-''' (e.g. "TransferInUC", "DDBUC", "PDFViewUC"), the short names the program uses ("TIUC"), or BOEditUC for a
+''' (e.g. "TransferInUC", "DDBUC", "PDFViewUC"), the short names the program uses ("TIUC", "DDB", "DDBL", "VOCA",
+''' "WFTQ", "FORMS"), or BOEditUC for a
 ''' business object shortcut "velvatix.bo.&lt;Class&gt;". An unknown command gives an ErrorUC that says so.
 ''' </summary>
 Public NotInheritable Class UCPartFactory
     Private Shared ReadOnly _aliases As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase) From {
-        {"TIUC", "TransferInUC"}}
+        {"TIUC", "TransferInUC"}, {"DDB", "DDBUC"}, {"DDBL", "DashboardGalleryUC"}, {"VOCA", "VOCAQUC"},
+        {"WFTQ", "WFTQUC"}, {"FORMS", "FORMQUC"}}
     Private Shared _parts As Dictionary(Of String, Type)
 
     Private Sub New()
@@ -18,7 +20,8 @@ Public NotInheritable Class UCPartFactory
         If _parts Is Nothing Then
             Dim d As New Dictionary(Of String, Type)(StringComparer.OrdinalIgnoreCase)
             For Each t In GetType(UCBase).Assembly.GetTypes()
-                If GetType(UCBase).IsAssignableFrom(t) AndAlso Not t.IsAbstract AndAlso t.GetConstructor({GetType(velvatixCmdArgs)}) IsNot Nothing Then d(t.Name) = t
+                If GetType(UCBase).IsAssignableFrom(t) AndAlso Not t.IsAbstract AndAlso
+                    (t.GetConstructor({GetType(velvatixCmdArgs)}) IsNot Nothing OrElse t.GetConstructor(Type.EmptyTypes) IsNot Nothing) Then d(t.Name) = t
             Next
             _parts = d
         End If
@@ -35,6 +38,7 @@ Public NotInheritable Class UCPartFactory
         Dim t As Type = Nothing
         If Parts().TryGetValue(name, t) Then
             Try
+                If t.GetConstructor({GetType(velvatixCmdArgs)}) Is Nothing Then Return CType(Activator.CreateInstance(t), UCBase)
                 Return CType(Activator.CreateInstance(t, args), UCBase)
             Catch ex As TargetInvocationException
                 TextLogger.Log(ex.InnerException)
