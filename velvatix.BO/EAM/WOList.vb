@@ -1,19 +1,13 @@
-' velvatix.BO EAM: WOList as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+' velvatix.BO EAM: WOList, the work orders an import part shows and posts.
 
 Namespace BO.EAM
 
     Partial Public Class WOList
-        Inherits List(Of Object)
+        Inherits List(Of WO)
 
-        Public Sub New()
-        End Sub
-
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("WOList: building a wolist from given values")
-        End Sub
-
-        Public Function PostRevision(ParamArray args As Object()) As Object
-            Throw New NotImplementedException("WOList.PostRevision: post revision")
+        ''' <summary>Posts the valid work orders (pAll is kept for the common signature); returns their numbers.</summary>
+        Public Function PostRevision(pAll As Boolean) As List(Of String)
+            Return WO.PostDocs(Me)
         End Function
     End Class
 

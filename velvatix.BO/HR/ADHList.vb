@@ -1,19 +1,19 @@
-' velvatix.BO HR: ADHList as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+' velvatix.BO HR: ADHList, the advances an import part shows and posts.
 
 Namespace BO.HR
 
     Partial Public Class ADHList
-        Inherits List(Of Object)
+        Inherits List(Of ADH)
 
-        Public Sub New()
-        End Sub
+        ''' <summary>Posts the valid advances (all of them are checked; pAll is kept for the common signature); returns their numbers.</summary>
+        Public Function PostRevision(pAll As Boolean) As List(Of String)
+            Return ADH.PostDocs(Me)
+        End Function
+    End Class
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("ADHList: building a adhlist from given values")
-        End Sub
-
-        Public Shared Function PostRevision(ParamArray args As Object()) As Object
-            Throw New NotImplementedException("ADHList.PostRevision: post revision")
+    Partial Public Class ADH
+        Friend Shared Function PostDocs(pList As ADHList) As List(Of String)
+            Return Post(pList, "ADH", "AdvNo")
         End Function
     End Class
 
