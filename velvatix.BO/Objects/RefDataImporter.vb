@@ -44,10 +44,11 @@ Namespace BO
             _cache.Remove(pDataName)
         End Sub
 
-        ''' <summary>One object of the type per row, its properties filled from the columns of the same name.</summary>
+        ''' <summary>One object of the type per row, its properties filled from the columns of the same name (a user table gives its rows).</summary>
         Public Function ReadDataTable(pTable As DataTable) As List(Of Object)
             Dim _lst As New List(Of Object)
             If pTable Is Nothing Then Return _lst
+            If BOFactory.FindType(_dataName) Is Nothing Then Return pTable.DefaultView.Cast(Of Object)().ToList()
             For Each _row As DataRow In pTable.Rows
                 Dim _obj = BOFactory.NewBO(_dataName, Nothing)
                 BOFactory.ApplyPreset(_obj, BOFactory.Obj2Dictionary(_row).Where(Function(kv) kv.Value <> "").ToDictionary(Function(kv) kv.Key, Function(kv) kv.Value))

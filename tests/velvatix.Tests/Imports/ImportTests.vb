@@ -184,6 +184,24 @@ Namespace ImportParts
             Assert.Equal(2, Rows("EMP").Count)
         End Sub
 
+        <Fact>
+        Public Sub TransferInUC_UserTableFromTheClipboardPostsByItsKeyColumn()
+            Table("UT3", "K,V", "a|1")
+            Dim _clip As New DataTable
+            _clip.Columns.Add("K") : _clip.Columns.Add("V")
+            _clip.Rows.Add("a", "7") : _clip.Rows.Add("b", "8")
+            Dim _uc = Shown(New TransferInUC(New velvatixCmdArgs("TIUC?key=K") With {._ID = "UT3"}))
+            WhenShown(Of AskDataSource)(Sub(d)
+                                            d._dt = _clip
+                                            d.DialogResult = DialogResult.OK
+                                        End Sub)
+            _uc.LaunchAction("Import")
+            Assert.Equal(2, CType(GridData(_uc), List(Of Object)).Count)
+            OkNextMessageBox()
+            _uc.LaunchAction("Post")
+            Assert.Equal({"a7", "b8"}, Rows("UT3").Select(Function(r) r("K") & r("V")).ToArray())
+        End Sub
+
         Private Function AdvanceBook() As String
             Return Workbook("adv.xlsx", New Object() {"H.AdvNo", 0.0, 0.0}, New Object() {"H.EmplCode", "E1", "ZZ"}, New Object() {"H.AdvDate", New Date(2025, 3, 1), New Date(2025, 3, 2)},
                             New Object() {"H.TxnAmount", 50.0, 20.0}, New Object() {"L.ExpDoc", "R-1"}, New Object() {"L.Amount", 50.0})
@@ -202,7 +220,8 @@ Namespace ImportParts
         <Fact>
         Public Sub ADHIUC_ImportsShowsMarkedAndPostsWithALinkAlert()
             Dim _uc = Shown(New UI.HR.ADHIUC(New velvatixCmdArgs))
-            PickFileNextDialog(AdvanceBook())
+            Dim _file = AdvanceBook()
+            PickFileNextDialog(_file)
             _uc.LaunchAction("Import")
             Assert.Equal(2, _uc._ADHList.Count)
             Dim _marked As Integer = -1
@@ -215,6 +234,9 @@ Namespace ImportParts
             _uc.LaunchAction("Post")
             Assert.Single(Rows("ADH"))
             Assert.Contains(_host.Alerts, Function(a) a.ToUrlCommandString(False).Contains("SOH"))
+            ' no LEX setting: the posted file is moved away as a dated backup copy
+            Assert.False(File.Exists(_file))
+            Assert.NotEmpty(Directory.GetFiles(_folder, "adv.xlsx_*", SearchOption.AllDirectories))
         End Sub
 
         Private Shared Function WorkOrders(ParamArray pRows As String()) As MasterDetailSet
