@@ -65,6 +65,7 @@ Public Class TransferInUC : Inherits UCBase
                 ' The sample object only lets the grid build its columns. Clearing the bound list
                 ' leaves the grid empty and keeps Post disabled until real data is read.
                 _list.Clear()
+                GridControl1.RefreshDataSource()
             End If
             Me.RestoreLayout()
         Catch ex As Exception

@@ -106,9 +106,12 @@ Namespace ImportParts
         End Sub
 
         Private Function Shown(Of T As UCBase)(pPart As T) As T
-            ' loaded as its window would load it, without a window of its own (the grid stand-in lays out better unshown)
+            ' shown in a window as the shell shows a part
             pPart.WireUpTo(_host)
-            GetType(UserControl).GetMethod("OnLoad", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(pPart, {EventArgs.Empty})
+            Dim _frm As New Form
+            _frm.Controls.Add(pPart)
+            _frm.Show()
+            Application.DoEvents()
             Return pPart
         End Function
 
