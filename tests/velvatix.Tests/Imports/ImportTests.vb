@@ -266,6 +266,26 @@ Namespace ImportParts
         End Sub
 
         <Fact>
+        Public Sub WOIUC_TakesTheCommandsModeAndZViewPreviewsMasterThenDetail()
+            Dim _set = WorkOrders("3|Pump")
+            _set._detail = New DataTable
+            _set._detail.Columns.Add("WoNum") : _set._detail.Columns.Add("Task")
+            _set._detail.Rows.Add("3", "Check")
+            Dim _uc = Shown(New UI.EAM.WOIUC(New velvatixCmdArgs("WOI?mode=U") With {._bo = _set}))
+            _uc.RefreshUCPart()
+            Assert.Equal("Work order 3 is not stored", _uc._WOList.Single().BrokenRules)
+            Dim _seen As New List(Of String)
+            For _i = 1 To 2
+                WhenShown(Of PreviewDataTable)(Sub(f)
+                                                   _seen.Add(f.Text)
+                                                   f.Close()
+                                               End Sub, Function(f) _seen.Count < 2)
+            Next
+            _uc.LaunchAction("ZView")
+            Assert.Equal(2, _seen.Count)
+        End Sub
+
+        <Fact>
         Public Sub UrlCommands_WoiAndAdhiPostSilentlyAndAlert()
             Dim _uc = Shown(New UI.EAM.WOIUC(New velvatixCmdArgs))
             _uc.RunURLCommand(New velvatixCmdArgs("woi?show=N") With {._bo = WorkOrders("0|Pump", "0|Belt")})
