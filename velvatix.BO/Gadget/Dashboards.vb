@@ -206,8 +206,23 @@ Namespace BO.Gadget
 
         Public Shadows Function Save() As DDB
             MyBase.Save()
+            _savedState = State()
             Return Me
         End Function
+
+        Private _savedState As String
+
+        ''' <summary>The stored fields as one text: the page is dirty when they differ from what was read or saved.</summary>
+        Private Function State() As String
+            Return String.Join("|", Description, L1, Owner, Share, Suspend, Group, _ddbLayout, SaveToXml().ToString(),
+                String.Join(";", _gadgets.Select(Function(kv) kv.Key & "=" & kv.Value.GadgetId)))
+        End Function
+
+        Public Overrides ReadOnly Property IsDirty As Boolean
+            Get
+                Return MyBase.IsDirty OrElse State() <> _savedState
+            End Get
+        End Property
 
         Public Sub DoDelete()
             Delete()
@@ -242,6 +257,7 @@ Namespace BO.Gadget
                 Next
             End If
             d.MarkOld()
+            d._savedState = d.State()
             Return d
         End Function
 

@@ -1,17 +1,11 @@
-' velvatix.BO Gadget: GadgetInfo as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+' velvatix.BO Gadget: GadgetInfo, a gadget's entry in the GA4 store (its id and owner).
 
 Namespace BO.Gadget
 
     Partial Public Class GadgetInfo
-
-        Public Sub New()
-        End Sub
-
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("GadgetInfo: building a gadget info from given values")
-        End Sub
-
-        Public Property Owner As Object
+        Public Property GadgetId As String = String.Empty
+        ''' <summary>The user the gadget's settings are filed under (the lookup of its GA4 key).</summary>
+        Public Property Owner As String = String.Empty
     End Class
 
 End Namespace

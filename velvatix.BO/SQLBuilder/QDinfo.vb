@@ -1,15 +1,11 @@
-' velvatix.BO SQLBuilder: QDinfo as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+' velvatix.BO SQLBuilder: QDinfo, a query definition's entry in the list of queries.
 
 Namespace BO.SQLBuilder
 
     Partial Public Class QDinfo
-
-        Public Sub New()
-        End Sub
-
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("QDinfo: building a qdinfo from given values")
-        End Sub
+        Public Property QdId As String = String.Empty
+        Public Property Description As String = String.Empty
+        Public Property DAG As String = String.Empty
     End Class
 
 End Namespace

@@ -49,6 +49,81 @@ Public Class DashTests
         Assert.Equal("0002", shown("Logistics"))
     End Sub
 
+
+    <Fact>
+    Public Sub Gallery_Lock_suspends_the_checked_dashboard()
+        Page("0001", "Sales", "Finance")
+        Page("0002", "Stock", "Finance")
+        Dim g = Open("phoebus://DDBL?v45=1")
+        Dim gal = g.Controls.OfType(Of velvatix.UI.Controls.velvatixGallery)().Single().GalleryControl1.Gallery
+        gal.Groups(0).Items.Cast(Of DevExpress.XtraBars.Ribbon.GalleryItem)().First(Function(i) i.Caption = "0001").Checked = True
+        g.LaunchAction("Lock")
+        Assert.Equal("S", DDB.GetDDB("0001", "BE1").Suspend)
+        Assert.Equal({"0002"}, gal.Groups(0).Items.Cast(Of DevExpress.XtraBars.Ribbon.GalleryItem)().Select(Function(i) i.Caption).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub Dashboard_opens_blank_when_the_page_does_not_exist()
+        Dim d = Assert.IsType(Of DDBUC)(Open("phoebus://DDB?id=0007"))
+        Assert.True(d.MyDDB.IsNew)
+        Assert.Equal("BE1", d.MyDDB._DTB)
+        Assert.Empty(d.MyGadgets())
+    End Sub
+
+    ''' <summary>A dashboard with no combined layout: its gadgets come from DDB._gadgets through GadgetLoader (layout fallback).</summary>
+    Private Shared Sub LinkDashboard()
+        Dim d = Page("0001", "Sales", "Finance")
+        d.P1 = "EAST"
+        For Each g In {"H1|P1|Region [P1]", "H2|P2|Year [P2]"}
+            Dim f = g.Split("|"c)
+            Call New RFMSCRepository("GA4").SaveToRepositoryWithLookup(f(0), New XElement("Gadget", New XElement(f(1), True), New XElement("Text", f(2))).ToString(), False, "ANNA")
+            d._gadgets("item" & f(0)) = New ChildGadget With {.GadgetId = f(0), .GadgetType = GetType(HyperLinkGadget).ToString}
+        Next
+        d.Save()
+    End Sub
+
+    Private Shared Function Texts(pDashboard As DDBUC) As String
+        Return String.Join(",", pDashboard.MyGadgets().OfType(Of HyperLinkGadget)().OrderBy(Function(x) x.GadgetID).Select(Function(x) Find(Of DevExpress.XtraEditors.HyperLinkEdit)(x).Text))
+    End Function
+
+    Private Shared Function Find(Of T As Control)(pParent As Control) As T
+        For Each c As Control In pParent.Controls
+            If TypeOf c Is T Then Return CType(c, T)
+            Dim f = Find(Of T)(c)
+            If f IsNot Nothing Then Return f
+        Next
+        Return Nothing
+    End Function
+
+    <Fact>
+    Public Sub Dashboard_opens_by_page_with_its_gadgets()
+        LinkDashboard()
+        Dim d = Assert.IsType(Of DDBUC)(Open("phoebus://DDB?id=0001"))
+        Assert.False(d.MyDDB.IsNew)
+        Assert.Equal("Region EAST,Year [P2]", Texts(d))
+    End Sub
+
+    <Fact>
+    Public Sub Only_gadgets_watching_a_changed_variable_refresh()
+        LinkDashboard()
+        Dim d = CType(Open("phoebus://DDB?id=0001"), DDBUC)
+        d.MyDDB.UpdateVariables("P2", "2025", True)
+        d.RunURLCommand("P1", "WEST")
+        Assert.Equal("Region WEST,Year [P2]", Texts(d))
+        d.RunURLCommand("P2", "2026")
+        Assert.Equal("Region WEST,Year 2026", Texts(d))
+    End Sub
+
+    <Fact>
+    Public Sub Dashboard_saves_its_layout_on_leaving_and_restores_it()
+        LinkDashboard()
+        Dim d = CType(Open("phoebus://DDB?id=0001"), DDBUC)
+        d.OnNavigatedFrom(Nothing)
+        Dim again = CType(Open("phoebus://DDB?id=0001"), DDBUC)
+        Assert.Equal(2, again.MyGadgets().Count)
+        Assert.Equal("Region EAST,Year [P2]", Texts(again))
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Try
             Directory.Delete(Folder, True)
