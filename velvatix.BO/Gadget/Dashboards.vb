@@ -10,8 +10,8 @@ Namespace BO.Gadget
     End Class
 
     ''' <summary>
-    ''' A dashboard page of an entity (DTB): number (DdbPage), description, owner and sharing, the groups it shows in
-    ''' (L1, "a;b|c"), suspension, its parameters P0..P10/L0..L9 (the dashboard variables), its gadgets and layout.
+    ''' A dashboard page of an entity (DTB): number (DdbPage), description, owner and sharing, the gallery group it shows
+    ''' in (Group), suspension, its parameters P0..P10/L0..L9 (the dashboard variables), its gadgets and layout.
     ''' Kept in the data-store table "DDB", one row per page.
     ''' </summary>
     Public Class DDB
@@ -29,7 +29,6 @@ Namespace BO.Gadget
 
         Public Property DdbPage As String = String.Empty
         Public Property Description As String = String.Empty
-        Public Property L1 As String = String.Empty
         Public Property Owner As String = String.Empty
         Public Property Share As Boolean
         Public Property Suspend As String = String.Empty
@@ -44,7 +43,7 @@ Namespace BO.Gadget
 
         Public ReadOnly Property Category As String
             Get
-                Return If(String.IsNullOrEmpty(Group), L1, Group)
+                Return Group
             End Get
         End Property
 
@@ -134,6 +133,15 @@ Namespace BO.Gadget
             End Get
             Set(value As String)
                 SetVar("P9", value)
+            End Set
+        End Property
+        ''' <summary>The selection list variable: values joined by "|" (select/unselect commands edit it).</summary>
+        Public Property L1 As String
+            Get
+                Return GetVar("L1")
+            End Get
+            Set(value As String)
+                SetVar("L1", value)
             End Set
         End Property
         Public Property P10 As String

@@ -222,7 +222,7 @@ Public Class DashboardGalleryUC : Inherits velvatix.UI.UCBase
                 ' The stored value is split on both "," and "|", so "Sales,Finance" gives two
                 ' entries. A missing or empty value gives a list with a single empty string, not
                 ' an empty list.
-                Me._currentGroups = StrUtilities.DNz(xMySetting...<_currentGroups>.Value, String.Empty).Split(",|".ToCharArray).ToList
+                Me._currentGroups = CStr(StrUtilities.DNz(xMySetting...<_currentGroups>.Value, String.Empty)).Split(",|".ToCharArray).ToList
                 If _currentGroups Is Nothing Then
                     _currentGroups = New System.Collections.Generic.List(Of String)
                 End If

@@ -30,8 +30,8 @@ Namespace Dashboard
     End Module
 
     ''' <summary>
-    ''' A panel to put the selected dashboards into a home tile group: the group name typed here is given to each
-    ''' selected dashboard's DDB (its L1 group list) and saved.
+    ''' A panel to put the selected dashboards into a group: the group name typed here goes to the gallery's
+    ''' MoveToGroup command, which gives it to each selected dashboard and saves it.
     ''' </summary>
     Public Class DDBGroupPart
         Inherits DevExpress.XtraEditors.XtraUserControl
@@ -51,12 +51,7 @@ Namespace Dashboard
         Private Sub Apply()
             Dim gallery = Me.GetParent(Of DashboardGalleryUC)()
             If gallery Is Nothing OrElse String.IsNullOrWhiteSpace(_group.Text) Then Return
-            For Each id In gallery.SelectedDashboards()
-                Dim page = velvatix.BO.Gadget.DDB.GetDDB(id, Helper.Context.velvatixContext.CurrentBECode)
-                page.L1 = _group.Text
-                page.Save()
-            Next
-            gallery.RefreshUCPart()
+            gallery.RunURLCommand(New velvatixCmdArgs("MoveToGroup", _group.Text))
             Dim fp = TryCast(Parent, DevExpress.Utils.FlyoutPanel)
             fp?.HidePopup()
         End Sub

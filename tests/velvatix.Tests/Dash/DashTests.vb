@@ -124,6 +124,58 @@ Public Class DashTests
         Assert.Equal("Region EAST,Year [P2]", Texts(again))
     End Sub
 
+
+    <Fact>
+    Public Sub Gallery_Delete_asks_then_deletes_the_checked_dashboard()
+        Page("0001", "Sales", "Finance")
+        Page("0002", "Stock", "Finance")
+        Dim g = Open("phoebus://DDBL?v45=1")
+        Dim gal = g.Controls.OfType(Of velvatix.UI.Controls.velvatixGallery)().Single().GalleryControl1.Gallery
+        gal.Groups(0).Items.Cast(Of DevExpress.XtraBars.Ribbon.GalleryItem)().First(Function(i) i.Caption = "0002").Checked = True
+        Dim asked As String = Nothing
+        Dim t As New Timer With {.Interval = 200}
+        AddHandler t.Tick, Sub()
+                               For Each f As Form In Application.OpenForms
+                                   Dim ok = f.Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text = "OK")
+                                   If ok IsNot Nothing Then asked = f.Text & ":" & String.Join(" ", f.Controls.OfType(Of Label)().Select(Function(l) l.Text)) : ok.PerformClick() : t.Stop() : Return
+                               Next
+                           End Sub
+        t.Start()
+        g.LaunchAction("Delete")
+        t.Stop()
+        Assert.NotNull(asked)
+        Assert.Null(DDB.GetDDB("0002", "BE1"))
+        Assert.NotNull(DDB.GetDDB("0001", "BE1"))
+        Assert.Equal({"0001"}, gal.Groups(0).Items.Cast(Of DevExpress.XtraBars.Ribbon.GalleryItem)().Select(Function(i) i.Caption).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub Gallery_keeps_its_visible_groups()
+        Page("0001", "Sales", "Finance")
+        Page("0002", "Stock", "Logistics")
+        Dim g = Open("phoebus://DDBL?v45=1")
+        Dim gal = g.Controls.OfType(Of velvatix.UI.Controls.velvatixGallery)().Single().GalleryControl1.Gallery
+        gal.Groups.Cast(Of DevExpress.XtraBars.Ribbon.GalleryItemGroup)().First(Function(x) x.Caption = "Logistics").Visible = False
+        g.SaveLayout()
+        Dim p2 = Open("phoebus://DDBL?v45=1")
+        Dim again = p2.Controls.OfType(Of velvatix.UI.Controls.velvatixGallery)().Single().GalleryControl1.Gallery
+        Assert.Equal({"Finance"}, again.Groups.Cast(Of DevExpress.XtraBars.Ribbon.GalleryItemGroup)().Where(Function(x) x.Visible).Select(Function(x) x.Caption).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub Select_and_unselect_edit_the_L1_list()
+        LinkDashboard()
+        Dim d = CType(Open("phoebus://DDB?id=0001"), DDBUC)
+        d.RunURLCommand("select", "A")
+        d.RunURLCommand("select", "B")
+        d.RunURLCommand("select", "A")
+        Assert.Equal("A|B", d.MyDDB.L1)
+        d.RunURLCommand("unselect", "A")
+        Assert.Equal("B", d.MyDDB.L1)
+        d.RunURLCommand("unselectall", "")
+        Assert.Equal("", d.MyDDB.L1)
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Try
             Directory.Delete(Folder, True)
