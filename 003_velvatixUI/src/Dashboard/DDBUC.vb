@@ -897,9 +897,9 @@ Public Class DDBUC
                         SetDDBVariables(kvp.Key, kvp.Value, True)
                     End If
                 Next
-                SetDDBVariables(cmd, value, False)
+                SetDDBVariables(varName, value, False)
             Else
-                SetDDBVariables(cmd, args.GetDefaultParameter, False)
+                SetDDBVariables(varName, args.GetDefaultParameter, False)
             End If
         ElseIf cmd.MatchesRegExp("RunCmd", True) Then
             Dim groupCode As String = args.GetDefaultParameter.Trim

@@ -176,6 +176,43 @@ Public Class DashTests
         Assert.Equal("", d.MyDDB.L1)
     End Sub
 
+
+    ''' <summary>Query SALES over the data-store table SALES, filtered by the dashboard variable Region; two grids and a link on it.</summary>
+    Private Shared Function SalesDashboard() As DDBUC
+        Dim t As New DataTable("SALES")
+        t.Columns.Add("Region") : t.Columns.Add("Amount")
+        t.Rows.Add("EAST", "10") : t.Rows.Add("WEST", "20") : t.Rows.Add("EAST", "30")
+        DataStore.Save(t)
+        Dim q As New DataTable("QD")
+        q.Columns.Add("QdId") : q.Columns.Add("Source") : q.Columns.Add("Filters")
+        q.Rows.Add("SALES", "SALES", "Region=[Region]")
+        DataStore.Save(q)
+        LinkDashboard()
+        Dim d = DDB.GetDDB("0001", "BE1")
+        For Each id In {"Q1", "Q2"}
+            Call New RFMSCRepository("GA4").SaveToRepositoryWithLookup(id, New XElement("Gadget", New XElement("QD", "SALES")).ToString(), False, "ANNA")
+            d._gadgets("item" & id) = New ChildGadget With {.GadgetId = id, .GadgetType = GetType(GridGadget).ToString}
+        Next
+        d.Save()
+        Return CType(Open("phoebus://DDB?id=0001"), DDBUC)
+    End Function
+
+    <Fact>
+    Public Sub Query_gadgets_share_one_workbook_per_template_filtered_by_the_variables()
+        Dim d = SalesDashboard()
+        d.LaunchAction("Refresh")
+        Assert.Equal({"SALES"}, d.GetCachedXLS().Keys.ToArray())
+        Assert.Equal(4, CInt(d.GetCachedXLS()("SALES").RowCount))
+        Assert.Contains("Region", d.MyGadgets().OfType(Of GridGadget)().First().GetMonitoringVariables())
+        d.RunURLCommand("P1", "WEST")
+        Assert.Empty(d.GetCachedXLS())
+        d.RunURLCommand("parameter", "id=EAST&name=Region")
+        Assert.Equal("EAST", d.MyDDB.GetDashboardVariables()("Region"))
+        Dim x = d.GetCachedXLS()("SALES")
+        Assert.Equal(3, CInt(x.RowCount))
+        Assert.Equal("30", Convert.ToString(x.GetCellValue(1, 3, 2)))
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Try
             Directory.Delete(Folder, True)
