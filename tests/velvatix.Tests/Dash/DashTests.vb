@@ -213,6 +213,37 @@ Public Class DashTests
         Assert.Equal("30", Convert.ToString(x.GetCellValue(1, 3, 2)))
     End Sub
 
+
+    <Fact>
+    Public Sub Parameters_opens_the_settings_flyout_and_Share_shares()
+        LinkDashboard()
+        Dim d = CType(Open("phoebus://DDB?id=0001"), DDBUC)
+        d.LaunchAction("Parameters")
+        Application.DoEvents()
+        Dim s = Application.OpenForms.Cast(Of Form)().Select(Function(f) Find(Of DDBSettings)(f)).FirstOrDefault(Function(x) x IsNot Nothing)
+        Assert.NotNull(s)
+        Assert.True(s.Visible)
+        d.LaunchAction("Share")
+        Assert.True(DDB.GetDDB("0001", "BE1").Share)
+    End Sub
+
+    <Fact>
+    Public Sub Copy_saves_a_copy_with_the_same_gadgets()
+        LinkDashboard()
+        velvatixContext.DesignMode = True
+        Try
+            Dim d = CType(Open("phoebus://DDB?id=0001"), DDBUC)
+            d.LaunchAction("Copy")
+        Finally
+            velvatixContext.DesignMode = False
+        End Try
+        Dim c = DDB.GetDDB("0002", "BE1")
+        Assert.NotNull(c)
+        Assert.Contains("Sales", c.Description)
+        Dim again = CType(Open("phoebus://DDB?id=0002"), DDBUC)
+        Assert.Equal("Region EAST,Year [P2]", Texts(again))
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Try
             Directory.Delete(Folder, True)
