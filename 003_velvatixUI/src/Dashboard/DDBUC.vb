@@ -447,6 +447,7 @@ Public Class DDBUC
                         Dim newItem As LayoutControlItem = New LayoutControlItem
                         newItem.Name = kvp.Key
                         Dim g As IGadget = GadgetLoader.LoadGadget(kvp.Value.GadgetType, kvp.Value.GadgetId)
+                        If g Is Nothing Then g = New ErrorGadget With {._errorMessage = String.Format(ResStr("Gadget type '{0}' is unknown"), kvp.Value.GadgetType)}
                         ' Controls are named from the gadget id, e.g. id 15 gives "G15".
                         CType(g, Control).Name = String.Format("G{0}", kvp.Value.GadgetId)
                         newItem.Control = g

@@ -12,5 +12,9 @@ Public Class ErrorGadget
     Public Overrides Sub RefreshGadget()
         Me.TextBox2.Text = _errorMessage
     End Sub
+    ''' <summary>Nothing is stored for a gadget that failed to load: loading shows the message.</summary>
+    Public Overrides Sub LoadGadget()
+        RefreshGadget()
+    End Sub
 End Class
 End Namespace

@@ -258,6 +258,19 @@ Public Class DashTests
         Assert.Null(GadgetLoader.LoadGadget("NoSuchGadget", "X"))
     End Sub
 
+
+    <Fact>
+    Public Sub A_gadget_that_cannot_load_shows_an_error_gadget()
+        LinkDashboard()
+        Dim d = DDB.GetDDB("0001", "BE1")
+        d._gadgets("itemZ") = New ChildGadget With {.GadgetId = "Z", .GadgetType = "velvatix.UI.Dashboard.NoSuchGadget"}
+        d.Save()
+        Dim ui = CType(Open("phoebus://DDB?id=0001"), DDBUC)
+        Dim e = ui.MyGadgets().OfType(Of ErrorGadget)().Single()
+        Assert.Contains("NoSuchGadget", Find(Of TextBox)(e).Text)
+        Assert.Equal("Region EAST,Year [P2]", Texts(ui))
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Try
             Directory.Delete(Folder, True)
