@@ -33,6 +33,8 @@ Namespace BO.Gadget
         Public Property Share As Boolean
         Public Property Suspend As String = String.Empty
         Public Property Group As String = String.Empty
+        ''' <summary>The entities (besides its own) the dashboard is offered in, as typed in its settings.</summary>
+        Public Property Entities As String = String.Empty
         Public Property Settings As XElement
 
         Public ReadOnly Property Code As String
@@ -154,6 +156,24 @@ Namespace BO.Gadget
         End Property
 #End Region
 
+        ''' <summary>"Delay update" per variable: a change of a lazy variable waits for the next refresh of the dashboard.</summary>
+        Public Property P1IsLazy As Boolean
+        Public Property P2IsLazy As Boolean
+        Public Property P3IsLazy As Boolean
+        Public Property P4IsLazy As Boolean
+        Public Property P5IsLazy As Boolean
+        Public Property P6IsLazy As Boolean
+        Public Property P7IsLazy As Boolean
+        Public Property P8IsLazy As Boolean
+        Public Property P9IsLazy As Boolean
+        Public Property P10IsLazy As Boolean
+        Public Property L1IsLazy As Boolean
+
+        Private Function IsLazy(pVariable As String) As Boolean
+            Dim p = GetType(DDB).GetProperty(pVariable & "IsLazy", Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.IgnoreCase)
+            Return p IsNot Nothing AndAlso CBool(p.GetValue(Me, Nothing))
+        End Function
+
         ''' <summary>The dashboard variables (P0..P10, L0..L9 and named ones) with their current values.</summary>
         Public Function GetDashboardVariables() As Dictionary(Of String, String)
             Return New Dictionary(Of String, String)(_variables, StringComparer.OrdinalIgnoreCase)
@@ -164,7 +184,7 @@ Namespace BO.Gadget
             If GetVar(pVariable) = If(pValue, String.Empty) Then Return
             SetVar(pVariable, pValue)
             _parametersChanged = True
-            If Not pLazyMode Then _dirtyVariables(pVariable) = If(pValue, String.Empty)
+            If Not pLazyMode AndAlso Not IsLazy(pVariable) Then _dirtyVariables(pVariable) = If(pValue, String.Empty)
         End Sub
 
         Public Function GetLayoutCode() As String
@@ -183,13 +203,14 @@ Namespace BO.Gadget
         ''' <summary>The dashboard as XML: its settings and parameters (the gadgets add their own elements).</summary>
         Public Function SaveToXml() As XElement
             Return New XElement("DDB", New XAttribute("DdbPage", DdbPage), New XAttribute("DTB", _DTB), New XElement("Description", Description),
-                New XElement("Parameters", _variables.Select(Function(kv) New XElement("P", New XAttribute("name", kv.Key), kv.Value))))
+                New XElement("Parameters", _variables.Select(Function(kv) New XElement("P", New XAttribute("name", kv.Key), New XAttribute("lazy", IsLazy(kv.Key)), kv.Value))))
         End Function
 
         Public Sub RestoreParametersFromXML(pXml As XElement)
             If pXml Is Nothing Then Return
             For Each p In pXml.Descendants("Parameters").Elements("P")
                 SetVar(CStr(p.@name), p.Value)
+                If CStr(p.@lazy) = "true" Then GetType(DDB).GetProperty(CStr(p.@name) & "IsLazy")?.SetValue(Me, True, Nothing)
             Next
         End Sub
 
@@ -222,7 +243,7 @@ Namespace BO.Gadget
 
         ''' <summary>The stored fields as one text: the page is dirty when they differ from what was read or saved.</summary>
         Private Function State() As String
-            Return String.Join("|", Description, L1, Owner, Share, Suspend, Group, _ddbLayout, SaveToXml().ToString(),
+            Return String.Join("|", Description, Entities, Owner, Share, Suspend, Group, _ddbLayout, SaveToXml().ToString(),
                 String.Join(";", _gadgets.Select(Function(kv) kv.Key & "=" & kv.Value.GadgetId)))
         End Function
 
@@ -246,7 +267,7 @@ Namespace BO.Gadget
 
         Private Shared Function Table() As DataTable
             Dim t = DataStore.Load(TableName)
-            For Each c In {"DTB", "DdbPage", "Description", "L1", "Owner", "Share", "Suspend", "Grp", "Variables", "Gadgets", "Layout"}
+            For Each c In {"DTB", "DdbPage", "Description", "L1", "Owner", "Share", "Suspend", "Grp", "Variables", "Gadgets", "Layout", "Entities"}
                 If Not t.Columns.Contains(c) Then t.Columns.Add(c)
             Next
             Return t
@@ -255,7 +276,7 @@ Namespace BO.Gadget
         Private Shared Function FromRow(r As DataRow) As DDB
             Dim d As New DDB With {._DTB = CStr(r("DTB")), .DdbPage = CStr(r("DdbPage")), .Description = Convert.ToString(r("Description")),
                 .L1 = Convert.ToString(r("L1")), .Owner = Convert.ToString(r("Owner")), .Share = Convert.ToString(r("Share")) = "Y",
-                .Suspend = Convert.ToString(r("Suspend")), .Group = Convert.ToString(r("Grp")), ._ddbLayout = Convert.ToString(r("Layout"))}
+                .Suspend = Convert.ToString(r("Suspend")), .Group = Convert.ToString(r("Grp")), .Entities = Convert.ToString(r("Entities")), ._ddbLayout = Convert.ToString(r("Layout"))}
             Dim vars = Convert.ToString(r("Variables"))
             If vars <> "" Then d.RestoreParametersFromXML(XElement.Parse(vars))
             Dim gads = Convert.ToString(r("Gadgets"))
@@ -285,7 +306,7 @@ Namespace BO.Gadget
                 t.Rows.Add(r)
             End If
             r("DTB") = _DTB : r("DdbPage") = DdbPage : r("Description") = Description : r("L1") = L1 : r("Owner") = Owner
-            r("Share") = If(Share, "Y", "N") : r("Suspend") = Suspend : r("Grp") = Group : r("Layout") = _ddbLayout
+            r("Share") = If(Share, "Y", "N") : r("Suspend") = Suspend : r("Grp") = Group : r("Entities") = Entities : r("Layout") = _ddbLayout
             r("Variables") = SaveToXml().Element("Parameters").Parent.ToString()
             r("Gadgets") = New XElement("Gadgets", _gadgets.Select(Function(kv) New XElement("G", New XAttribute("item", kv.Key), New XAttribute("id", kv.Value.GadgetId), New XAttribute("type", kv.Value.GadgetType)))).ToString()
             DataStore.Save(t)

@@ -477,7 +477,11 @@ Public Class UCGadget
     ''' keep their new values and the rest keep their old ones.
     ''' </summary>
     Protected Overridable Sub RestoreSettingFromXML(xmlStr As String)
-        If String.IsNullOrWhiteSpace(xmlStr) Then Return
+        If String.IsNullOrWhiteSpace(xmlStr) Then
+            ' A gadget with nothing stored yet starts from empty settings, which the overrides read as defaults.
+            If _settings Is Nothing Then _settings = New XElement("Gadget")
+            Return
+        End If
         Try
             If IsCompressedString(xmlStr) Then
                 xmlStr = Decompress(xmlStr)

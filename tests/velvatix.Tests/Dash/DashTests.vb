@@ -271,6 +271,21 @@ Public Class DashTests
         Assert.Equal("Region EAST,Year [P2]", Texts(ui))
     End Sub
 
+
+    <Fact>
+    Public Sub A_lazy_variable_waits_for_the_next_refresh()
+        LinkDashboard()
+        Dim d = DDB.GetDDB("0001", "BE1")
+        d.P1IsLazy = True
+        d.Save()
+        Dim ui = CType(Open("phoebus://DDB?id=0001"), DDBUC)
+        Assert.True(ui.MyDDB.P1IsLazy)
+        ui.RunURLCommand("P1", "WEST")
+        Assert.Equal("Region EAST,Year [P2]", Texts(ui))
+        ui.LaunchAction("Refresh")
+        Assert.Equal("Region WEST,Year [P2]", Texts(ui))
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Try
             Directory.Delete(Folder, True)
