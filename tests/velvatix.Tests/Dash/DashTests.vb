@@ -286,6 +286,39 @@ Public Class DashTests
         Assert.Equal("Region WEST,Year [P2]", Texts(ui))
     End Sub
 
+
+    ''' <summary>A shell that records the commands a part sends.</summary>
+    Private Class Host
+        Implements IContainerHost
+        Public ReadOnly Sent As New List(Of velvatixCmdArgs)
+        Public Sub LaunchCmd(pActivator As DevExpress.XtraBars.Docking2010.Views.WindowsUI.BaseTile) Implements IContainerHost.LaunchCmd
+        End Sub
+        Public Sub LaunchCmd(CmdArgs As velvatixCmdArgs, Optional FormClosingHandler As FormClosingEventHandler = Nothing) Implements IContainerHost.LaunchCmd
+            Sent.Add(CmdArgs)
+        End Sub
+        Public Sub Alert(Args As velvatixCmdArgs) Implements IContainerHost.Alert
+        End Sub
+        Public Sub PartClose(part As DevExpress.XtraBars.Docking2010.Views.WindowsUI.IContentContainer) Implements IContainerHost.PartClose
+        End Sub
+        Public Function FindPart(CmdArgs As velvatixCmdArgs) As UCBase Implements IContainerHost.FindPart
+            Return Nothing
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub Gallery_double_click_opens_the_dashboard()
+        LinkDashboard()
+        Dim g = Open("phoebus://DDBL?v45=1")
+        Dim h As New Host
+        g.WireUpTo(h)
+        Dim gal = g.Controls.OfType(Of velvatix.UI.Controls.velvatixGallery)().Single().GalleryControl1.Gallery
+        Dim item = gal.Groups(0).Items.Cast(Of DevExpress.XtraBars.Ribbon.GalleryItem)().Single()
+        gal.GetType().GetMethod("DoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(gal, {item})
+        Dim sent = h.Sent.Single()
+        Dim d = Assert.IsType(Of DDBUC)(UCPartFactory.GetPart(sent))
+        Assert.Equal("0001", d.MyDDB.DdbPage)
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Try
             Directory.Delete(Folder, True)
