@@ -319,6 +319,25 @@ Public Class DashTests
         Assert.Equal("0001", d.MyDDB.DdbPage)
     End Sub
 
+
+    <Fact>
+    Public Sub A_dashboard_with_every_gadget_kind_on_a_query_opens_and_refreshes()
+        Dim d0 = SalesDashboard()
+        Dim d = DDB.GetDDB("0001", "BE1")
+        For Each t In {GetType(BandGridGadget), GetType(GridLVGadget), GetType(ListGadget), GetType(TreeGadget), GetType(PivotGadget), GetType(ChartGadget),
+                GetType(MapGadget), GetType(TileGadget), GetType(ButtonGadget), GetType(BrowserGadget), GetType(ExcelGadget), GetType(SpreadGadget),
+                GetType(GaugeGadget), GetType(TextGadget), GetType(RangeControlGadget)}
+            Call New RFMSCRepository("GA4").SaveToRepositoryWithLookup("K" & t.Name, New XElement("Gadget", New XElement("QD", "SALES")).ToString(), False, "ANNA")
+            d._gadgets("itemK" & t.Name) = New ChildGadget With {.GadgetId = "K" & t.Name, .GadgetType = t.ToString}
+        Next
+        d.Save()
+        Dim ui = CType(Open("phoebus://DDB?id=0001"), DDBUC)
+        Assert.Equal(19, ui.MyGadgets().Count)
+        Assert.Empty(ui.MyGadgets().OfType(Of ErrorGadget)())
+        ui.LaunchAction("Refresh")
+        Assert.Equal({"SALES"}, ui.GetCachedXLS().Keys.ToArray())
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Try
             Directory.Delete(Folder, True)
