@@ -444,6 +444,8 @@ Public Class DDBUC
                 Catch ex As Exception
                     TextLogger.Log("Restore combined layout failed.")
                     For Each kvp In MyDDB._gadgets
+                        ' A reset restores into the items already shown: those are kept, not added again.
+                        If MyGadgetLayoutControlItems().Any(Function(i) i.Name = kvp.Key) Then Continue For
                         Dim newItem As LayoutControlItem = New LayoutControlItem
                         newItem.Name = kvp.Key
                         Dim g As IGadget = GadgetLoader.LoadGadget(kvp.Value.GadgetType, kvp.Value.GadgetId)

@@ -338,6 +338,16 @@ Public Class DashTests
         Assert.Equal({"SALES"}, ui.GetCachedXLS().Keys.ToArray())
     End Sub
 
+
+    <Fact>
+    Public Sub Reset_layout_keeps_a_backup_and_the_gadgets()
+        LinkDashboard()
+        Dim ui = CType(Open("phoebus://DDB?id=0001"), DDBUC)
+        ui.LaunchAction("cmnResetLayout")
+        Assert.Equal(2, ui.MyGadgets().Count)
+        Assert.NotEmpty(Directory.GetFiles(Path.GetDirectoryName(FileRepository.FullLayoutFileName("x")), "DDB_BE1_0001_*"))
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Try
             Directory.Delete(Folder, True)
