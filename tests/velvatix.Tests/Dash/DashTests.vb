@@ -348,6 +348,25 @@ Public Class DashTests
         Assert.NotEmpty(Directory.GetFiles(Path.GetDirectoryName(FileRepository.FullLayoutFileName("x")), "DDB_BE1_0001_*"))
     End Sub
 
+
+    <Fact>
+    Public Sub Gallery_Create_opens_a_new_dashboard_in_design_mode()
+        Dim g = Open("phoebus://DDBL?v45=1")
+        Dim h As New Host
+        g.WireUpTo(h)
+        g.LaunchAction("Create")
+        Assert.Empty(h.Sent)
+        velvatixContext.DesignMode = True
+        Try
+            g.LaunchAction("Create")
+        Finally
+            velvatixContext.DesignMode = False
+        End Try
+        Dim d = Assert.IsType(Of DDBUC)(UCPartFactory.GetPart(h.Sent.Single()))
+        Assert.True(d.MyDDB.IsNew)
+        Assert.Equal("0001", d.MyDDB.DdbPage)
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Try
             Directory.Delete(Folder, True)
