@@ -367,6 +367,20 @@ Public Class DashTests
         Assert.Equal("0001", d.MyDDB.DdbPage)
     End Sub
 
+
+    <Fact>
+    Public Sub Excel_view_renders_the_query_range_with_links()
+        SalesDashboard()
+        Dim xls As Object = Nothing
+        FlexelReporter.CreateReportInMemory(xls, velvatix.BO.SQLBuilder.QD.GetQD("SALES"), "SALES", New Dictionary(Of String, String) From {{"Region", "WEST"}})
+        Dim htm = New Xls2Htm(xls, "SALES").BuildHtmlForm("SALES")
+        Assert.Contains("<td>Region</td><td>Amount</td>", htm)
+        Assert.Contains("<td>WEST</td><td>20</td>", htm)
+        xls.SetCellValue(1, 2, 2, "lanletec://P1?id=WEST")
+        Assert.Contains("<td>WEST</td><td><a href=""lanletec://P1?id=WEST"">", New Xls2Htm(xls, "SALES").BuildHtmlForm("SALES"))
+        Assert.DoesNotContain("EAST", htm)
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Try
             Directory.Delete(Folder, True)
