@@ -444,9 +444,12 @@ Public Class DDBUC
                 Catch ex As Exception
                     TextLogger.Log("Restore combined layout failed.")
                     For Each kvp In MyDDB._gadgets
+                        ' A reset restores into the items already shown: those are kept, not added again.
+                        If MyGadgetLayoutControlItems().Any(Function(i) i.Name = kvp.Key) Then Continue For
                         Dim newItem As LayoutControlItem = New LayoutControlItem
                         newItem.Name = kvp.Key
                         Dim g As IGadget = GadgetLoader.LoadGadget(kvp.Value.GadgetType, kvp.Value.GadgetId)
+                        If g Is Nothing Then g = New ErrorGadget With {._errorMessage = String.Format(ResStr("Gadget type '{0}' is unknown"), kvp.Value.GadgetType)}
                         ' Controls are named from the gadget id, e.g. id 15 gives "G15".
                         CType(g, Control).Name = String.Format("G{0}", kvp.Value.GadgetId)
                         newItem.Control = g
@@ -897,9 +900,9 @@ Public Class DDBUC
                         SetDDBVariables(kvp.Key, kvp.Value, True)
                     End If
                 Next
-                SetDDBVariables(cmd, value, False)
+                SetDDBVariables(varName, value, False)
             Else
-                SetDDBVariables(cmd, args.GetDefaultParameter, False)
+                SetDDBVariables(varName, args.GetDefaultParameter, False)
             End If
         ElseIf cmd.MatchesRegExp("RunCmd", True) Then
             Dim groupCode As String = args.GetDefaultParameter.Trim
