@@ -72,7 +72,7 @@ Partial Public Class BOEditUC
     End Function
     Public Overrides Function GetIdValue() As Object
         ' For example, form code "ABC" gives "REFORM:ABC".
-        Return String.Format("REFORM:{0}", _pbfCode)
+        Return String.Format("REFORM:{0}:{1}", _pbfCode, _currentId)
     End Function
     Public Overrides ReadOnly Property PartTitle() As String
         Get
@@ -95,6 +95,7 @@ Partial Public Class BOEditUC
     Public Overrides Function MyActions() As List(Of DocumentAction)
         Dim allactions = MyBase.MyActions()
 
+        If _bo Is Nothing Then _bo = BOFactory.CreateNewIfNotExists(FormInfo.ObjectClassID, _currentId)
         Dim bocmd() As String = _bo.myCommands
         For Each s In bocmd.Reverse()
             Select Case s
@@ -252,6 +253,7 @@ Partial Public Class BOEditUC
         Me.Controls.Add(_userform)
         _userform.Dock = Windows.Forms.DockStyle.Fill
         _userform.RenderUserForm()
+        _userform.BindBO(_bo)
     End Sub
 
 End Class

@@ -14,7 +14,7 @@ Namespace BO.Forms
 
         Public Property BackColor As Object
 
-        Public Property CellAddress As Object
+        Public Property CellAddress As String = String.Empty
 
         Public Property CellCoordinate As Object
 
@@ -26,9 +26,11 @@ Namespace BO.Forms
 
         Public Property Col As Object
 
+        ''' <summary>The kind of editor (the UI's CtrlType value: 0 none/text, 1 check box, 7 combo, 10 label...).</summary>
         Public Function ControlType(ParamArray args As Object()) As Object
-            Throw New NotImplementedException("CellInfo.ControlType: control type")
+            Return _controlType
         End Function
+        Public _controlType As Integer
 
         Public Property CurrentLookupTag As Object
 
@@ -36,7 +38,7 @@ Namespace BO.Forms
 
         Public Property ForeColor As Object
 
-        Public Property Format As Object
+        Public Property Format As CellFormat = New CellFormat
 
         Public Property Formula As Object
 
@@ -50,17 +52,17 @@ Namespace BO.Forms
             Throw New NotImplementedException("CellInfo.GetParamValue: get param value")
         End Function
 
-        Public Property GetShortCommandForNew As Object
+        Public Property GetShortCommandForNew As String = String.Empty
 
-        Public Property HavingNewConditionalFormat As Object
+        Public Property HavingNewConditionalFormat As Boolean = False
 
-        Public Property IconName As Object
+        Public Property IconName As String = String.Empty
 
         Public Property IsDirty As Object
 
-        Public Property IsMultiValues As Object
+        Public Property IsMultiValues As Boolean = False
 
-        Public Property IsReadonly As Object
+        Public Property IsReadonly As Boolean = False
 
         Public Property IsValid As Object
 
@@ -68,9 +70,9 @@ Namespace BO.Forms
 
         Public Property Items As Object
 
-        Public Property LookupCode As Object
+        Public Property LookupCode As String = String.Empty
 
-        Public Property MappedToField As Object
+        Public Property MappedToField As String
 
         Public Property Name As Object
 
@@ -86,17 +88,24 @@ Namespace BO.Forms
 
         Public Property TemplateFormula As Object
 
-        Public Property Text As Object
+        Public Property Text As String = String.Empty
 
         Public Property ValidationList As Object
 
         Public Property Value As Object
 
-        Public Property _cellDataType As Object
+        Public Property _cellDataType As CellDataType = CellDataType.Text
 
         Public Property _tabGroup As Object
 
         Public Property _validationInfo As Object
+    End Class
+
+    ''' <summary>How a cell shows its value: number/date format text, wrapped (memo) and locked (read-only label).</summary>
+    Public Class CellFormat
+        Public Property Format As String = String.Empty
+        Public Property WrapText As Boolean
+        Public Property Locked As Boolean
     End Class
 
 End Namespace

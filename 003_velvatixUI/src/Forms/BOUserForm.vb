@@ -47,6 +47,11 @@ Public Class BOUserForm
         FLC.DataSource = _bindingSource
         DxErrorProvider1.DataSource = _bindingSource
         _bindingSource.ResumeBinding()
+        For Each ed In GetMyEditors().Values.OfType(Of Control)()
+            For Each b As Binding In ed.DataBindings
+                b.ReadValue()
+            Next
+        Next
     End Sub
     Public Sub AmendBO(pBO As Object)
         BindBO(pBO)

@@ -508,6 +508,11 @@ Public Class velvatixButtonEdit
         riButtonEdit.Register()
     End Sub
 
+    ''' <summary>The registered repository item of this editor (EditorTypeName).</summary>
+    Protected Overrides Function CreateRepositoryItem() As DevExpress.XtraEditors.Repository.RepositoryItem
+        Return New riButtonEdit
+    End Function
+
     Public Overrides ReadOnly Property EditorTypeName() As String
         Get
             Return "riButtonEdit"

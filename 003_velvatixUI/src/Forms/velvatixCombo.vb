@@ -547,6 +547,11 @@ Namespace Forms
                 Return "riCombo"
             End Get
         End Property
+        ''' <summary>The registered repository item of this editor (EditorTypeName).</summary>
+        Protected Overrides Function CreateRepositoryItem() As DevExpress.XtraEditors.Repository.RepositoryItem
+            Return New riCombo
+        End Function
+
         <DesignerSerializationVisibility(DesignerSerializationVisibility.Content)> _
         Public Shadows ReadOnly Property Properties() As riCombo
             Get
