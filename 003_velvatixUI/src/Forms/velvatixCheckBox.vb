@@ -73,10 +73,10 @@ Namespace Forms
 
         Public Property Editable As Boolean Implements IpbsEditor.Editable
             Get
-                Return Properties.ReadOnly
+                Return Not Properties.ReadOnly
             End Get
             Set(ByVal value As Boolean)
-                Properties.ReadOnly = value
+                Properties.ReadOnly = Not value
             End Set
         End Property
 
@@ -172,6 +172,8 @@ Namespace Forms
             ' Uses the mapped field, or the cell address when no field is mapped. For example,
             ' address B4 with no field gives "chkB4".
             Name = $"chk{StrUtilities.Nz(info.MappedToField, info.CellAddress)}"
+            ' A Y/N cell may be empty: the grayed state stands for it.
+            Properties.AllowGrayed = True
             Me.Value = info.Text
             InitiateEditor()
         End Sub

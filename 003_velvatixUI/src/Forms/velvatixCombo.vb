@@ -247,6 +247,7 @@ Namespace Forms
                 Dim f As UserForm = Me.GetParent(Of UserForm)()
                 If f IsNot Nothing Then f.SubmitValue(Me)
             End If
+            MyBase.OnEditValueChanged()
         End Sub
 #Region "popup"
         Private _width As Integer, _height As Integer, _popupLayout As String
@@ -403,10 +404,10 @@ Namespace Forms
 
         Public Property Editable As Boolean Implements IpbsEditor.Editable
             Get
-                Return Properties.ReadOnly
+                Return Not Properties.ReadOnly
             End Get
             Set(value As Boolean)
-                Properties.ReadOnly = value
+                Properties.ReadOnly = Not value
             End Set
         End Property
         ''' <summary>

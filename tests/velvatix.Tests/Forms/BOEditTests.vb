@@ -57,10 +57,11 @@ Public Class BOEditTests
         Assert.IsType(Of velvatix.UI.Forms.velvatixCheckBox)(Editor(part, "chkSuspended"))
         Editor(part, "bedDescriptn").EditValue = "Sales"
         Editor(part, "bedCurrency").EditValue = "EUR"
+        CType(Editor(part, "chkSuspended"), velvatix.UI.Forms.velvatixCheckBox).Value = "Y"
         part.LaunchAction("Save")
         Assert.Empty(_host.Alerts)
         Dim r = DataStore.Load("NA").Rows(0)
-        Assert.Equal({"4000", "Sales", "EUR", "N"}, {r("AccntCode"), r("Descriptn"), r("Currency"), r("Suspended")})
+        Assert.Equal({"4000", "Sales", "EUR", "Y"}, {r("AccntCode"), r("Descriptn"), r("Currency"), r("Suspended")})
         _form.Controls.Clear()
         Dim again = OpenNA("4000")
         Assert.Equal("Sales", Editor(again, "bedDescriptn").EditValue)
