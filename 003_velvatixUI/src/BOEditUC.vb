@@ -53,6 +53,10 @@ Partial Public Class BOEditUC
     ''' </summary>
     Private Sub BOEditUC_Load(sender As Object, e As EventArgs) Handles Me.Load
         LoadFormControls()
+        SetModeFromBO()
+    End Sub
+
+    Private Sub SetModeFromBO()
         If (String.IsNullOrEmpty(_currentId)) Then
             _editMode = BOEditMode.Blank
         ElseIf Not GetBusinessObject.IsNew Then
@@ -95,7 +99,11 @@ Partial Public Class BOEditUC
     Public Overrides Function MyActions() As List(Of DocumentAction)
         Dim allactions = MyBase.MyActions()
 
-        If _bo Is Nothing Then _bo = BOFactory.CreateNewIfNotExists(FormInfo.ObjectClassID, _currentId)
+        ' A hosting window asks for the actions before Load: the record (and so the mode) is read here first.
+        If _bo Is Nothing Then
+            _bo = BOFactory.CreateNewIfNotExists(FormInfo.ObjectClassID, _currentId)
+            SetModeFromBO()
+        End If
         Dim bocmd() As String = _bo.myCommands
         For Each s In bocmd.Reverse()
             Select Case s

@@ -68,6 +68,14 @@ Public Class BOEditTests
     End Sub
 
     <Fact>
+    Public Sub Actions_BeforeLoad_OfferSave_ForANewRecord()
+        Dim part As New BOEditUC(New velvatixCmdArgs("velvatix.bo.LA.NA", "4000"))
+        Dim save = part.MyActions().First()
+        Assert.Equal("Save", save.Caption)
+        Assert.True(save.Command.CanExecute(Nothing))
+    End Sub
+
+    <Fact>
     Public Sub Create_StartsNewRecordWithPresets()
         Dim a As New BO.LA.NA With {.AccntCode = "4000", .Descriptn = "Sales"}
         a.Save()
