@@ -19,23 +19,32 @@ Namespace BO.Forms
 
         Public Property Image As Object
 
+        ''' <summary>The user may run the command (its shortcut is the security key).</summary>
         Public Function IsPermited(ParamArray args As Object()) As Object
-            Throw New NotImplementedException("ColumnURLCommand.IsPermited: is permited")
+            Return velvatix.UsrMan.Permission.isPermited(New velvatix.Helper.velvatixCmdArgs(Convert.ToString(UrlCommand)).ShortCut)
         End Function
 
-        Public Shared Function RestoreCommandsFromXML(ParamArray args As Object()) As Object
-            Throw New NotImplementedException("ColumnURLCommand.RestoreCommandsFromXML: restore commands from xml")
+        ''' <summary>The commands kept in an editor's settings (its "UrlCommands" element).</summary>
+        Public Shared Function RestoreCommandsFromXML(pSettings As XElement) As List(Of ColumnURLCommand)
+            Return pSettings.Descendants("UrlCommands").Descendants("ColumnCmd").Select(Function(x) RestoreFromXML(x)).ToList()
         End Function
 
-        Public Shared Function RestoreFromXML(ParamArray args As Object()) As Object
-            Throw New NotImplementedException("ColumnURLCommand.RestoreFromXML: restore from xml")
+        Public Shared Function RestoreFromXML(pXml As XElement) As ColumnURLCommand
+            Dim a = Function(n As String) If(pXml.Attribute(n)?.Value, String.Empty)
+            Return New ColumnURLCommand With {.Id = a("id"), .Header = a("header"), .UrlCommand = a("url"), .ToolTips = a("tooltips"),
+                .Confirmation = a("confirmation"), .Width = If(a("width") = "", 0, CInt(a("width")))}
         End Function
 
-        Public Shared Function SaveCommandsToXML(ParamArray args As Object()) As Object
-            Throw New NotImplementedException("ColumnURLCommand.SaveCommandsToXML: save commands to xml")
+        Public Shared Function SaveCommandsToXML(pCommands As IEnumerable(Of ColumnURLCommand)) As XElement
+            Return New XElement("UrlCommands", If(pCommands, New List(Of ColumnURLCommand)).Select(Function(c) c.SaveToXml))
         End Function
 
-        Public Property SaveToXml As Object
+        Public ReadOnly Property SaveToXml As XElement
+            Get
+                Return New XElement("ColumnCmd", New XAttribute("id", If(Id, "")), New XAttribute("header", If(Header, "")), New XAttribute("url", If(UrlCommand, "")),
+                    New XAttribute("tooltips", If(ToolTips, "")), New XAttribute("confirmation", If(Confirmation, "")), New XAttribute("width", If(Width, 0)))
+            End Get
+        End Property
 
         Public Property ToolTips As Object
 

@@ -66,6 +66,8 @@ Namespace Forms
                 Next
             Catch ex As Exception
                 TextLogger.Log(ex)
+                ' An error form that cannot render itself (no form info) stays empty rather than nesting another.
+                If TypeOf Me Is ErrorForm Then Return
                 FLC.Clear()
                 Dim err As New ErrorForm(ex, _pbfInfo) With {.Dock = DockStyle.Fill}
                 Controls.Clear()
