@@ -44,16 +44,27 @@ Namespace BO
             Throw New NotImplementedException("CMDInfo.Log: log")
         End Function
 
-        Public Function MyCommand(ParamArray args As Object()) As Object
-            Throw New NotImplementedException("CMDInfo.MyCommand: my command")
+        ''' <summary>The command to run: the shortcut of CmdText (before "?"), e.g. "Update", "Mail" or a part's shortcut.</summary>
+        Public Function MyCommand() As String
+            Dim t = Convert.ToString(CmdText)
+            Return If(t.Contains("?"), t.Substring(0, t.IndexOf("?"c)), t).Trim()
         End Function
 
         Public Property NameRange As Object
 
         Public Property NeedToAskUser As Object
 
-        Public Function ParseAndMergeParams(ParamArray args As Object()) As Object
-            Throw New NotImplementedException("CMDInfo.ParseAndMergeParams: parse and merge params")
+        ''' <summary>The arguments of CmdText ("k=v&amp;..."), with the values the user gave (P0..P10) over them.</summary>
+        Public Function ParseAndMergeParams(pParams As Dictionary(Of String, String)) As Dictionary(Of String, String)
+            Dim t = Convert.ToString(CmdText)
+            Dim dic As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
+            If t.Contains("?") Then dic = New Dictionary(Of String, String)(velvatix.Helper.spcExtensions.SplitToParaDic(t.Substring(t.IndexOf("?"c) + 1), False), StringComparer.OrdinalIgnoreCase)
+            If pParams IsNot Nothing Then
+                For Each kv In pParams
+                    dic(kv.Key) = kv.Value
+                Next
+            End If
+            Return dic
         End Function
 
         Public Property RefreshAfterRunning As Object
