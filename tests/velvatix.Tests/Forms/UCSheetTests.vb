@@ -63,4 +63,15 @@ Public Class UCSheetTests
         Assert.Equal(2, DataStore.Load("EMP").Rows.Count)
         Assert.Contains(_host.Alerts, Function(a) a._AlertText.Contains("2"))
     End Sub
+
+    <Fact>
+    Public Sub LayoutReset_ForgetsTheSavedLayout()
+        Dim part = Open()
+        part.SaveLayout()
+        Dim code = BO.HR.EMPInfoList.GetEMPInfoList().IsolatedFileName ' a sheet keeps its layout under its list's file name
+        Dim repo As New LayoutRepository
+        Assert.NotEmpty(repo.GetLayout(code))
+        part.LaunchAction("cmnResetLayout")
+        Assert.Empty(repo.GetLayout(code))
+    End Sub
 End Class
