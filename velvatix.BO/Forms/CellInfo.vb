@@ -74,8 +74,6 @@ Namespace BO.Forms
 
         Public Property MappedToField As String
 
-        Public Property Name As Object
-
         Public Function Parse(ParamArray args As Object()) As Object
             Throw New NotImplementedException("CellInfo.Parse: parse")
         End Function

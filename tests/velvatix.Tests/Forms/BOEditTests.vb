@@ -83,12 +83,28 @@ Public Class BOEditTests
         part.LaunchAction("Create")
         Assert.Equal("EUR", Editor(part, "bedCurrency").EditValue)
         Assert.Equal("", Editor(part, "bedAccntCode").EditValue)
+        Dim form = part.Controls.OfType(Of velvatix.UI.Forms.BOUserForm)().Single()
+        form.EnterEditor(CType(Editor(part, "bedAccntCode"), velvatix.UI.IpbsEditor))
         Editor(part, "bedAccntCode").EditValue = "4100"
+        form.EnterEditor(CType(Editor(part, "bedDescriptn"), velvatix.UI.IpbsEditor))
         Editor(part, "bedDescriptn").EditValue = "Services"
         part.LaunchAction("Save")
         Assert.Empty(_host.Alerts)
         Assert.Equal(2, DataStore.Load("NA").Rows.Count)
         Assert.Equal("EUR", BO.LA.NA.GetNA("4100").Currency)
+    End Sub
+
+    <Fact>
+    Public Sub TypingAStoredKey_ShowsThatRecord()
+        Dim a As New BO.LA.NA With {.AccntCode = "4000", .Descriptn = "Sales"}
+        a.Save()
+        Dim part = OpenNA("4100")
+        Dim form = part.Controls.OfType(Of velvatix.UI.Forms.BOUserForm)().Single()
+        Dim key = CType(Editor(part, "bedAccntCode"), velvatix.UI.IpbsEditor)
+        form.EnterEditor(key)
+        key.Value = "4000"
+        form.EnterEditor(CType(Editor(part, "bedDescriptn"), velvatix.UI.IpbsEditor))
+        Assert.Equal("Sales", Editor(part, "bedDescriptn").EditValue)
     End Sub
 
     <Fact>

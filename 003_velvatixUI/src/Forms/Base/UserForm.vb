@@ -82,12 +82,13 @@ Namespace Forms
         Protected Overridable Sub AddFormControl()
         End Sub
 
-        ''' <summary>The editors of the form by control name.</summary>
+        ''' <summary>The editors of the form by the name of their cell or field (GetValueID), else by control name.</summary>
         Public Function GetMyEditors() As Dictionary(Of String, IpbsEditor)
             Dim d As New Dictionary(Of String, IpbsEditor)(StringComparer.OrdinalIgnoreCase)
             For Each it In _myLayoutControlItems
                 Dim ed = TryCast(it.Control, IpbsEditor)
-                If ed IsNot Nothing AndAlso Not d.ContainsKey(it.Control.Name) Then d(it.Control.Name) = ed
+                Dim key = If(ed Is Nothing, Nothing, StrUtilities.Nz(ed.GetValueID(), it.Control.Name))
+                If ed IsNot Nothing AndAlso Not d.ContainsKey(key) Then d(key) = ed
             Next
             Return d
         End Function
