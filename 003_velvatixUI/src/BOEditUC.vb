@@ -53,6 +53,10 @@ Partial Public Class BOEditUC
     ''' </summary>
     Private Sub BOEditUC_Load(sender As Object, e As EventArgs) Handles Me.Load
         LoadFormControls()
+        SetModeFromBO()
+    End Sub
+
+    Private Sub SetModeFromBO()
         If (String.IsNullOrEmpty(_currentId)) Then
             _editMode = BOEditMode.Blank
         ElseIf Not GetBusinessObject.IsNew Then
@@ -72,7 +76,7 @@ Partial Public Class BOEditUC
     End Function
     Public Overrides Function GetIdValue() As Object
         ' For example, form code "ABC" gives "REFORM:ABC".
-        Return String.Format("REFORM:{0}", _pbfCode)
+        Return String.Format("REFORM:{0}:{1}", _pbfCode, _currentId)
     End Function
     Public Overrides ReadOnly Property PartTitle() As String
         Get
@@ -95,6 +99,11 @@ Partial Public Class BOEditUC
     Public Overrides Function MyActions() As List(Of DocumentAction)
         Dim allactions = MyBase.MyActions()
 
+        ' A hosting window asks for the actions before Load: the record (and so the mode) is read here first.
+        If _bo Is Nothing Then
+            _bo = BOFactory.CreateNewIfNotExists(FormInfo.ObjectClassID, _currentId)
+            SetModeFromBO()
+        End If
         Dim bocmd() As String = _bo.myCommands
         For Each s In bocmd.Reverse()
             Select Case s
@@ -252,6 +261,7 @@ Partial Public Class BOEditUC
         Me.Controls.Add(_userform)
         _userform.Dock = Windows.Forms.DockStyle.Fill
         _userform.RenderUserForm()
+        _userform.BindBO(_bo)
     End Sub
 
 End Class
