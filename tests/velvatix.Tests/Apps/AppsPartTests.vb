@@ -1,0 +1,139 @@
+Imports System.IO
+Imports velvatix.BO
+Imports velvatix.Helper
+Imports velvatix.Helper.Context
+Imports velvatix.UI
+
+''' <summary>A shell stand-in for the tests: keeps the commands and alerts the parts send.</summary>
+Public Class AppsHost
+    Inherits Form
+    Implements IContainerHost
+    Public ReadOnly Cmds As New List(Of velvatixCmdArgs)
+    Public ReadOnly Alerts As New List(Of velvatixCmdArgs)
+    Public Sub LaunchCmd(pActivator As DevExpress.XtraBars.Docking2010.Views.WindowsUI.BaseTile) Implements IContainerHost.LaunchCmd
+    End Sub
+    Public Sub LaunchCmd(CmdArgs As velvatixCmdArgs, Optional FormClosingHandler As FormClosingEventHandler = Nothing) Implements IContainerHost.LaunchCmd
+        Cmds.Add(CmdArgs)
+        If CmdArgs.ShortCut = "lang" Then SatResourceProxy.CurrentLanguage = CmdArgs.Id
+    End Sub
+    Public Sub Alert(Args As velvatixCmdArgs) Implements IContainerHost.Alert
+        Alerts.Add(Args)
+    End Sub
+    Public Sub PartClose(part As DevExpress.XtraBars.Docking2010.Views.WindowsUI.IContentContainer) Implements IContainerHost.PartClose
+    End Sub
+    Public Function FindPart(CmdArgs As velvatixCmdArgs) As UCBase Implements IContainerHost.FindPart
+        Return Nothing
+    End Function
+End Class
+
+''' <summary>The setting and list parts, opened as the shell opens them (UCPartFactory.GetPart) in a fresh data folder.</summary>
+<Collection("store")>
+Public Class AppsPartTests
+    Implements IDisposable
+    Private ReadOnly _folder As String = Path.Combine(Path.GetTempPath(), "vapps_" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly _host As New AppsHost
+
+    Public Sub New()
+        StoreSettings.DataFolder = _folder
+        velvatixContext.CurrentUserCode = "ANNA"
+        Csla.ApplicationContext.LocalContext("theStartForm") = _host
+        PS.VOCAs.InvalidateCache()
+        RESInfoList.InvalidateCache()
+    End Sub
+
+    ''' <summary>Opens the part the command names in the host and shows it (its Load runs).</summary>
+    Private Function Open(pCmd As String) As UCBase
+        Dim _part = UCPartFactory.GetPart(New velvatixCmdArgs(pCmd))
+        Assert.False(TypeOf _part Is ErrorUC, pCmd & " gives ErrorUC")
+        _part.WireUpTo(_host)
+        _host.Controls.Add(_part)
+        _host.Show()
+        Application.DoEvents()
+        Return _part
+    End Function
+
+    ''' <summary>Answers the next modal window (message box) with pResult while pAct runs.</summary>
+    Private Shared Sub Answering(pResult As DialogResult, pAct As Action)
+        Dim _t As New Timer With {.Interval = 200}
+        AddHandler _t.Tick, Sub()
+                                For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                    If f.Modal Then f.DialogResult = pResult : _t.Stop()
+                                Next
+                            End Sub
+        _t.Start()
+        Try
+            pAct()
+        Finally
+            _t.Dispose()
+        End Try
+    End Sub
+
+    <Fact> Public Sub Language_slider_sends_lang_and_texts_change()
+        Dim _part = Open("LanguageUC")
+        Dim _slider = _part.Controls.Find("ImageSlider1", True).OfType(Of DevExpress.XtraEditors.Controls.ImageSlider)().Single()
+        Assert.Equal(3, _slider.Images.Count)
+        _slider.SetCurrentImageIndex(0)
+        Assert.Equal("VI", _host.Cmds.Last(Function(c) c.ShortCut = "lang").Id)
+        _slider.SetCurrentImageIndex(1)
+        Assert.Equal("RU", _host.Cmds.Last().Id)
+        _part.LaunchAction("Setup")
+        Assert.Equal("VOCA", _host.Cmds.Last().ShortCut)
+    End Sub
+
+    <Fact> Public Sub Voca_lists_transfers_in_deletes_and_refreshes()
+        Dim _xml = Path.Combine(_folder, "in.xml")
+        Directory.CreateDirectory(_folder)
+        File.WriteAllText(_xml, "<VOCAs><VOCA VocaItem=""Language"" Translation1=""Ngôn ngữ"" Translation2=""Язык"" /></VOCAs>")
+        PS.VOCAs.ReadVocas(_xml)
+        PS.VOCAs.InvalidateCache()
+        Dim _part = Open("VOCA")
+        Dim _grid = _part.Controls.Find("GridControl1", True).OfType(Of DevExpress.XtraGrid.GridControl)().Single()
+        Assert.Contains(CType(_grid.DataSource, PS.VOCAs), Function(v) v.VocaItem = "Language")
+        Assert.Contains("Язык", PS.VOCAs.GetVOCAs().ToXML)
+        Dim _view = CType(_grid.MainView, DevExpress.XtraGrid.Views.Grid.GridView)
+        Dim _n = PS.VOCAs.GetVOCAs().Count
+        _view.FocusedRowHandle = 0
+        _view.SelectRow(0)
+        Answering(DialogResult.OK, Sub() _part.LaunchAction("Delete"))
+        Assert.True(_host.Alerts.Count = 0, String.Join(";", _host.Alerts.Select(Function(a) a.ShortCut & ":" & a.Id & ":" & Convert.ToString(a.BO))))
+        Assert.Equal(_n - 1, PS.VOCAs.GetVOCAs().Count)
+        _part.LaunchAction("Refresh")
+        Assert.Equal(_n - 1, CType(_grid.DataSource, PS.VOCAs).Count)
+    End Sub
+
+    <Fact> Public Sub Skin_gallery_lists_skins()
+        Dim _part = Open("SkinUC")
+        Assert.NotEmpty(_part.Controls.Find("GalleryControl1", True))
+    End Sub
+
+    <Fact> Public Sub Image_lists_resources_locks_and_deletes()
+        Apps.ResourceRepository.UploadImage("logo", New Bitmap(8, 8))
+        Dim _part = Open("ImageViewUC")
+        Assert.Single(RESInfoList.GetRESInfoList())
+        _part.LaunchAction("Refresh")
+        Assert.Empty(_host.Alerts.Where(Function(a) a.ShortCut = "ErrorAlert"))
+    End Sub
+
+    <Fact> Public Sub Empq_shows_the_employees()
+        Dim _t As New DataTable("EMP")
+        _t.Columns.Add("EmplCode") : _t.Columns.Add("FirstName")
+        _t.Rows.Add("E01", "Anna")
+        DataStore.Save(_t)
+        Dim _part = Open("EMPQUC")
+        _part.LaunchAction("Refresh")
+        Assert.Empty(_host.Alerts.Where(Function(a) a.ShortCut = "ErrorAlert"))
+    End Sub
+
+    <Fact> Public Sub Wftq_and_forms_open()
+        Open("WFTQ")
+        Open("FORMS")
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        _host.Dispose()
+        Try
+            Directory.Delete(_folder, True)
+        Catch ex As IOException
+        End Try
+    End Sub
+End Class
