@@ -30,6 +30,13 @@ Namespace BO
         ''' <summary>Fills the list from the table.</summary>
         Protected Sub Load()
             Clear()
+            Dim seed = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Seed", TableName & ".xml")
+            If Not IO.File.Exists(IsolatedFileName) AndAlso IO.File.Exists(seed) Then
+                ' A table the program ships with starts from its seed (plain XML rows).
+                Dim ds As New DataSet
+                ds.ReadXml(seed)
+                If ds.Tables.Contains(TableName) Then DataStore.Save(ds.Tables(TableName))
+            End If
             Dim table = DataStore.Load(TableName)
             Dim ps = Props()
             For Each row As DataRow In table.Rows
@@ -137,7 +144,7 @@ End Namespace
 
 Namespace BO.PS
 
-    ''' <summary>A vocabulary item: the key and its translations in up to five languages.</summary>
+    ''' <summary>A vocabulary item: the key and its translations in up to five languages (1 Vietnamese, 2 Russian, 3 English, as the Language part orders them).</summary>
     Public Class VOCA
         Public Property VocaItem As String = String.Empty
         Public Property Translation1 As String = String.Empty
@@ -152,8 +159,7 @@ Namespace BO.PS
             Dim it = l.FirstOrDefault(Function(v) v.VocaItem = pVocaItem)
             If it Is Nothing Then Return
             l.Remove(it)
-            l.Save()
-            VOCAs.InvalidateCache()
+            l.SaveVocabulary()
         End Sub
     End Class
 
@@ -177,13 +183,31 @@ Namespace BO.PS
         Public Shared Function GetVOCAs() As VOCAs
             If _cache Is Nothing Then
                 _cache = New VOCAs
+                Dim seeded = Not IO.File.Exists(_cache.IsolatedFileName)
                 _cache.Load()
+                ' A vocabulary just seeded gives the user's vocabulary files their first texts.
+                If seeded AndAlso _cache.Count > 0 Then _cache.SaveVocabulary()
             End If
             Return _cache
         End Function
 
         Public Shared Sub InvalidateCache()
             _cache = Nothing
+        End Sub
+
+        ''' <summary>The languages of Translation1, Translation2... as the texts of the program use them.</summary>
+        Public Shared ReadOnly Languages As String() = {"VI", "RU", "EN", "", ""}
+
+        ''' <summary>Saves the list and writes the user's vocabulary of each language, so that SatResourceProxy.ResStr gives the new texts.</summary>
+        Public Sub SaveVocabulary()
+            Save()
+            For i = 0 To 2
+                Dim idx = i + 1
+                Dim items = Me.Select(Function(v) New With {v.VocaItem, .Text = CStr(CallByName(v, "Translation" & idx, CallType.Get))}).Where(Function(x) Not String.IsNullOrEmpty(x.Text))
+                Dim x2 As New XElement("vocabulary", items.Select(Function(x) New XElement("item", New XAttribute("key", x.VocaItem), x.Text)))
+                x2.Save(SatResourceProxy.VocabularyFileName(Languages(i)))
+            Next
+            SatResourceProxy.InvalidateCache()
         End Sub
 
         ''' <summary>The vocabulary as XML (one element per item with its translations).</summary>
@@ -226,7 +250,7 @@ Namespace BO.PS
                 If d.TryGetValue("Translation4", s) Then it.Translation4 = s
                 If d.TryGetValue("Translation5", s) Then it.Translation5 = s
             Next
-            l.Save()
+            l.SaveVocabulary()
             Return rows.Count
         End Function
     End Class

@@ -31,6 +31,8 @@ Public Class LanguageUC
         ImageSlider1.StyleController = Nothing
         ImageSlider1.BorderStyle = DevExpress.XtraEditors.Controls.BorderStyles.NoBorder
 
+        ' The vocabulary (seeded at first start) writes the texts of each language.
+        velvatix.BO.PS.VOCAs.GetVOCAs()
         DetectCulture()
 
     End Sub

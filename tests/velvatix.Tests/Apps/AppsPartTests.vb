@@ -36,6 +36,8 @@ Public Class AppsPartTests
     Public Sub New()
         StoreSettings.DataFolder = _folder
         velvatixContext.CurrentUserCode = "ANNA"
+        FileRepository.UserDataFolder = Path.Combine(_folder, "user")
+        SatResourceProxy.CurrentLanguage = "EN"
         Csla.ApplicationContext.LocalContext("theStartForm") = _host
         PS.VOCAs.InvalidateCache()
         RESInfoList.InvalidateCache()
@@ -76,6 +78,11 @@ Public Class AppsPartTests
         Assert.Equal("VI", _host.Cmds.Last(Function(c) c.ShortCut = "lang").Id)
         _slider.SetCurrentImageIndex(1)
         Assert.Equal("RU", _host.Cmds.Last().Id)
+        Assert.Equal("Язык", SatResourceProxy.ResStr("Language"))
+        _slider.SetCurrentImageIndex(0)
+        Assert.Equal("Ngôn ngữ", SatResourceProxy.ResStr("Language"))
+        _slider.SetCurrentImageIndex(2)
+        Assert.Equal("Language", SatResourceProxy.ResStr("Language"))
         _part.LaunchAction("Setup")
         Assert.Equal("VOCA", _host.Cmds.Last().ShortCut)
     End Sub
@@ -120,8 +127,16 @@ Public Class AppsPartTests
         _t.Rows.Add("E01", "Anna")
         DataStore.Save(_t)
         Dim _part = Open("EMPQUC")
+        Dim _grid = _part.Controls.Find("GridControl1", True).OfType(Of DevExpress.XtraGrid.GridControl)().Single()
+        Assert.Equal("E01", CType(_grid.DataSource, HR.EMPInfoList).Single().EmplCode)
         _part.LaunchAction("Refresh")
         Assert.Empty(_host.Alerts.Where(Function(a) a.ShortCut = "ErrorAlert"))
+    End Sub
+
+    <Fact> Public Sub Seeded_tables_start_the_vocabulary_and_the_employees()
+        Assert.Equal(2, HR.EMPInfoList.GetEMPInfoList().Count)
+        Assert.Equal("Словарь", PS.VOCAs.GetVOCAs().Single(Function(v) v.VocaItem = "Vocabulary").Translation2)
+        Assert.True(File.Exists(SatResourceProxy.VocabularyFileName("VI")))
     End Sub
 
     <Fact> Public Sub Wftq_and_forms_open()
