@@ -75,7 +75,7 @@ Public Class VOCAQUC
         BO.PS.VOCAs.InvalidateCache()
         UCReset()
         _List = BO.PS.VOCAs.GetVOCAs()
-        GridControl1.RefreshDataSource()
+        GridControl1.DataSource = _List
         Me.Cursor = Cursors.Arrow
     End Sub
     Protected Overrides Sub UCAmend()

@@ -106,6 +106,7 @@ Public Class AppsPartTests
         Assert.Equal(_n - 1, PS.VOCAs.GetVOCAs().Count)
         _part.LaunchAction("Refresh")
         Assert.Equal(_n - 1, CType(_grid.DataSource, PS.VOCAs).Count)
+        Assert.Same(PS.VOCAs.GetVOCAs(), _grid.DataSource)
     End Sub
 
     <Fact> Public Sub Skin_gallery_lists_skins()
@@ -115,9 +116,19 @@ Public Class AppsPartTests
 
     <Fact> Public Sub Image_lists_resources_locks_and_deletes()
         Apps.ResourceRepository.UploadImage("logo", New Bitmap(8, 8))
+        ShapeRepository.UploadShape("land.shp", {1, 2, 3})
         Dim _part = Open("ImageViewUC")
-        Assert.Single(RESInfoList.GetRESInfoList())
+        Dim _cards = _part.Controls.OfType(Of UI.Controls.velvatixCarouselView)().Single()
+        Dim _list = CType(_cards.DataSource, List(Of RESInfo))
+        Assert.Equal({"land.shp", "logo.png"}, _list.Select(Function(r) r.Code).OrderBy(Function(c) c).ToArray())
+        Dim _logo = _list.FindIndex(Function(r) r.Code = "logo.png")
+        _cards.View1.SelectRow(_logo)
+        _part.LaunchAction("Lock")
+        Assert.Equal("S", RES.GetRES("Image", "logo.png").Suspend)
+        _cards.View1.SelectRow(_logo)
+        _part.LaunchAction("Delete")
         _part.LaunchAction("Refresh")
+        Assert.Equal({"land.shp"}, CType(_cards.DataSource, List(Of RESInfo)).Select(Function(r) r.Code).ToArray())
         Assert.Empty(_host.Alerts.Where(Function(a) a.ShortCut = "ErrorAlert"))
     End Sub
 
