@@ -54,6 +54,10 @@ Public Class AppsPartTests
         Return _part
     End Function
 
+    Private Shared Function AllControls(pControl As Control) As IEnumerable(Of Control)
+        Return pControl.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(AllControls(c)))
+    End Function
+
     ''' <summary>Answers the next modal window (message box) with pResult while pAct runs.</summary>
     Private Shared Sub Answering(pResult As DialogResult, pAct As Action)
         Dim _t As New Timer With {.Interval = 200}
@@ -111,7 +115,23 @@ Public Class AppsPartTests
 
     <Fact> Public Sub Skin_gallery_lists_skins()
         Dim _part = Open("SkinUC")
-        Assert.NotEmpty(_part.Controls.Find("GalleryControl1", True))
+        Dim _gallery = _part.Controls.Find("GalleryControl1", True).Single()
+        Dim _skins = AllControls(_gallery).OfType(Of CheckBox)().ToList()
+        Assert.True(_skins.Count > 1)
+        Dim _other = _skins.First(Function(b) CType(b.Tag, DevExpress.XtraBars.Ribbon.GalleryItem).Caption <> DevExpress.LookAndFeel.UserLookAndFeel.Default.SkinName)
+        Dim _name = CType(_other.Tag, DevExpress.XtraBars.Ribbon.GalleryItem).Caption
+        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(_other, {EventArgs.Empty})
+        Assert.Equal(_name, DevExpress.LookAndFeel.UserLookAndFeel.Default.SkinName)
+        Dim _shown As String = Nothing
+        Dim _t As New Timer With {.Interval = 200}
+        AddHandler _t.Tick, Sub()
+                                Dim f = Application.OpenForms.OfType(Of PropertiesDialog)().FirstOrDefault()
+                                If f IsNot Nothing Then _shown = f.Text : f.DialogResult = DialogResult.OK : _t.Stop()
+                            End Sub
+        _t.Start()
+        _part.LaunchAction("Setup")
+        _t.Dispose()
+        Assert.Equal("Properties", _shown)
     End Sub
 
     <Fact> Public Sub Image_lists_resources_locks_and_deletes()
