@@ -20,7 +20,7 @@ Public Class AppsDialogTests
     Friend Shared Function Answering(Of T As Form, R)(pAct As Action(Of T), pRun As Func(Of R)) As R
         Dim _t As New Timer With {.Interval = 200}
         AddHandler _t.Tick, Sub()
-                                Dim f = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(x) x.Visible)
+                                Dim f = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(x) x.Visible AndAlso Not TypeOf x Is AppsHost)
                                 If f Is Nothing Then Return
                                 _t.Stop()
                                 Try

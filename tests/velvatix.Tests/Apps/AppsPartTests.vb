@@ -54,7 +54,7 @@ Public Class AppsPartTests
         Return _part
     End Function
 
-    Private Shared Function AllControls(pControl As Control) As IEnumerable(Of Control)
+    Friend Shared Function AllControls(pControl As Control) As IEnumerable(Of Control)
         Return pControl.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(AllControls(c)))
     End Function
 
@@ -111,6 +111,32 @@ Public Class AppsPartTests
         _part.LaunchAction("Refresh")
         Assert.Equal(_n - 1, CType(_grid.DataSource, PS.VOCAs).Count)
         Assert.Same(PS.VOCAs.GetVOCAs(), _grid.DataSource)
+    End Sub
+
+    <Fact> Public Sub Voca_transfers_in_an_xml_file_and_out_to_a_file()
+        Directory.CreateDirectory(_folder)
+        Dim _in = Path.Combine(_folder, "in.xml"), _out = Path.Combine(_folder, "out.xml")
+        File.WriteAllText(_in, "<VOCAs><VOCA VocaItem=""Ready"" Translation1=""Sẵn sàng"" Translation2=""Готово"" /></VOCAs>")
+        Dim _part = Open("VOCA")
+        AppsDialogTests.Answering(Of AskDataSource, Boolean)(Sub(f)
+                                                                 AppsDialogTests.Find(Of Control)(f, "txtImportFile").Text = _in
+                                                                 AppsDialogTests.Click(AppsDialogTests.Find(Of Control)(f, "btnReadFile"))
+                                                             End Sub, Function()
+                                                                          _part.LaunchAction("TransferIn")
+                                                                          Return True
+                                                                      End Function)
+        Assert.Equal("Готово", PS.VOCAs.GetVOCAs().Single(Function(v) v.VocaItem = "Ready").Translation2)
+        SatResourceProxy.CurrentLanguage = "VI"
+        Assert.Equal("Sẵn sàng", SatResourceProxy.ResStr("Ready"))
+        AppsDialogTests.Answering(Of Form, Boolean)(Sub(f)
+                                                        Dim _name = AllControls(f).OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
+                                                        _name.Text = _out
+                                                        AppsDialogTests.Click(AllControls(f).OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = "Save"))
+                                                    End Sub, Function()
+                                                                 _part.LaunchAction("TransferOut")
+                                                                 Return True
+                                                             End Function)
+        Assert.Contains("Готово", File.ReadAllText(_out))
     End Sub
 
     <Fact> Public Sub Skin_gallery_lists_skins()
