@@ -24,6 +24,13 @@ Public Class EMPQUC
         Return GetType(EMPQUC).ToString
     End Function
 
+    ''' <summary>Refresh reads the employees again.</summary>
+    Public Overrides Sub RefreshUCPart()
+        _List = velvatix.BO.HR.EMPInfoList.GetEMPInfoList()
+        BindBO()
+        MyBase.RefreshUCPart()
+    End Sub
+
     Protected Overrides ReadOnly Property GetLayoutCode() As String
         Get
             Return "EMP"

@@ -178,7 +178,7 @@ Public Class AppsPartTests
         Assert.Empty(_host.Alerts.Where(Function(a) a.ShortCut = "ErrorAlert"))
     End Sub
 
-    <Fact> Public Sub Empq_shows_the_employees()
+    <Fact> Public Sub Empq_shows_the_employees_refreshes_and_keeps_its_layout()
         Dim _t As New DataTable("EMP")
         _t.Columns.Add("EmplCode") : _t.Columns.Add("FirstName")
         _t.Rows.Add("E01", "Anna")
@@ -186,7 +186,14 @@ Public Class AppsPartTests
         Dim _part = Open("EMPQUC")
         Dim _grid = _part.Controls.Find("GridControl1", True).OfType(Of DevExpress.XtraGrid.GridControl)().Single()
         Assert.Equal("E01", CType(_grid.DataSource, HR.EMPInfoList).Single().EmplCode)
+        _t.Rows.Add("E02", "Ivan")
+        DataStore.Save(_t)
         _part.LaunchAction("Refresh")
+        Assert.Equal({"E01", "E02"}, CType(_grid.DataSource, HR.EMPInfoList).Select(Function(x) x.EmplCode).ToArray())
+        _part.SaveLayout()
+        Assert.Contains("UCSheetLayout", New LayoutRepository().GetLayout("EMP"))
+        _part.LaunchAction("cmnResetLayout")
+        Assert.True(String.IsNullOrEmpty(New LayoutRepository().GetLayout("EMP")))
         Assert.Empty(_host.Alerts.Where(Function(a) a.ShortCut = "ErrorAlert"))
     End Sub
 
