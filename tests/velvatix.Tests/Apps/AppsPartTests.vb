@@ -203,6 +203,17 @@ Public Class AppsPartTests
         Assert.True(File.Exists(SatResourceProxy.VocabularyFileName("VI")))
     End Sub
 
+    <Theory>
+    <InlineData("SYS:Language", "LanguageUC")>
+    <InlineData("SYS:Skin", "SkinUC")>
+    <InlineData("SYS:IMAGE", "ImageViewUC")>
+    <InlineData("SYS:Workflow", "WFTQUC")>
+    <InlineData("SYS:Forms", "FORMQUC")>
+    Public Sub Home_tile_command_gives_its_part(pTile As String, pPart As String)
+        Dim _ti = Apps.APPS_Model.GetBuiltInApps_TileInfos().Single(Function(t) t.Id = pTile)
+        Assert.Equal(pPart, UCPartFactory.GetPart(_ti.MyArgs).GetType().Name)
+    End Sub
+
     <Fact> Public Sub Wftq_and_forms_open()
         Open("WFTQ")
         Open("FORMS")
