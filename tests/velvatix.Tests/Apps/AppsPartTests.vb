@@ -178,6 +178,28 @@ Public Class AppsPartTests
         Assert.Empty(_host.Alerts.Where(Function(a) a.ShortCut = "ErrorAlert"))
     End Sub
 
+    <Fact> Public Sub Image_uploads_chosen_images_and_shapes()
+        Directory.CreateDirectory(_folder)
+        Dim _png = Path.Combine(_folder, "flag.png"), _shp = Path.Combine(_folder, "map.shp")
+        Using b As New Bitmap(4, 4)
+            b.Save(_png, Imaging.ImageFormat.Png)
+        End Using
+        File.WriteAllBytes(_shp, {9, 9})
+        Dim _part = Open("ImageViewUC")
+        For Each _f In {_png, _shp}
+            Dim _name = _f
+            AppsDialogTests.Answering(Of Form, Boolean)(Sub(f)
+                                                            AllControls(f).OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = _name
+                                                            AppsDialogTests.Click(AllControls(f).OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = "Open"))
+                                                        End Sub, Function()
+                                                                     _part.LaunchAction("Upload")
+                                                                     Return True
+                                                                 End Function)
+        Next
+        Dim _cards = _part.Controls.OfType(Of UI.Controls.velvatixCarouselView)().Single()
+        Assert.Equal({"flag.png", "map.shp"}, CType(_cards.DataSource, List(Of RESInfo)).Select(Function(r) r.Code).OrderBy(Function(c) c).ToArray())
+    End Sub
+
     <Fact> Public Sub Empq_shows_the_employees_refreshes_and_keeps_its_layout()
         Dim _t As New DataTable("EMP")
         _t.Columns.Add("EmplCode") : _t.Columns.Add("FirstName")
