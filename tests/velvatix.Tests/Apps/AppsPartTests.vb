@@ -139,6 +139,17 @@ Public Class AppsPartTests
         Assert.Contains("Готово", File.ReadAllText(_out))
     End Sub
 
+    <Fact> Public Sub Voca_transfers_in_from_the_clipboard()
+        Clipboard.SetText("VocaItem" & vbTab & "Translation1" & vbTab & "Translation2" & vbLf & "Save" & vbTab & "Lưu" & vbTab & "Сохранить")
+        Dim _part = Open("VOCA")
+        AppsDialogTests.Answering(Of AskDataSource, Boolean)(Sub(f) AppsDialogTests.Click(AppsDialogTests.Find(Of Control)(f, "btnReadClipboard")),
+                                                             Function()
+                                                                 _part.LaunchAction("TransferIn")
+                                                                 Return True
+                                                             End Function)
+        Assert.Equal("Сохранить", PS.VOCAs.GetVOCAs().Single(Function(v) v.VocaItem = "Save").Translation2)
+    End Sub
+
     <Fact> Public Sub Skin_gallery_lists_skins()
         Dim _part = Open("SkinUC")
         Dim _gallery = _part.Controls.Find("GalleryControl1", True).Single()
