@@ -38,7 +38,8 @@ Public Class LanguageUC
     End Sub
 
     Private Sub DetectCulture()
-        Dim culture As String = System.Threading.Thread.CurrentThread.CurrentCulture.TwoLetterISOLanguageName
+        ' The language chosen last ("lang" sets SatResourceProxy.CurrentLanguage; at start it is the culture's).
+        Dim culture As String = velvatix.Helper.SatResourceProxy.CurrentLanguage
         ' Only Russian and Vietnamese cultures are matched; every other language falls back to
         ' English.
         Select Case culture

@@ -89,6 +89,12 @@ Public Class AppsPartTests
         Assert.Equal("Language", SatResourceProxy.ResStr("Language"))
         _part.LaunchAction("Setup")
         Assert.Equal("VOCA", _host.Cmds.Last().ShortCut)
+        _slider.SetCurrentImageIndex(0)
+        _host.Controls.Remove(_part)
+        _host.Hide()
+        Dim _again = Open("LanguageUC")
+        Assert.Equal("VI", SatResourceProxy.CurrentLanguage)
+        Assert.Equal(0, _again.Controls.Find("ImageSlider1", True).OfType(Of DevExpress.XtraEditors.Controls.ImageSlider)().Single().CurrentImageIndex)
     End Sub
 
     <Fact> Public Sub Voca_lists_transfers_in_deletes_and_refreshes()
