@@ -196,6 +196,7 @@ Public Class ImageViewUC
 
                 Case "Refresh"
                     SatResourceProxy.InvalidateCache()
+                    RESInfoList.InvalidateCache()
                     RefreshUCPart()
 
                 Case Else
