@@ -31,12 +31,15 @@ Public Class LanguageUC
         ImageSlider1.StyleController = Nothing
         ImageSlider1.BorderStyle = DevExpress.XtraEditors.Controls.BorderStyles.NoBorder
 
+        ' The vocabulary (seeded at first start) writes the texts of each language.
+        velvatix.BO.PS.VOCAs.GetVOCAs()
         DetectCulture()
 
     End Sub
 
     Private Sub DetectCulture()
-        Dim culture As String = System.Threading.Thread.CurrentThread.CurrentCulture.TwoLetterISOLanguageName
+        ' The language chosen last ("lang" sets SatResourceProxy.CurrentLanguage; at start it is the culture's).
+        Dim culture As String = velvatix.Helper.SatResourceProxy.CurrentLanguage
         ' Only Russian and Vietnamese cultures are matched; every other language falls back to
         ' English.
         Select Case culture
