@@ -1,0 +1,226 @@
+Imports DevExpress.XtraBars.Docking2010.Views.WindowsUI
+Imports velvatix.Helper
+Imports velvatix.UI
+Imports velvatix.UI.Apps
+
+''' <summary>
+''' The shell of the program: shows the home tiles, takes typed commands (the command box and the
+''' command line) and opens each part in its own UCBaseHostingForm window. It is the host every
+''' part reaches through "theStartForm": commands, alerts, part lookups and closing go through it.
+''' </summary>
+Public Class StartForm
+    Implements IContainerHost
+
+    ''' <summary>The parts opened by the shell, each in its own window, until that window closes.</summary>
+    Private ReadOnly _parts As New List(Of UCBase)
+
+    ''' <summary>UCBaseHostingForm's own way of showing a part in a window with a button per part action.</summary>
+    Private Shared ReadOnly ShowPartMethod As Reflection.MethodInfo = GetType(UCBaseHostingForm).GetMethod("ShowPart",
+        Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Static)
+
+    Public Sub New()
+        InitializeComponent()
+        ' Stored before any part opens: hosting windows forward alerts and part lookups to it.
+        Csla.ApplicationContext.LocalContext("theStartForm") = Me
+    End Sub
+
+#Region "Form"
+    Private Sub StartForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        Try
+            Me.Icon = SatResourceProxy.ResIco("Phoebus")
+        Catch ex As Exception
+        End Try
+        LoadHomeTiles()
+    End Sub
+
+    Private Sub StartForm_Shown(sender As Object, e As EventArgs) Handles Me.Shown
+        ' Each command given on the command line runs as if typed.
+        For Each cmd As String In My.Application.CommandLineArgs
+            RunCommandText(cmd)
+        Next
+        txtCommand.Focus()
+    End Sub
+
+    ''' <summary>One tile per application tile info; tiles of unlicensed modules or refused keys are hidden.</summary>
+    Private Sub LoadHomeTiles()
+        Try
+            HomeTiles.Items.Clear()
+            For Each ti As TileInfo In TileInfo.GetApplication_TileInfos()
+                Dim _tile As New Tile With {.Name = ti.Id, .Group = ti.TileGroup, .Tag = ti}
+                ti.UpdateElements(_tile)
+                If Not _tile.Elements.Any(Function(x) Not String.IsNullOrEmpty(x.Text)) Then _tile.Elements.Insert(0, New TileItemElement With {.Text = ti.GetText})
+                HomeTiles.Items.Add(_tile)
+            Next
+            APPS_Model.ApplySecurity(HomeTiles)
+        Catch ex As Exception
+            Alert(ex.CreateVelvatixCmdArg)
+        End Try
+        WindowsUIView1.ActivateContainer(HomeTiles)
+    End Sub
+
+    Private Sub WindowsUIView1_TileClick(sender As Object, e As TileClickEventArgs) Handles WindowsUIView1.TileClick
+        e.Handled = True
+        LaunchCmd(e.Tile)
+    End Sub
+
+    Private Sub btnRun_Click(sender As Object, e As EventArgs) Handles btnRun.Click
+        RunCommandText(txtCommand.Text)
+        txtCommand.SelectAll()
+    End Sub
+
+    ''' <summary>
+    ''' A typed command: a link ("phoebus://DDBL?v45=1", "EMPQ?id=1"), a shortcut ("Language") or a
+    ''' shortcut and its default parameter separated by a space ("Close EMPQ").
+    ''' </summary>
+    Friend Sub RunCommandText(pText As String)
+        If String.IsNullOrWhiteSpace(pText) Then Exit Sub
+        Dim _text As String = pText.Trim
+        If _text.Contains("://") Then
+            LaunchCmd(velvatixCmdArgs.NewArgsFromURLLink(_text))
+        ElseIf Not _text.Contains("?") AndAlso _text.Contains(" ") Then
+            Dim _parts() As String = _text.Split(New Char() {" "c}, 2)
+            LaunchCmd(New velvatixCmdArgs(_parts(0), _parts(1).Trim))
+        Else
+            LaunchCmd(New velvatixCmdArgs(_text))
+        End If
+    End Sub
+#End Region
+
+#Region "IContainerHost"
+    Public Sub LaunchCmd(pActivator As BaseTile) Implements IContainerHost.LaunchCmd
+        Dim ti As TileInfo = TryCast(pActivator?.Tag, TileInfo)
+        If ti IsNot Nothing Then LaunchCmd(ti.MyArgs)
+    End Sub
+
+    ''' <summary>
+    ''' Runs a command: "Close" closes the named part's window; the program's own forms open by
+    ''' their name; anything else becomes a part (an open equal part is brought forward instead).
+    ''' A part the user may not use is refused with an alert.
+    ''' </summary>
+    Public Sub LaunchCmd(CmdArgs As velvatixCmdArgs, Optional FormClosingHandler As FormClosingEventHandler = Nothing) Implements IContainerHost.LaunchCmd
+        If CmdArgs Is Nothing OrElse String.IsNullOrEmpty(CmdArgs.ShortCut) Then Exit Sub
+        Try
+            Select Case CmdArgs.ShortCut
+                Case "Close", "Exit"
+                    ClosePart(CmdArgs.GetDefaultParameter)
+                Case "DocExplorer"
+                    Dim frm As New DocExplorer
+                    If FormClosingHandler IsNot Nothing Then AddHandler frm.FormClosing, FormClosingHandler
+                    frm.Show()
+                Case "NewAuditFile"
+                    Using dlg As New NewAuditFileDialog
+                        If FormClosingHandler IsNot Nothing Then AddHandler dlg.FormClosing, FormClosingHandler
+                        dlg.ShowDialog(Me)
+                    End Using
+                Case Else
+                    Dim part As UCBase = UCPartFactory.GetPart(CmdArgs)
+                    If part Is Nothing Then Exit Sub
+                    Dim openPart As UCBase = FindOpenPart(part)
+                    If openPart IsNot Nothing Then
+                        part.Dispose()
+                        openPart.FindForm()?.Activate()
+                        openPart.OnShow()
+                        Exit Sub
+                    End If
+                    If Not part.isPermited Then
+                        Alert(velvatixCmdArgs.NewTextAlert(SatResourceProxy.ResStr("Function : {0} is not accessible."), part.PartTitle))
+                        part.Dispose()
+                        Exit Sub
+                    End If
+                    BO.PS.UTR.WriteActivityEvent(Context.velvatixContext.CurrentUserCode(), part.PartTitle, "", "")
+                    ShowPart(part, CmdArgs.GetValueByKey("dialog", "N") = "Y" OrElse CmdArgs._window = "Dialog", FormClosingHandler)
+            End Select
+        Catch ex As Exception
+            Alert(ex.CreateVelvatixCmdArg)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Shows the part floating in its own window. On closing, the part is navigated from (output
+    ''' arguments, layout, variables) before the caller's handler runs, so the handler sees the output.
+    ''' </summary>
+    Private Sub ShowPart(part As UCBase, pDialog As Boolean, FormClosingHandler As FormClosingEventHandler)
+        part._floatMode = True
+        _parts.Add(part)
+        Dim _closing As FormClosingEventHandler = Sub(s As Object, e As FormClosingEventArgs)
+                                                      _parts.Remove(part)
+                                                      part.OnNavigatedFrom(Nothing)
+                                                  End Sub
+        If FormClosingHandler IsNot Nothing Then _closing = CType([Delegate].Combine(_closing, FormClosingHandler), FormClosingEventHandler)
+        ShowPartMethod.Invoke(Nothing, New Object() {part, pDialog, Point.Empty, "", _closing, Nothing})
+    End Sub
+
+    ''' <summary>An open part equal to pPart (same type and id); an error panel is never reused.</summary>
+    Private Function FindOpenPart(pPart As UCBase) As UCBase
+        If pPart Is Nothing OrElse TypeOf pPart Is ErrorUC Then Return Nothing
+        Return _parts.FirstOrDefault(Function(p) p IsNot pPart AndAlso Not p.IsDisposed AndAlso p.Equals(pPart))
+    End Function
+
+    Public Function FindPart(CmdArgs As velvatixCmdArgs) As UCBase Implements IContainerHost.FindPart
+        Dim part As UCBase = UCPartFactory.GetPart(CmdArgs)
+        Dim openPart As UCBase = FindOpenPart(part)
+        part?.Dispose()
+        Return openPart
+    End Function
+
+    ''' <summary>
+    ''' Closes the window of the part named pName (its window, part name, title or shortcut type);
+    ''' without a name the last opened part. The window's FormClosing handlers run.
+    ''' </summary>
+    Private Sub ClosePart(pName As String)
+        Dim part As UCBase = If(String.IsNullOrEmpty(pName), _parts.LastOrDefault,
+            _parts.LastOrDefault(Function(p) pName.Equals(p.Name, StringComparison.OrdinalIgnoreCase) OrElse
+                                             pName.Equals(p.PartTitle, StringComparison.OrdinalIgnoreCase) OrElse
+                                             pName.Equals(p.FindForm()?.Name, StringComparison.OrdinalIgnoreCase) OrElse
+                                             pName.Equals(p.GetType.Name, StringComparison.OrdinalIgnoreCase)))
+        If part IsNot Nothing Then part.FindForm()?.Close()
+    End Sub
+
+    Public Sub PartClose(part As IContentContainer) Implements IContainerHost.PartClose
+        If part IsNot Nothing Then ClosePart(part.Name)
+    End Sub
+
+    ''' <summary>Shows an alert in the list: text, file (opens the file), error (shows it) or link (runs its command).</summary>
+    Public Sub Alert(Args As velvatixCmdArgs) Implements IContainerHost.Alert
+        If Args Is Nothing Then Exit Sub
+        If InvokeRequired Then
+            BeginInvoke(New Action(Of velvatixCmdArgs)(AddressOf Alert), Args)
+            Exit Sub
+        End If
+        Dim _text As String = If(String.IsNullOrEmpty(Args._AlertText), Args.ToUrlCommandString(False), Args._AlertText)
+        Dim item As New ListViewItem(New String() {Args.Caption, _text}) With {.Tag = Args, .ToolTipText = _text}
+        If IsLinkAlert(Args) OrElse Args.ShortCut = velvatixCmdArgs.FileAlertCmd Then
+            item.ForeColor = Color.Blue
+        ElseIf Args.ShortCut = velvatixCmdArgs.ErrorAlertCmd Then
+            item.ForeColor = Color.Red
+        End If
+        lvAlerts.Items.Insert(0, item)
+    End Sub
+
+    Private Shared Function IsLinkAlert(Args As velvatixCmdArgs) As Boolean
+        Return Not {velvatixCmdArgs.TextAlertCmd, velvatixCmdArgs.FileAlertCmd, velvatixCmdArgs.DataAlertCmd, velvatixCmdArgs.ErrorAlertCmd}.Contains(Args.ShortCut)
+    End Function
+
+    Private Sub lvAlerts_ItemActivate(sender As Object, e As EventArgs) Handles lvAlerts.ItemActivate
+        If lvAlerts.SelectedItems.Count > 0 Then OpenAlert(TryCast(lvAlerts.SelectedItems(0).Tag, velvatixCmdArgs))
+    End Sub
+
+    Friend Sub OpenAlert(Args As velvatixCmdArgs)
+        If Args Is Nothing Then Exit Sub
+        Try
+            Select Case Args.ShortCut
+                Case velvatixCmdArgs.FileAlertCmd
+                    If IO.File.Exists(Args.ID) Then Process.Start(Args.ID)
+                Case velvatixCmdArgs.ErrorAlertCmd
+                    If TypeOf Args.BO Is Exception Then UI.MsgBox.ShowError(CType(Args.BO, Exception)) Else UI.MsgBox.ShowError(Args._AlertText)
+                Case velvatixCmdArgs.TextAlertCmd, velvatixCmdArgs.DataAlertCmd
+                Case Else
+                    LaunchCmd(velvatixCmdArgs.NewArgsFromURLLink(Args.ToUrlCommandString(True)))
+            End Select
+        Catch ex As Exception
+            Alert(ex.CreateVelvatixCmdArg)
+        End Try
+    End Sub
+#End Region
+
+End Class
