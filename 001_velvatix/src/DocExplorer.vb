@@ -93,6 +93,11 @@ Public Class DocExplorer
         Me.DocExplorer_FormRestore()
     End Sub
 
+    Private Sub ButtonItemItemCheckBoxes_CheckedChanged(sender As Object, e As ItemClickEventArgs) Handles ButtonItemItemCheckBoxes.CheckedChanged
+        ' "Item check boxes" shows the tree's check boxes; the checked entries go to the outbox.
+        TreeList1.OptionsView.ShowCheckBoxes = ButtonItemItemCheckBoxes.Checked
+    End Sub
+
     Private Sub TreeList1_PopupMenuShowing(sender As Object, e As DevExpress.XtraTreeList.PopupMenuShowingEventArgs) Handles TreeList1.PopupMenuShowing
         TreeListExtentions.TreeList_PopupMenuShowing(sender, e)
     End Sub
