@@ -26,10 +26,7 @@ Public Class StartForm
 
 #Region "Form"
     Private Sub StartForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        Try
-            Me.Icon = SatResourceProxy.ResIco("Phoebus")
-        Catch ex As Exception
-        End Try
+        Me.Icon = SatResourceProxy.ResIco("Phoebus")
         LoadHomeTiles()
     End Sub
 
