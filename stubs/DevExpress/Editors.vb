@@ -174,6 +174,19 @@ Namespace DevExpress.XtraEditors
 
         Public Overridable Sub SelectAll()
         End Sub
+        Public Sub BeginUpdate()
+        End Sub
+        Public Sub EndUpdate()
+            ShowValue()
+        End Sub
+        Public Sub UpdateDisplayText()
+            ShowValue()
+        End Sub
+        Public Overridable ReadOnly Property IsPopupOpen As Boolean
+            Get
+                Return False
+            End Get
+        End Property
         Public Overridable Sub Reset()
             EditValue = Nothing
         End Sub
@@ -376,6 +389,7 @@ Namespace DevExpress.XtraEditors
 
     Partial Public Class MemoEdit
         Inherits TextEdit
+        Public Property UseOptimizedRendering As Boolean
         Public Sub New()
             Box.Multiline = True
             Box.ScrollBars = ScrollBars.Vertical
@@ -523,6 +537,27 @@ Namespace DevExpress.XtraEditors
     ''' <summary>A lookup editor over Properties.DataSource with Display/ValueMember.</summary>
     Partial Public Class LookUpEditBase
         Inherits ButtonEdit
+        Implements Utils.Win.IPopupControl
+
+        Public ReadOnly Property PopupWindow As Control Implements Utils.Win.IPopupControl.PopupWindow
+            Get
+                Return _popupWindow
+            End Get
+        End Property
+
+        Public Overrides ReadOnly Property IsPopupOpen As Boolean
+            Get
+                Return _popupWindow IsNot Nothing
+            End Get
+        End Property
+
+        Private Function AllowMouseClick(control As Control, mousePosition As Point) As Boolean Implements Utils.Win.IPopupControl.AllowMouseClick
+            Return True
+        End Function
+
+        Private Sub ClosePopupCore() Implements Utils.Win.IPopupControl.ClosePopup
+            _popupWindow?.Close()
+        End Sub
         Public Event Popup As EventHandler
         Public Event CloseUp As CloseUpEventHandler
         Public Event QueryPopUp As CancelEventHandler
@@ -580,7 +615,7 @@ Namespace DevExpress.XtraEditors
             RaiseEvent QueryPopUp(Me, qe)
             If qe.Cancel Then Return
             Dim p = CType(MyBase.Properties, RepositoryItemLookUpEditBase)
-            Using f As New Form With {.FormBorderStyle = FormBorderStyle.SizableToolWindow, .StartPosition = FormStartPosition.Manual,
+            Using f As New Popup.PopupSearchLookUpEditForm With {.FormBorderStyle = FormBorderStyle.SizableToolWindow, .StartPosition = FormStartPosition.Manual,
                 .Location = PointToScreen(New Point(0, Height)), .Size = If(p.PopupFormSize.IsEmpty, New Size(Math.Max(Width, 300), 250), p.PopupFormSize),
                 .Text = p.NullText}
                 Dim grid As New DataGridView With {.Dock = DockStyle.Fill, .ReadOnly = True, .AllowUserToAddRows = False, .SelectionMode = DataGridViewSelectionMode.FullRowSelect,
@@ -890,6 +925,7 @@ Namespace DevExpress.XtraEditors
 
     Partial Public Class LabelControlAppearanceObject
         Inherits AppearanceObject
+        Public Property HoverImage As Image
         Public Property ImageAlign As ContentAlignment
         Public Property ImageIndex As Integer = -1
         Public Property ImageList As Object
@@ -909,6 +945,8 @@ Namespace DevExpress.XtraEditors
         Public Property PaintStyle As Controls.PaintStyles
         Public Property SuperTip As SuperToolTip
         Public Property ToolTip As String
+        Public Property ToolTipTitle As String
+        Public Property AllowGlyphSkinning As DefaultBoolean
         Public Property StyleController As Object
         Public Property ShowFocusRectangle As DefaultBoolean
         Public Property AllowHtmlDraw As DefaultBoolean
@@ -1816,6 +1854,8 @@ Namespace DevExpress.XtraEditors.Repository
             Buttons.Clear()
         End Sub
         Public Property SingleClick As Boolean
+        Public Property Image As Image
+        Public Property ImageAlignment As HorzAlignment
         Public Property Caption As String
         Public Property LinkColor As Color
         Public Property BrowserWindowStyle As ProcessWindowStyle
@@ -2009,6 +2049,7 @@ Namespace DevExpress.XtraEditors.Repository
         Public Property ShowMenu As Boolean = True
         Public Property ShowZoomSubMenu As DefaultBoolean
         Public Property PictureStoreMode As Integer
+        Public ReadOnly Property Buttons As New EditorButtonCollection
         Public Property CustomHeight As Integer
         ''' <summary>An image from an Image value or image bytes.</summary>
         Public Shared Function ToImage(value As Object) As Image
@@ -2250,6 +2291,7 @@ Namespace DevExpress.XtraEditors.ViewInfo
         Public ReadOnly Property Item As Repository.RepositoryItem
         Public Property Bounds As Rectangle
         Public Property ErrorIconText As String
+        Public Property FillBackground As Boolean
         Public Property ShowErrorIcon As Boolean
         Public Property ErrorIcon As Image
         Public Property EditValue As Object
@@ -2403,5 +2445,12 @@ Namespace DevExpress.XtraEditors.DXErrorProvider
             Me.DataSource = dataSource
             Me.DataMember = dataMember
         End Sub
+    End Class
+End Namespace
+
+Namespace DevExpress.XtraEditors.Popup
+    ''' <summary>The window a lookup editor shows its rows in.</summary>
+    Partial Public Class PopupSearchLookUpEditForm
+        Inherits Form
     End Class
 End Namespace

@@ -108,6 +108,9 @@ Namespace DevExpress.XtraEditors
 
     Partial Public Class TileItemFrame
         Public ReadOnly Property Elements As New TileItemElementCollection
+        Public Property AnimateText As Boolean = True
+        Public Property AnimateImage As Boolean = True
+        Public Property AnimateBackgroundImage As Boolean = True
         Public Property Image As Image
         Public Property Interval As Integer = 3000
         Public Property Animation As TileItemContentAnimationType
@@ -462,6 +465,8 @@ Namespace DevExpress.XtraEditors
         Private _dragStart As Integer = -1
 
         Public Property ShowLabels As Boolean = True
+        Public Property BorderStyle As Controls.BorderStyles
+        Public Property VisibleRangeScaleFactor As Double = 1
         Public Property ShowZoomScrollBar As Boolean
         Public Property SelectionType As RangeControlSelectionType
         Public Property AllowRangeSelection As Boolean = True
@@ -544,18 +549,23 @@ Namespace DevExpress.XtraEditors
         End Sub
     End Class
 
-    ''' <summary>Shows a small line chart of its numeric EditValue (an array of values).</summary>
+    ''' <summary>Shows a small chart of its Data values in the view of its Properties (line, area, bar...).</summary>
     Partial Public Class SparklineEdit
         Inherits BaseEdit
         Public Property Data As Double()
-        Public ReadOnly Property ViewProperties As New Object
+        Protected Overrides Function CreateRepositoryItem() As Repository.RepositoryItem
+            Return New Repository.RepositoryItemSparklineEdit
+        End Function
+        Public Shadows ReadOnly Property Properties As Repository.RepositoryItemSparklineEdit
+            Get
+                Return CType(MyBase.Properties, Repository.RepositoryItemSparklineEdit)
+            End Get
+        End Property
         Protected Overrides Sub OnPaint(e As PaintEventArgs)
             MyBase.OnPaint(e)
             Dim d = If(Data, New Double() {})
             If d.Length < 2 Then Return
-            Dim mn = d.Min(), mx = d.Max(), span = If(mx - mn = 0, 1, mx - mn)
-            Dim pts = d.Select(Function(v, i) New PointF(CSng(i * (Width - 1) / (d.Length - 1)), CSng((Height - 1) * (1 - (v - mn) / span)))).ToArray()
-            e.Graphics.DrawLines(Pens.SteelBlue, pts)
+            Properties.View?.Draw(e.Graphics, ClientRectangle, d)
         End Sub
     End Class
 End Namespace
@@ -577,6 +587,13 @@ Namespace DevExpress.XtraEditors.Controls
         Private ReadOnly _picture As New PictureBox With {.Dock = DockStyle.Fill, .SizeMode = PictureBoxSizeMode.Zoom}
         Private _index As Integer = -1
         Public ReadOnly Property Images As New List(Of Image)
+        Public ReadOnly Property Appearance As New AppearanceObject
+        Public Property StyleController As Object
+        Public Property BorderStyle As BorderStyles
+
+        Public Sub SetCurrentImageIndex(index As Integer)
+            CurrentImageIndex = index
+        End Sub
         Public Property LayoutMode As Utils.Drawing.ImageLayoutMode
         Public Property AllowLooping As Boolean
         Public Property AnimationTime As Integer
@@ -630,5 +647,12 @@ Namespace DevExpress.XtraEditors.Controls
         Public Sub EndInit()
             If _index < 0 AndAlso Images.Count > 0 Then CurrentImageIndex = 0
         End Sub
+    End Class
+End Namespace
+
+Namespace DevExpress.XtraEditors.Repository
+    Partial Public Class RepositoryItemSparklineEdit
+        Inherits RepositoryItem
+        Public Property View As DevExpress.Sparkline.SparklineViewBase = New DevExpress.Sparkline.LineSparklineView
     End Class
 End Namespace

@@ -8,7 +8,7 @@ Namespace BO.Apps
         Public Sub New()
         End Sub
 
-        Public Sub New(ParamArray args As Object())
+        Public Sub New(arg0 As Object, ParamArray args As Object())
             Throw New NotImplementedException("ADATInfoList: building a adatinfo list from given values")
         End Sub
 
@@ -16,7 +16,7 @@ Namespace BO.Apps
             Throw New NotImplementedException("ADATInfoList.GetADATInfo: get adatinfo")
         End Function
 
-        Public Shared Function GetADATInfoList(ParamArray args As Object()) As Object
+        Public Shared Function GetADATInfoList(ParamArray args As Object()) As List(Of Object)
             Throw New NotImplementedException("ADATInfoList.GetADATInfoList: get adatinfo list")
         End Function
 

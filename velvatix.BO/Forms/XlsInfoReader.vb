@@ -7,7 +7,7 @@ Namespace BO.Forms
         Public Sub New()
         End Sub
 
-        Public Sub New(ParamArray args As Object())
+        Public Sub New(arg0 As Object, ParamArray args As Object())
             Throw New NotImplementedException("XlsInfoReader: building a xls info reader from given values")
         End Sub
 
@@ -17,6 +17,10 @@ Namespace BO.Forms
 
         Public Function ReadCellInfo(ParamArray args As Object()) As Object
             Throw New NotImplementedException("XlsInfoReader.ReadCellInfo: read cell info")
+        End Function
+
+        Public Function ReadValidationRange(ParamArray args As Object()) As Object
+            Throw New NotImplementedException("XlsInfoReader.ReadValidationRange: read validation range")
         End Function
     End Class
 

@@ -7,9 +7,13 @@ Namespace BO
         Public Sub New()
         End Sub
 
-        Public Sub New(ParamArray args As Object())
+        Public Sub New(arg0 As Object, ParamArray args As Object())
             Throw New NotImplementedException("RESInfo: building a resinfo from given values")
         End Sub
+
+        Public Property Code As Object
+
+        Public Property ResourceType As Object
     End Class
 
 End Namespace

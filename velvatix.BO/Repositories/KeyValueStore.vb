@@ -80,6 +80,7 @@ Namespace BO
         Public Sub SaveToRepositoryWithLookup(pKey As String, pValue As String, pForAllUsers As Boolean, pLookup As String)
             SaveToRepository(pKey, pValue, pForAllUsers)
             If String.IsNullOrEmpty(pLookup) Then Return
+            WriteValue("lookupof_" & pKey, pLookup)
             Dim _lookupKey = "lookup_" & pLookup
             Dim _keys = ReadValue(_lookupKey).Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).ToList()
             If Not _keys.Contains(pKey) Then
@@ -87,6 +88,11 @@ Namespace BO
                 WriteValue(_lookupKey, String.Join(vbLf, _keys))
             End If
         End Sub
+
+        ''' <summary>The lookup code the key was filed under; empty when none.</summary>
+        Public Function ReadLookup(pKey As String) As String
+            Return ReadValue("lookupof_" & pKey)
+        End Function
 
         ''' <summary>The keys filed under a lookup code.</summary>
         Public Function GetKeysByLookup(pLookup As String) As List(Of String)
@@ -140,6 +146,11 @@ Namespace BO
         Public Sub ResetLayout(pLayoutCode As String)
             DeleteItem(pLayoutCode)
         End Sub
+
+        ''' <summary>Removes the stored layout (the part starts again from its default layout).</summary>
+        Public Sub DeleteLayoutFile(pLayoutCode As String)
+            DeleteItem(pLayoutCode)
+        End Sub
     End Class
 
     ''' <summary>Column sets (which columns a grid shows, as GridExCol lists in XML) kept on the "server".</summary>
@@ -150,15 +161,14 @@ Namespace BO
             MyBase.New("ColumnSets", "grids")
         End Sub
 
-        Public Sub UploadColumnSet(pCode As String, pColumns As IEnumerable(Of GridExCol))
-            WriteValue(pCode, GridExCol.ToXml(pColumns).ToString())
+        ''' <summary>Stores a column set: a List(Of GridExCol) serialized as base64 text.</summary>
+        Public Sub UploadColumnSet(pCode As String, pColumns As List(Of GridExCol))
+            WriteValue(pCode, pColumns.Base64Serializer())
         End Sub
 
-        ''' <summary>The column set stored under the code; an empty list when none.</summary>
-        Public Function GetColumnSetFromServer(pCode As String) As GridExCol()
-            Dim _s = ReadValue(pCode)
-            If String.IsNullOrEmpty(_s) Then Return New GridExCol() {}
-            Return GridExCol.ListFromXml(XElement.Parse(_s))
+        ''' <summary>The column set stored under the code (base64 text of a List(Of GridExCol)); empty when none.</summary>
+        Public Function GetColumnSetFromServer(pCode As String) As String
+            Return ReadValue(pCode)
         End Function
     End Class
 

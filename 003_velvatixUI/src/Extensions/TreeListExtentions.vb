@@ -14,6 +14,14 @@ Namespace Extensions
     Public Module TreeListExtentions
 
 #Region "   Layout Methods & Function   "
+        ''' <summary>Column captions from the vocabulary (ResStr of the field name) unless a customization caption is set.</summary>
+        <Extension()>
+        Public Sub Translate(tree As TreeList)
+            For Each c As Columns.TreeListColumn In tree.Columns
+                c.Caption = SatResourceProxy.ResStr(c.FieldName)
+            Next
+        End Sub
+
         ''' <summary>The tree's layout (columns, widths, order, view options) as an XML string.</summary>
         <Extension()>
         Public Function SaveLayoutToString(pTree As TreeList) As String
@@ -74,7 +82,7 @@ Namespace Extensions
                         Case "CheckEdit"
                             col.ColumnEdit = New RepositoryItemCheckEdit With {.CheckStyle = CInt(Nz(xEditor.@CheckStyle, "0"))}
                         Case "ImageComboBox"
-                            Dim riImageCombo As New RepositoryItemImageComboBox
+                            Dim riImageCombo As New RepositoryItemImageComboBox With {.SmallImages = velvatixImageList.GetStatusImageList(col.FieldName)}
                             For Each ComboItem As XElement In xEditor...<item>
                                 riImageCombo.Items.Add(New DevExpress.XtraEditors.Controls.ImageComboBoxItem(ComboItem.@Description, ComboItem.@Value, CInt(Nz(ComboItem.@ImageIndex, "-1"))))
                             Next
@@ -171,5 +179,66 @@ Namespace Extensions
         End Sub
 #End Region
 
+    End Module
+
+    ''' <summary>Which nodes of a tree are expanded and which is focused, kept as text (the key values) and restored.</summary>
+    Public NotInheritable Class TreeListViewState
+        Private Sub New()
+        End Sub
+
+        Public Shared Function SaveTreeStateToString(tree As TreeList) As String
+            Dim expanded As New List(Of String)
+            For Each n In AllNodes(tree.Nodes)
+                If n.Expanded Then expanded.Add(Convert.ToString(n.GetValue(tree.KeyFieldName)))
+            Next
+            Dim focused = If(tree.FocusedNode Is Nothing, "", Convert.ToString(tree.FocusedNode.GetValue(tree.KeyFieldName)))
+            Return New XElement("TreeState", New XAttribute("focused", focused), expanded.Select(Function(k) New XElement("n", k))).ToString()
+        End Function
+
+        ''' <summary>Expands the saved nodes and focuses the saved one; returns the focused node's key (empty when none).</summary>
+        Public Shared Function LoadTreeStateFromString(tree As TreeList, state As String) As String
+            If String.IsNullOrWhiteSpace(state) Then Return String.Empty
+            Dim x = XElement.Parse(state)
+            Dim keys = New HashSet(Of String)(x.Elements("n").Select(Function(e) e.Value))
+            For Each n In AllNodes(tree.Nodes)
+                n.Expanded = keys.Contains(Convert.ToString(n.GetValue(tree.KeyFieldName)))
+            Next
+            Dim focused = CStr(x.@focused)
+            If Not String.IsNullOrEmpty(focused) Then
+                Dim node = tree.FindNodeByKeyID(focused)
+                If node IsNot Nothing Then tree.FocusedNode = node
+            End If
+            Return If(focused, String.Empty)
+        End Function
+
+        Private Shared Iterator Function AllNodes(nodes As DevExpress.XtraTreeList.Nodes.TreeListNodes) As IEnumerable(Of DevExpress.XtraTreeList.Nodes.TreeListNode)
+            For Each n As DevExpress.XtraTreeList.Nodes.TreeListNode In nodes
+                Yield n
+                For Each c In AllNodes(n.Nodes)
+                    Yield c
+                Next
+            Next
+        End Function
+    End Class
+
+    ''' <summary>Edit masks kept as text.</summary>
+    Public Module MaskExtension
+        <Extension()>
+        Public Function SaveMaskToString(mask As DevExpress.XtraEditors.Mask.MaskProperties) As String
+            If mask Is Nothing Then Return String.Empty
+            Return New XElement("Mask", New XAttribute("MaskType", mask.MaskType.ToString()), New XAttribute("EditMask", If(mask.EditMask, "")),
+                New XAttribute("UseMaskAsDisplayFormat", mask.UseMaskAsDisplayFormat)).ToString()
+        End Function
+
+        <Extension()>
+        Public Function RestoreMaskFromString(text As String) As DevExpress.XtraEditors.Mask.MaskProperties
+            Dim m As New DevExpress.XtraEditors.Mask.MaskProperties
+            If String.IsNullOrWhiteSpace(text) Then Return m
+            Dim x = XElement.Parse(text)
+            [Enum].TryParse(CStr(x.@MaskType), m.MaskType)
+            m.EditMask = If(x.@EditMask, "")
+            If x.@UseMaskAsDisplayFormat IsNot Nothing Then m.UseMaskAsDisplayFormat = CBool(x.@UseMaskAsDisplayFormat)
+            Return m
+        End Function
     End Module
 End Namespace

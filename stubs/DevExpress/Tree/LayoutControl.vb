@@ -8,7 +8,7 @@ Imports DevExpress.XtraLayout.Utils
 Namespace DevExpress.XtraLayout
 
     ''' <summary>Object shown in the customization form's property grid in place of a layout item (WrappedObject).</summary>
-    Public Class BasePropertyGridObjectWrapper
+    Partial Public Class BasePropertyGridObjectWrapper
         <Browsable(False)>
         Public Property WrappedObject As Object
         Public Overridable Function Clone() As BasePropertyGridObjectWrapper
@@ -102,10 +102,6 @@ Namespace DevExpress.XtraLayout
 
         Public Function AddGroup(text As String) As LayoutControlGroup
             Return Root.AddGroup(text)
-        End Function
-
-        Public Function AddGroup(group As LayoutGroup) As LayoutGroup
-            Return Root.AddGroup(group)
         End Function
 
         Public Function AddGroup(group As LayoutGroup, baseItem As BaseLayoutItem, insertType As InsertType) As LayoutGroup
