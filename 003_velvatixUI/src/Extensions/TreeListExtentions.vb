@@ -161,8 +161,8 @@ Namespace Extensions
                 Select Case miInfo.Item1
                     Case "ExpandAll" : pTree.ExpandAll()
                     Case "CollapseAll" : pTree.CollapseAll()
-                    Case "CheckAll" : pTree.CheckAll()
-                    Case "UncheckAll" : pTree.UncheckAll()
+                    Case "CheckAll" : pTree.NodesIterator.DoOperation(Sub(n) n.Checked = True)
+                    Case "UncheckAll" : pTree.NodesIterator.DoOperation(Sub(n) n.Checked = False)
                     Case "BestFit"
                         If col Is Nothing Then pTree.BestFitColumns() Else col.BestFit()
                     Case "HideColumn" : col.Visible = False
