@@ -14,6 +14,9 @@ Public Class StartForm
     ''' <summary>The parts opened by the shell, each in its own window, until that window closes.</summary>
     Private ReadOnly _parts As New List(Of UCBase)
 
+    ''' <summary>The program's command line (set by My.Application): each command runs as if typed once the shell shows.</summary>
+    Friend CommandLine As IEnumerable(Of String) = New String() {}
+
     ''' <summary>UCBaseHostingForm's own way of showing a part in a window with a button per part action.</summary>
     Private Shared ReadOnly ShowPartMethod As Reflection.MethodInfo = GetType(UCBaseHostingForm).GetMethod("ShowPart",
         Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Static)
@@ -31,8 +34,7 @@ Public Class StartForm
     End Sub
 
     Private Sub StartForm_Shown(sender As Object, e As EventArgs) Handles Me.Shown
-        ' Each command given on the command line runs as if typed.
-        For Each cmd As String In My.Application.CommandLineArgs
+        For Each cmd As String In CommandLine
             RunCommandText(cmd)
         Next
         txtCommand.Focus()
@@ -42,10 +44,17 @@ Public Class StartForm
     Private Sub LoadHomeTiles()
         Try
             HomeTiles.Items.Clear()
-            For Each ti As TileInfo In TileInfo.GetApplication_TileInfos()
+            Dim infos As List(Of TileInfo)
+            Try
+                infos = TileInfo.GetApplication_TileInfos()
+            Catch ex As NotImplementedException
+                ' Pinned parts (velvatix.BO ADATInfoList) can not be read yet: the built-in applications only.
+                infos = APPS_Model.GetBuiltInApps_TileInfos()
+            End Try
+            For Each ti As TileInfo In infos
                 Dim _tile As New Tile With {.Name = ti.Id, .Group = ti.TileGroup, .Tag = ti}
                 ti.UpdateElements(_tile)
-                If Not _tile.Elements.Any(Function(x) Not String.IsNullOrEmpty(x.Text)) Then _tile.Elements.Insert(0, New TileItemElement With {.Text = ti.GetText})
+                If Not _tile.Elements.Any(Function(x) Not String.IsNullOrEmpty(x.Text)) Then _tile.Elements.Insert(0, New DevExpress.XtraEditors.TileItemElement With {.Text = ti.GetText})
                 HomeTiles.Items.Add(_tile)
             Next
             APPS_Model.ApplySecurity(HomeTiles)
@@ -100,15 +109,6 @@ Public Class StartForm
             Select Case CmdArgs.ShortCut
                 Case "Close", "Exit"
                     ClosePart(CmdArgs.GetDefaultParameter)
-                Case "DocExplorer"
-                    Dim frm As New DocExplorer
-                    If FormClosingHandler IsNot Nothing Then AddHandler frm.FormClosing, FormClosingHandler
-                    frm.Show()
-                Case "NewAuditFile"
-                    Using dlg As New NewAuditFileDialog
-                        If FormClosingHandler IsNot Nothing Then AddHandler dlg.FormClosing, FormClosingHandler
-                        dlg.ShowDialog(Me)
-                    End Using
                 Case Else
                     Dim part As UCBase = UCPartFactory.GetPart(CmdArgs)
                     If part Is Nothing Then Exit Sub
@@ -124,7 +124,11 @@ Public Class StartForm
                         part.Dispose()
                         Exit Sub
                     End If
-                    BO.PS.UTR.WriteActivityEvent(Context.velvatixContext.CurrentUserCode(), part.PartTitle, "", "")
+                    Try
+                        BO.PS.UTR.WriteActivityEvent(Context.velvatixContext.CurrentUserCode(), part.PartTitle, "", "")
+                    Catch ex As NotImplementedException
+                        ' The activity log (velvatix.BO.PS.UTR) is not written yet; the part still opens.
+                    End Try
                     ShowPart(part, CmdArgs.GetValueByKey("dialog", "N") = "Y" OrElse CmdArgs._window = "Dialog", FormClosingHandler)
             End Select
         Catch ex As Exception
@@ -144,7 +148,12 @@ Public Class StartForm
                                                       part.OnNavigatedFrom(Nothing)
                                                   End Sub
         If FormClosingHandler IsNot Nothing Then _closing = CType([Delegate].Combine(_closing, FormClosingHandler), FormClosingEventHandler)
-        ShowPartMethod.Invoke(Nothing, New Object() {part, pDialog, Point.Empty, "", _closing, Nothing})
+        Try
+            ShowPartMethod.Invoke(Nothing, New Object() {part, pDialog, Point.Empty, "", _closing, Nothing})
+        Catch ex As Reflection.TargetInvocationException
+            _parts.Remove(part)
+            Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(ex.InnerException).Throw()
+        End Try
     End Sub
 
     ''' <summary>An open part equal to pPart (same type and id); an error panel is never reused.</summary>

@@ -12,6 +12,7 @@ Namespace My
         End Sub
 
         Protected Overrides Sub OnCreateMainForm()
+            My.Forms.StartForm.CommandLine = Me.CommandLineArgs
             Me.MainForm = My.Forms.StartForm
         End Sub
 
