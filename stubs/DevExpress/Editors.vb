@@ -356,9 +356,9 @@ Namespace DevExpress.XtraEditors
             RebuildButtons()
         End Sub
 
-        Private _shownButtons As Integer = -1
+        Private _shownButtons As String
         Friend Sub RebuildButtons()
-            Dim sig = Properties.Buttons.Sum(Function(b) b.GetHashCode() Xor If(b.Visible, 1, 0))
+            Dim sig = String.Join(",", Properties.Buttons.Select(Function(b) String.Format("{0}:{1}:{2}:{3}", b.GetHashCode(), b.Visible, b.Enabled, b.Caption)))
             If sig = _shownButtons AndAlso _buttonPanel.Controls.Count > 0 Then Return
             _shownButtons = sig
             _buttonPanel.Controls.Clear()
@@ -985,6 +985,11 @@ Namespace DevExpress.XtraEditors
 
     Partial Public Class PanelControl
         Inherits Panel
+        Implements ISupportInitialize
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
         Public ReadOnly Property Appearance As New AppearanceObject
         Public ReadOnly Property LookAndFeel As New LookAndFeel.UserLookAndFeel(Me)
         Public Shadows Property BorderStyle As BorderStyles
@@ -1051,6 +1056,7 @@ Namespace DevExpress.XtraEditors
     ''' <summary>Two panels side by side (or one above the other when Horizontal is False).</summary>
     Partial Public Class SplitContainerControl
         Inherits Control
+        Implements ISupportInitialize
         Private ReadOnly _split As New SplitContainer With {.Dock = DockStyle.Fill}
         Public ReadOnly Property Panel1 As New SplitGroupPanel
         Public ReadOnly Property Panel2 As New SplitGroupPanel
@@ -1105,9 +1111,9 @@ Namespace DevExpress.XtraEditors
                 If CollapsePanel = SplitCollapsePanel.Panel2 Then _split.Panel2Collapsed = value Else _split.Panel1Collapsed = value
             End Set
         End Property
-        Public Sub BeginInit()
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
         End Sub
-        Public Sub EndInit()
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
         End Sub
     End Class
 
@@ -1230,7 +1236,7 @@ Namespace DevExpress.XtraEditors
         End Function
     End Class
 
-    Public Class ChangingEventArgs
+    Partial Public Class ChangingEventArgs
         Inherits CancelEventArgs
         Public Sub New(oldValue As Object, newValue As Object)
             Me.OldValue = oldValue
@@ -1425,7 +1431,7 @@ Namespace DevExpress.XtraEditors.Controls
         End Sub
     End Class
 
-    Public Class ButtonPressedEventArgs
+    Partial Public Class ButtonPressedEventArgs
         Inherits EventArgs
         Public Sub New(button As EditorButton)
             Me.Button = button
@@ -1435,7 +1441,7 @@ Namespace DevExpress.XtraEditors.Controls
 
     Public Delegate Sub ButtonPressedEventHandler(sender As Object, e As ButtonPressedEventArgs)
 
-    Public Class OpenLinkEventArgs
+    Partial Public Class OpenLinkEventArgs
         Inherits EventArgs
         Public Sub New(editValue As Object)
             Me.EditValue = editValue
@@ -1446,7 +1452,7 @@ Namespace DevExpress.XtraEditors.Controls
 
     Public Delegate Sub OpenLinkEventHandler(sender As Object, e As OpenLinkEventArgs)
 
-    Public Class CloseUpEventArgs
+    Partial Public Class CloseUpEventArgs
         Inherits EventArgs
         Public Sub New(value As Object, accept As Boolean)
             Me.Value = value
@@ -1459,19 +1465,19 @@ Namespace DevExpress.XtraEditors.Controls
 
     Public Delegate Sub CloseUpEventHandler(sender As Object, e As CloseUpEventArgs)
 
-    Public Class ConvertEditValueEventArgs
+    Partial Public Class ConvertEditValueEventArgs
         Inherits EventArgs
         Public Property Value As Object
         Public Property Handled As Boolean
     End Class
 
-    Public Class CustomDisplayTextEventArgs
+    Partial Public Class CustomDisplayTextEventArgs
         Inherits EventArgs
         Public Property Value As Object
         Public Property DisplayText As String
     End Class
 
-    Public Class ExceptionEventArgs
+    Partial Public Class ExceptionEventArgs
         Inherits EventArgs
         Public Sub New(errorText As String, ex As Exception)
             Me.ErrorText = errorText
@@ -1483,7 +1489,7 @@ Namespace DevExpress.XtraEditors.Controls
         Public Property WindowCaption As String
     End Class
 
-    Public Class InvalidValueExceptionEventArgs
+    Partial Public Class InvalidValueExceptionEventArgs
         Inherits ExceptionEventArgs
         Public Sub New(errorText As String, value As Object)
             MyBase.New(errorText, Nothing)
@@ -1494,7 +1500,7 @@ Namespace DevExpress.XtraEditors.Controls
 
     Public Delegate Sub InvalidValueExceptionEventHandler(sender As Object, e As InvalidValueExceptionEventArgs)
 
-    Public Class EditorValueException
+    Partial Public Class EditorValueException
         Inherits Exception
         Public Sub New(message As String)
             MyBase.New(message)
@@ -1669,6 +1675,7 @@ Namespace DevExpress.XtraEditors.Repository
     ''' <summary>The settings of an editor; grids use it as a column editor and CreateEditor builds the editor.</summary>
     Partial Public Class RepositoryItem
         Inherits Component
+        Implements ISupportInitialize
         Friend OwnerEdit As BaseEdit
         Private _readOnly As Boolean
 
@@ -1760,9 +1767,9 @@ Namespace DevExpress.XtraEditors.Repository
         End Sub
         Public Sub EndUpdate()
         End Sub
-        Public Sub BeginInit()
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
         End Sub
-        Public Sub EndInit()
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
         End Sub
         Public Sub CancelUpdate()
         End Sub
@@ -2261,7 +2268,7 @@ Namespace DevExpress.Utils
 End Namespace
 
 Namespace DevExpress.XtraEditors.Drawing
-    Public Class EditorButtonObjectInfoArgs
+    Partial Public Class EditorButtonObjectInfoArgs
         Public Sub New(button As Controls.EditorButton, backAppearance As AppearanceObject)
             Me.Button = button
             Me.BackAppearance = backAppearance
@@ -2363,7 +2370,7 @@ Namespace DevExpress.XtraEditors.Registrator
 
     ''' <summary>Marks a repository item class as a user-defined one.</summary>
     <AttributeUsage(AttributeTargets.Class)>
-    Public Class UserRepositoryItem
+    Partial Public Class UserRepositoryItem
         Inherits Attribute
         Public Sub New(registerMethodName As String)
             Me.RegisterMethodName = registerMethodName

@@ -123,7 +123,7 @@ Namespace DevExpress.XtraEditors
         Inherits System.Collections.ObjectModel.Collection(Of TileItemFrame)
     End Class
 
-    Public Class TileItemEventArgs
+    Partial Public Class TileItemEventArgs
         Inherits EventArgs
         Public Sub New(item As TileItem)
             Me.Item = item
@@ -260,6 +260,12 @@ Namespace DevExpress.XtraEditors
     ''' <summary>Groups of tiles shown as buttons in a flow panel; raises ItemClick / ItemDoubleClick / SelectedItemChanged.</summary>
     Partial Public Class TileControl
         Inherits Control
+        Implements ISupportInitialize
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+            RebuildTiles()
+        End Sub
         Private ReadOnly _panel As New FlowLayoutPanel With {.Dock = DockStyle.Fill, .AutoScroll = True}
         Private _selected As TileItem
 
@@ -361,7 +367,7 @@ Namespace DevExpress.XtraEditors
         Flag = 1
     End Enum
 
-    Public Class RangeControlRange
+    Partial Public Class RangeControlRange
         Public Sub New()
         End Sub
         Public Sub New(min As Object, max As Object)
@@ -372,7 +378,7 @@ Namespace DevExpress.XtraEditors
         Public Property Owner As Object
     End Class
 
-    Public Class RangeControlRangeEventArgs
+    Partial Public Class RangeControlRangeEventArgs
         Inherits EventArgs
         Public Property Range As RangeControlRange
         Public Property Sender As Object
@@ -380,7 +386,7 @@ Namespace DevExpress.XtraEditors
 
     Public Delegate Sub RangeChangedEventHandler(sender As Object, e As RangeControlRangeEventArgs)
 
-    Public Class RangeControlClientRangeEventArgs
+    Partial Public Class RangeControlClientRangeEventArgs
         Inherits EventArgs
         Public Property Range As RangeControlRange
         Public Property InvalidateContent As Boolean
@@ -388,23 +394,23 @@ Namespace DevExpress.XtraEditors
 
     Public Delegate Sub ClientRangeChangedEventHandler(sender As Object, e As RangeControlClientRangeEventArgs)
 
-    Public Class RangeControlHitInfo
+    Partial Public Class RangeControlHitInfo
         Public Property HitPoint As Point
         Public Property HitObject As Object
     End Class
 
-    Public Class NormalizedRangeInfo
+    Partial Public Class NormalizedRangeInfo
         Public Property Range As RangeControlRange = New RangeControlRange(0.0, 1.0)
         Public Property Type As Integer
     End Class
 
-    Public Class RulerInfoArgs
+    Partial Public Class RulerInfoArgs
         Public Property MinValue As Object
         Public Property MaxValue As Object
         Public Property RulerDelta As Object
     End Class
 
-    Public Class RangeControlPaintEventArgs
+    Partial Public Class RangeControlPaintEventArgs
         Inherits EventArgs
         Public Property Graphics As Graphics
         Public Property Cache As Utils.Drawing.GraphicsCache
@@ -460,7 +466,7 @@ Namespace DevExpress.XtraEditors
     ''' <summary>Shows its client's content and a selected range between two values; dragging selects a new range.</summary>
     Partial Public Class RangeControl
         Inherits Control
-        Implements IRangeControl
+        Implements IRangeControl, ISupportInitialize
         Private _client As IRangeControlClient
         Private _dragStart As Integer = -1
 
@@ -543,9 +549,9 @@ Namespace DevExpress.XtraEditors
             Invalidate()
         End Sub
 
-        Public Sub BeginInit()
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
         End Sub
-        Public Sub EndInit()
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
         End Sub
     End Class
 
@@ -571,7 +577,7 @@ Namespace DevExpress.XtraEditors
 End Namespace
 
 Namespace DevExpress.XtraEditors.Controls
-    Public Class ImageSliderCurrentImageIndexChangedEventArgs
+    Partial Public Class ImageSliderCurrentImageIndexChangedEventArgs
         Inherits EventArgs
         Public Sub New(index As Integer)
             CurrentIndex = index
@@ -584,6 +590,7 @@ Namespace DevExpress.XtraEditors.Controls
     ''' <summary>Shows one of its Images at a time with previous/next buttons.</summary>
     Partial Public Class ImageSlider
         Inherits Control
+        Implements ISupportInitialize
         Private ReadOnly _picture As New PictureBox With {.Dock = DockStyle.Fill, .SizeMode = PictureBoxSizeMode.Zoom}
         Private _index As Integer = -1
         Public ReadOnly Property Images As New List(Of Image)
@@ -642,9 +649,9 @@ Namespace DevExpress.XtraEditors.Controls
             CurrentImageIndex = 0
         End Sub
 
-        Public Sub BeginInit()
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
         End Sub
-        Public Sub EndInit()
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
             If _index < 0 AndAlso Images.Count > 0 Then CurrentImageIndex = 0
         End Sub
     End Class

@@ -193,7 +193,7 @@ Namespace DevExpress.XtraGrid.Views.Grid
         End Sub
     End Class
 
-    Public Class PopupMenuShowingEventArgs
+    Partial Public Class PopupMenuShowingEventArgs
         Inherits EventArgs
         Public Sub New(menuType As GridMenuType, menu As GridViewMenu, hitInfo As ViewInfo.GridHitInfo, allow As Boolean)
             Me.MenuType = menuType : Me.Menu = menu : Me.HitInfo = hitInfo : Me.Allow = allow
@@ -211,7 +211,7 @@ Namespace DevExpress.XtraGrid.Views.Grid
 
     Public Delegate Sub PopupMenuShowingEventHandler(sender As Object, e As PopupMenuShowingEventArgs)
 
-    Public Class RowStyleEventArgs
+    Partial Public Class RowStyleEventArgs
         Inherits EventArgs
         Public Sub New(rowHandle As Integer, appearance As AppearanceObject)
             Me.RowHandle = rowHandle : Me.Appearance = appearance
@@ -224,7 +224,7 @@ Namespace DevExpress.XtraGrid.Views.Grid
 
     Public Delegate Sub RowStyleEventHandler(sender As Object, e As RowStyleEventArgs)
 
-    Public Class RowCellStyleEventArgs
+    Partial Public Class RowCellStyleEventArgs
         Inherits EventArgs
         Public Sub New(rowHandle As Integer, column As GridColumn, appearance As AppearanceObject)
             Me.RowHandle = rowHandle : Me.Column = column : Me.Appearance = appearance
@@ -237,7 +237,7 @@ Namespace DevExpress.XtraGrid.Views.Grid
 
     Public Delegate Sub RowCellStyleEventHandler(sender As Object, e As RowCellStyleEventArgs)
 
-    Public Class GroupLevelStyleEventArgs
+    Partial Public Class GroupLevelStyleEventArgs
         Inherits EventArgs
         Public Sub New(level As Integer, appearance As AppearanceObject)
             Me.Level = level : LevelAppearance = appearance
@@ -248,14 +248,14 @@ Namespace DevExpress.XtraGrid.Views.Grid
 
     Public Delegate Sub GroupLevelStyleEventHandler(sender As Object, e As GroupLevelStyleEventArgs)
 
-    Public Class CustomRowCellEditEventArgs
+    Partial Public Class CustomRowCellEditEventArgs
         Inherits Base.CustomRowCellEditEventArgs
         Public Sub New(rowHandle As Integer, column As GridColumn, item As XtraEditors.Repository.RepositoryItem)
             MyBase.New(rowHandle, column, item)
         End Sub
     End Class
 
-    Public Class RowClickEventArgs
+    Partial Public Class RowClickEventArgs
         Inherits MouseEventArgs
         Public Sub New(e As MouseEventArgs, rowHandle As Integer)
             MyBase.New(e.Button, e.Clicks, e.X, e.Y, e.Delta)
@@ -265,7 +265,7 @@ Namespace DevExpress.XtraGrid.Views.Grid
         Public Property Handled As Boolean
     End Class
 
-    Public Class RowCellClickEventArgs
+    Partial Public Class RowCellClickEventArgs
         Inherits RowClickEventArgs
         Public Sub New(e As MouseEventArgs, rowHandle As Integer, column As GridColumn)
             MyBase.New(e, rowHandle)
@@ -275,7 +275,7 @@ Namespace DevExpress.XtraGrid.Views.Grid
         Public Property CellValue As Object
     End Class
 
-    Public Class CalcRowHeightEventArgs
+    Partial Public Class CalcRowHeightEventArgs
         Inherits EventArgs
         Public Property RowHandle As Integer
         Public Property RowHeight As Integer
@@ -562,7 +562,7 @@ Namespace DevExpress.XtraGrid.Views.Grid
         End Property
     End Class
 
-    Public Class GridCell
+    Partial Public Class GridCell
         Public Sub New(rowHandle As Integer, column As GridColumn)
             Me.RowHandle = rowHandle : Me.Column = column
         End Sub
@@ -602,7 +602,7 @@ Namespace DevExpress.XtraGrid.Views.Grid.ViewInfo
         Caption = 26
     End Enum
 
-    Public Class GridHitInfo
+    Partial Public Class GridHitInfo
         Inherits Base.ViewInfo.BaseHitInfo
         Public Property HitTest As GridHitTest
         Public ReadOnly Property InRow As Boolean
@@ -648,7 +648,7 @@ Namespace DevExpress.XtraGrid.Views.Grid.ViewInfo
     End Class
 
     ''' <summary>What a group row shows; setting GroupText changes its text.</summary>
-    Public Class GridGroupRowInfo
+    Partial Public Class GridGroupRowInfo
         Public Property GroupText As String
         Public Property EditValue As Object
         Public Property Column As GridColumn
@@ -659,7 +659,7 @@ Namespace DevExpress.XtraGrid.Views.Grid.ViewInfo
         Public Property ButtonBounds As Rectangle
     End Class
 
-    Public Class GridViewInfo
+    Partial Public Class GridViewInfo
         Public Property View As GridView
         Public Function GetGridRowInfo(rowHandle As Integer) As Object
             Return Nothing
@@ -911,7 +911,7 @@ Namespace DevExpress.XtraGrid.Views.BandedGrid.ViewInfo
         BandPanel = 22
     End Enum
 
-    Public Class BandedGridHitInfo
+    Partial Public Class BandedGridHitInfo
         Inherits Grid.ViewInfo.GridHitInfo
         Public Property Band As GridBand
         Public Shadows Property HitTest As BandedGridHitTest
@@ -986,6 +986,11 @@ Namespace DevExpress.XtraGrid.Views.Layout
     End Enum
 
     Partial Public Class LayoutViewCard
+        Implements ISupportInitialize
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
         Public ReadOnly Property OptionsItemText As New LayoutViewOptionsItemText
         Public Property Name As String
         Public Property Text As String
@@ -1011,9 +1016,9 @@ Namespace DevExpress.XtraGrid.Views.Layout
         Public ReadOnly Property OptionsCarouselMode As New LayoutViewOptionsCarouselMode
         Public ReadOnly Property OptionsItemText As New LayoutViewOptionsItemText
         Public ReadOnly Property OptionsCustomization As New Grid.GridOptionsCustomization
-        Public ReadOnly Property OptionsHeaderPanel As New Object
-        Public ReadOnly Property OptionsSingleRecordMode As New Object
-        Public ReadOnly Property OptionsMultiRecordMode As New Object
+        Public ReadOnly Property OptionsHeaderPanel As New LayoutViewOptionsHeaderPanel
+        Public ReadOnly Property OptionsSingleRecordMode As New LayoutViewOptionsSingleRecordMode
+        Public ReadOnly Property OptionsMultiRecordMode As New LayoutViewOptionsMultiRecordMode
         Public Property TemplateCard As LayoutViewCard = New LayoutViewCard
         Public Property CardMinSize As Size
         Public Property CardHorzInterval As Integer
@@ -1034,14 +1039,38 @@ Namespace DevExpress.XtraGrid.Views.Layout
         End Function
     End Class
 
-    Public Class LayoutViewHitInfo
+    Partial Public Class LayoutViewOptionsHeaderPanel
+        Public Property ShowCustomizeButton As Boolean = True
+        Public Property ShowSingleModeButton As Boolean = True
+        Public Property ShowRowModeButton As Boolean = True
+        Public Property ShowColumnModeButton As Boolean = True
+        Public Property ShowMultiRowModeButton As Boolean = True
+        Public Property ShowMultiColumnModeButton As Boolean = True
+        Public Property ShowCarouselModeButton As Boolean = True
+        Public Property ShowPanButton As Boolean = True
+        Public Property EnableCustomizeButton As Boolean = True
+    End Class
+
+    Partial Public Class LayoutViewOptionsSingleRecordMode
+        Public Property StretchCardToViewHeight As Boolean
+        Public Property StretchCardToViewWidth As Boolean
+        Public Property CardAlignment As Integer
+    End Class
+
+    Partial Public Class LayoutViewOptionsMultiRecordMode
+        Public Property StretchCardToViewHeight As Boolean
+        Public Property StretchCardToViewWidth As Boolean
+        Public Property MultiColumnScrollBarOrientation As Integer
+    End Class
+
+    Partial Public Class LayoutViewHitInfo
         Inherits Base.ViewInfo.BaseHitInfo
         Public Property InCard As Boolean
         Public Property InField As Boolean
         Public Property InFieldValue As Boolean
     End Class
 
-    Public Class LayoutViewPopupMenuShowingEventArgs
+    Partial Public Class LayoutViewPopupMenuShowingEventArgs
         Inherits EventArgs
         Public Property Menu As DXPopupMenu
         Public Property HitInfo As LayoutViewHitInfo
@@ -1132,13 +1161,34 @@ Namespace DevExpress.XtraGrid.Views.WinExplorer
         Public Property ShowDescription As DefaultBoolean
     End Class
 
+    Partial Public Class WinExplorerViewStyleOptions
+        Public Property ItemWidth As Integer
+        Public Property ImageSize As Size
+        Public Property ItemHeight As Integer
+        Public Property SelectionDrawMode As Integer
+        Public Property ShowDescription As DefaultBoolean
+        Public Property GroupCaptionButtonIndent As Padding
+    End Class
+
+    ''' <summary>The item options of each view style.</summary>
+    Partial Public Class WinExplorerViewStyleOptionsCollection
+        Public ReadOnly Property ExtraLarge As New WinExplorerViewStyleOptions
+        Public ReadOnly Property Large As New WinExplorerViewStyleOptions
+        Public ReadOnly Property Medium As New WinExplorerViewStyleOptions
+        Public ReadOnly Property Small As New WinExplorerViewStyleOptions
+        Public ReadOnly Property Tiles As New WinExplorerViewStyleOptions
+        Public ReadOnly Property List As New WinExplorerViewStyleOptions
+        Public ReadOnly Property Content As New WinExplorerViewStyleOptions
+        Public ReadOnly Property [Default] As New WinExplorerViewStyleOptions
+    End Class
+
     Partial Public Class WinExplorerViewOptionsSelection
         Inherits ColumnViewOptionsSelection
         Public Property AllowMarqueeSelection As Boolean
         Public Property ItemSelectionMode As Integer
     End Class
 
-    Public Class WinExplorerViewItemClickEventArgs
+    Partial Public Class WinExplorerViewItemClickEventArgs
         Inherits EventArgs
         Public Sub New(rowHandle As Integer, mouseInfo As MouseEventArgs)
             Me.ItemInfo = New WinExplorerItemViewInfo With {.Row = New WinExplorerRow With {.RowHandle = rowHandle}}
@@ -1148,11 +1198,11 @@ Namespace DevExpress.XtraGrid.Views.WinExplorer
         Public ReadOnly Property MouseInfo As MouseEventArgs
     End Class
 
-    Public Class WinExplorerItemViewInfo
+    Partial Public Class WinExplorerItemViewInfo
         Public Property Row As WinExplorerRow
     End Class
 
-    Public Class WinExplorerRow
+    Partial Public Class WinExplorerRow
         Public Property RowHandle As Integer
     End Class
 
@@ -1170,7 +1220,7 @@ Namespace DevExpress.XtraGrid.Views.WinExplorer
         Public Property MediumImages As Object
         Public Property SmallImages As Object
         Public ReadOnly Property OptionsView As New WinExplorerViewOptionsView
-        Public ReadOnly Property OptionsViewStyles As New Object
+        Public ReadOnly Property OptionsViewStyles As New WinExplorerViewStyleOptionsCollection
         Public Shadows ReadOnly Property OptionsSelection As New WinExplorerViewOptionsSelection
         Public Event ItemClick As EventHandler(Of WinExplorerViewItemClickEventArgs)
         Public Event ItemDoubleClick As EventHandler(Of WinExplorerViewItemClickEventArgs)
