@@ -109,6 +109,8 @@ Public Class StartForm
             Select Case CmdArgs.ShortCut
                 Case "Close", "Exit"
                     ClosePart(CmdArgs.GetDefaultParameter)
+                Case "DocExplorer", "NewAuditFile"
+                    ShowOwnForm(CmdArgs, FormClosingHandler)
                 Case Else
                     Dim part As UCBase = UCPartFactory.GetPart(CmdArgs)
                     If part Is Nothing Then Exit Sub
@@ -154,6 +156,27 @@ Public Class StartForm
             _parts.Remove(part)
             Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(ex.InnerException).Throw()
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' The program's own forms: DocExplorer opens beside the shell, NewAuditFile as a dialog. A form this
+    ''' build does not hold yet is reported like an unknown command.
+    ''' </summary>
+    Private Sub ShowOwnForm(CmdArgs As velvatixCmdArgs, FormClosingHandler As FormClosingEventHandler)
+        Dim formType As Type = GetType(StartForm).Assembly.GetType(If(CmdArgs.ShortCut = "DocExplorer", "velvatix.DocExplorer", "velvatix.NewAuditFileDialog"))
+        If formType Is Nothing Then
+            ShowPart(New ErrorUC(CmdArgs), False, Nothing)
+            Exit Sub
+        End If
+        Dim frm As Form = CType(Activator.CreateInstance(formType), Form)
+        If FormClosingHandler IsNot Nothing Then AddHandler frm.FormClosing, FormClosingHandler
+        If CmdArgs.ShortCut = "DocExplorer" Then
+            frm.Show()
+        Else
+            Using frm
+                frm.ShowDialog(Me)
+            End Using
+        End If
     End Sub
 
     ''' <summary>An open part equal to pPart (same type and id); an error panel is never reused.</summary>
