@@ -109,6 +109,10 @@ Public Class StartForm
             Select Case CmdArgs.ShortCut
                 Case "Close", "Exit"
                     ClosePart(CmdArgs.GetDefaultParameter)
+                Case "lang"
+                    ' The language texts show in (sent by LanguageUC); the home tiles take the new texts.
+                    SatResourceProxy.CurrentLanguage = CmdArgs.GetDefaultParameter
+                    LoadHomeTiles()
                 Case "DocExplorer", "NewAuditFile"
                     ShowOwnForm(CmdArgs, FormClosingHandler)
                 Case Else
