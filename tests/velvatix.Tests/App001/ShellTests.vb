@@ -62,6 +62,13 @@ Namespace App001
         End Sub
 
         <Fact>
+        Public Sub TileWithALinkCommandOpensItsPart()
+            ' The Dashboards tile's command is the link "phoebus://DDBL?v45=1".
+            _shell.LaunchCmd(_shell.HomeTiles.Items.Single(Function(t) t.Name = "SYS:Dashboards"))
+            Assert.IsType(Of Dashboard.DashboardGalleryUC)(PartOf(PartWindows().Single()))
+        End Sub
+
+        <Fact>
         Public Sub UnknownCommandOpensTheErrorPart()
             _shell.RunCommandText("NoSuchCommand")
             Assert.IsType(Of ErrorUC)(PartOf(PartWindows().Single()))
