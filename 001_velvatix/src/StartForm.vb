@@ -143,16 +143,13 @@ Public Class StartForm
     End Sub
 
     ''' <summary>
-    ''' Shows the part floating in its own window. On closing, the part is navigated from (output
+    ''' Shows the part floating in its own window. The window navigates the part away on closing (output
     ''' arguments, layout, variables) before the caller's handler runs, so the handler sees the output.
     ''' </summary>
     Private Sub ShowPart(part As UCBase, pDialog As Boolean, FormClosingHandler As FormClosingEventHandler)
         part._floatMode = True
         _parts.Add(part)
-        Dim _closing As FormClosingEventHandler = Sub(s As Object, e As FormClosingEventArgs)
-                                                      _parts.Remove(part)
-                                                      part.OnNavigatedFrom(Nothing)
-                                                  End Sub
+        Dim _closing As FormClosingEventHandler = Sub(s As Object, e As FormClosingEventArgs) _parts.Remove(part)
         If FormClosingHandler IsNot Nothing Then _closing = CType([Delegate].Combine(_closing, FormClosingHandler), FormClosingEventHandler)
         Try
             ShowPartMethod.Invoke(Nothing, New Object() {part, pDialog, Point.Empty, "", _closing, Nothing})
