@@ -10,6 +10,7 @@ AZURITE_DIR=${AZURITE_DIR:-$HOME/.cache/velvatix/azurite}
 
 projects=(
   003_velvatixUI/src/velvatixUI.vbproj
+  001_velvatix/src/velvatix.vbproj
   002_velvatixUI/src/velvatixUI.vbproj
   tests/velvatix.Publisher.Tests/velvatix.Publisher.Tests.vbproj
   tests/velvatix.Tests/velvatix.Tests.vbproj
