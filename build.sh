@@ -3,6 +3,7 @@
 # Needs: dotnet, mono, xvfb (Debian: mono-complete xvfb) and azurite (npm); .ci/run installs them.
 #   ./build.sh            build all, run the tests
 #   ./build.sh publisher  build and start the help-topics publisher (002)
+#   ./build.sh velvatix [COMMAND]  build and start the velvatix program (001), optionally with a typed command
 set -euo pipefail
 cd "$(dirname "$0")"
 export MONO_IOMAP=all
@@ -16,6 +17,7 @@ projects=(
   tests/velvatix.Tests/velvatix.Tests.vbproj
 )
 [ "${1:-}" = publisher ] && projects=(002_velvatixUI/src/velvatixUI.vbproj)
+[ "${1:-}" = velvatix ] && projects=(001_velvatix/src/velvatix.vbproj)
 for p in "${projects[@]}"; do
   dotnet build -nologo -v quiet -clp:ErrorsOnly "$p"
 done
@@ -41,6 +43,11 @@ fi
 
 if [ "${1:-}" = publisher ]; then
   mono 002_velvatixUI/src/bin/Debug/net48/velvatixUI.exe
+  exit
+fi
+if [ "${1:-}" = velvatix ]; then
+  shift
+  mono 001_velvatix/src/bin/Debug/net48/velvatix.exe "$@"
   exit
 fi
 
