@@ -26,13 +26,17 @@ pids=()
 cleanup() { for pid in "${pids[@]}"; do kill "$pid" 2>/dev/null || true; done; }
 trap cleanup EXIT
 
-# Azurite on 127.0.0.1 (blob 10000, queue 10001, table 10002), unless one already listens there.
-if ! (echo > /dev/tcp/127.0.0.1/10000) 2>/dev/null; then
-  data=$(mktemp -d)
-  "$AZURITE_DIR/node_modules/.bin/azurite" --silent --location "$data" --blobHost 127.0.0.1 --queueHost 127.0.0.1 --tableHost 127.0.0.1 &
-  pids+=($!)
-  for _ in $(seq 60); do (echo > /dev/tcp/127.0.0.1/10000) 2>/dev/null && break; sleep 0.5; done
-fi
+# Azurite on 127.0.0.1, ports BASE (blob), BASE+1 (queue), BASE+2 (table), unless one already listens there.
+start_azurite() {
+  if ! (echo > /dev/tcp/127.0.0.1/$1) 2>/dev/null; then
+    "$AZURITE_DIR/node_modules/.bin/azurite" --silent --location "$(mktemp -d)" --blobHost 127.0.0.1 --queueHost 127.0.0.1 \
+      --tableHost 127.0.0.1 --blobPort "$1" --queuePort $(($1 + 1)) --tablePort $(($1 + 2)) &
+    pids+=($!)
+    for _ in $(seq 60); do (echo > /dev/tcp/127.0.0.1/$1) 2>/dev/null && break; sleep 0.5; done
+  fi
+}
+# The programs use the emulator's usual ports; the tests one of their own (10100), so they never touch its data.
+if [ -n "${1:-}" ]; then start_azurite 10000; else start_azurite 10100; fi
 # A screen for the forms, unless one is given.
 if [ -z "${DISPLAY:-}" ]; then
   export DISPLAY=:97

@@ -8,12 +8,18 @@ Imports velvatix.BO
 Public MustInherit Class PublisherTestBase
     Implements IDisposable
 
+    ''' <summary>Azurite's well-known development account on the tests' own ports (build.sh starts it).</summary>
+    Private Const TestStorage As String = "DefaultEndpointsProtocol=http;AccountName=devstoreaccount1;" &
+        "AccountKey=Eby8vdM02xNOcqFlqUwJPLlmEtlCDXJ1OUzFT50uSRZ6IFsuFq2UVErCz4I6tq/K1SZFPTOtr/KBHBeksoGMGw==;" &
+        "BlobEndpoint=http://127.0.0.1:10100/devstoreaccount1;QueueEndpoint=http://127.0.0.1:10101/devstoreaccount1;" &
+        "TableEndpoint=http://127.0.0.1:10102/devstoreaccount1;"
+
     Protected ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "pubtest_" & Guid.NewGuid().ToString("N"))
 
     Protected Sub New()
         StoreSettings.DataFolder = Path.Combine(Folder, "data")
         StoreSettings.MailPickupFolder = Path.Combine(Folder, "mail")
-        StoreSettings.AzureStorage = "UseDevelopmentStorage=true"
+        StoreSettings.AzureStorage = TestStorage
         Directory.CreateDirectory(Folder)
         Dim _account = CloudStorageAccount.Parse(StoreSettings.AzureStorage)
         _account.CreateCloudBlobClient().GetContainerReference("repository").DeleteIfExists()
