@@ -23,20 +23,28 @@ for p in "${projects[@]}"; do
 done
 
 pids=()
-cleanup() { for pid in "${pids[@]}"; do kill "$pid" 2>/dev/null || true; done; }
+cleanup() {
+  for pid in "${pids[@]}"; do kill "$pid" 2>/dev/null || true; done
+  for pid in "${pids[@]}"; do
+    for _ in $(seq 20); do kill -0 "$pid" 2>/dev/null || break; sleep 0.5; done
+    kill -9 "$pid" 2>/dev/null || true
+  done
+}
 trap cleanup EXIT
 
-# Azurite on 127.0.0.1, ports BASE (blob), BASE+1 (queue), BASE+2 (table), unless one already listens there.
+# Azurite on 127.0.0.1, ports BASE (blob), BASE+1 (queue), BASE+2 (table), keeping its data in DIR, unless one
+# already listens there.
 start_azurite() {
   if ! (echo > /dev/tcp/127.0.0.1/$1) 2>/dev/null; then
-    "$AZURITE_DIR/node_modules/.bin/azurite" --silent --location "$(mktemp -d)" --blobHost 127.0.0.1 --queueHost 127.0.0.1 \
+    "$AZURITE_DIR/node_modules/.bin/azurite" --silent --location "$2" --blobHost 127.0.0.1 --queueHost 127.0.0.1 \
       --tableHost 127.0.0.1 --blobPort "$1" --queuePort $(($1 + 1)) --tablePort $(($1 + 2)) &
     pids+=($!)
     for _ in $(seq 60); do (echo > /dev/tcp/127.0.0.1/$1) 2>/dev/null && break; sleep 0.5; done
   fi
 }
-# The programs use the emulator's usual ports; the tests one of their own (10100), so they never touch its data.
-if [ -n "${1:-}" ]; then start_azurite 10000; else start_azurite 10100; fi
+# The programs use the emulator's usual ports and keep its data; the tests use ports of their own (10100) and a
+# fresh folder, so they never touch the programs' data.
+if [ -n "${1:-}" ]; then start_azurite 10000 "$HOME/.cache/velvatix/azurite-data"; else start_azurite 10100 "$(mktemp -d)"; fi
 # A screen for the forms, unless one is given.
 if [ -z "${DISPLAY:-}" ]; then
   export DISPLAY=:97
