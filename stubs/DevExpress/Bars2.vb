@@ -329,6 +329,14 @@ Namespace DevExpress.XtraBars.Ribbon
         End Sub
     End Class
 
+    ''' <summary>The gallery of a ribbon gallery item (its items drop down from the item's button).</summary>
+    Partial Public Class InRibbonGallery
+        Inherits GalleryControlGallery
+        Public Property DrawImageBackground As Boolean = True
+        Public Property ItemImagePadding As Skins.SkinPaddingEdges
+        Public Property ItemTextPadding As Skins.SkinPaddingEdges
+    End Class
+
     ''' <summary>Shows a gallery's items as image buttons (with caption) grouped under group captions.</summary>
     Partial Public Class GalleryControl
         Inherits Control

@@ -1134,11 +1134,18 @@ Namespace DevExpress.XtraEditors
         Public ReadOnly Property LookAndFeel As New LookAndFeel.UserLookAndFeel(Me)
     End Class
 
+    Public Enum FormBorderEffect
+        [Default] = 0
+        None = 1
+        Shadow = 2
+        Glow = 3
+    End Enum
+
     Partial Public Class XtraForm
         Inherits Form
         Public ReadOnly Property Appearance As New AppearanceObject
         Public ReadOnly Property LookAndFeel As New LookAndFeel.UserLookAndFeel(Me)
-        Public Property FormBorderEffect As Integer
+        Public Property FormBorderEffect As FormBorderEffect
         Public Property IconOptions As New FormIconOptions(Me)
         Public Property AllowFormSkin As Boolean
         Public Property ShowMdiChildCaptionInParentTitle As Boolean
@@ -1247,6 +1254,12 @@ Namespace DevExpress.XtraEditors
     End Class
 
     Public Delegate Sub ChangingEventHandler(sender As Object, e As ChangingEventArgs)
+    ''' <summary>A list of items to pick one from.</summary>
+    Partial Public Class ListBoxControl
+        Inherits ListBox
+        Public Property StyleController As Object
+    End Class
+
 End Namespace
 
 Namespace DevExpress.XtraEditors.Controls

@@ -435,6 +435,7 @@ Namespace DevExpress.Utils
     ''' <summary>A list of images addressed by index or name.</summary>
     Partial Public Class ImageCollection
         Inherits Component
+        Implements ISupportInitialize
         Private ReadOnly _list As New ImageList With {.ColorDepth = ColorDepth.Depth32Bit}
 
         Public Sub New()
@@ -454,11 +455,7 @@ Namespace DevExpress.Utils
         End Property
 
         Public Property ImageStream As Object
-        Public ReadOnly Property Images As ImageList.ImageCollection
-            Get
-                Return _list.Images
-            End Get
-        End Property
+        Public ReadOnly Property Images As New ImageCollectionImages(Me)
 
         Public Sub AddImage(img As Image)
             _list.Images.Add(img)
@@ -471,14 +468,38 @@ Namespace DevExpress.Utils
             _list.Images.Add(name, img)
         End Sub
 
-        Public Sub BeginInit()
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
         End Sub
-        Public Sub EndInit()
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
         End Sub
 
         Public Function ToImageList() As ImageList
             Return _list
         End Function
+    End Class
+
+    ''' <summary>The images of an image collection; naming an image that is not there (its stream left out) does nothing.</summary>
+    Partial Public Class ImageCollectionImages
+        Private ReadOnly _owner As ImageCollection
+        Friend Sub New(owner As ImageCollection)
+            _owner = owner
+        End Sub
+        Public ReadOnly Property Count As Integer
+            Get
+                Return _owner.ToImageList().Images.Count
+            End Get
+        End Property
+        Default Public ReadOnly Property Item(index As Integer) As Image
+            Get
+                Return _owner.ToImageList().Images(index)
+            End Get
+        End Property
+        Public Sub SetKeyName(index As Integer, name As String)
+            If index < Count Then _owner.ToImageList().Images.SetKeyName(index, name)
+        End Sub
+    End Class
+
+    Partial Public Class ImageCollectionStreamer
     End Class
 
     ' ---- flyout panel ----
