@@ -1257,7 +1257,12 @@ Namespace DevExpress.XtraEditors
     ''' <summary>A list of items to pick one from.</summary>
     Partial Public Class ListBoxControl
         Inherits ListBox
+        Implements ISupportInitialize
         Public Property StyleController As Object
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
     End Class
 
 End Namespace

@@ -1,7 +1,6 @@
 ' These tests wait for DocExplorer and NewAuditFileDialog to be in 001's build (they need the stand-ins
 ' DevExpress.XtraBars.BarCheckItem/BarSubItem/RibbonGalleryBarItem and XtraEditors.ListBoxControl):
 ' then define nothing, just remove the #If and #End If lines.
-#If DOCEXPLORER_BUILT Then
 Imports System.IO
 Imports DevExpress.XtraBars
 Imports DevExpress.XtraBars.Ribbon
@@ -104,4 +103,3 @@ Namespace App001
         End Sub
     End Class
 End Namespace
-#End If
