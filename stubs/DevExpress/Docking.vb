@@ -508,9 +508,10 @@ Namespace DevExpress.XtraBars.Docking2010.Views.WindowsUI
         Public ReadOnly Property AppearanceItem As New Utils.AppearanceObject
         Public Property BackgroundImage As Image
         Public Event Click As TileClickEventHandler
+        ''' <summary>The text of the first element that has text (an image-only element may come first), else the name.</summary>
         Public ReadOnly Property Text As String
             Get
-                Return If(Elements.Cast(Of XtraEditors.TileItemElement)().FirstOrDefault()?.Text, Name)
+                Return If(Elements.FirstOrDefault(Function(e) Not String.IsNullOrEmpty(e.Text))?.Text, Name)
             End Get
         End Property
         Protected Friend Sub RaiseClick()
