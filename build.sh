@@ -47,7 +47,8 @@ start_azurite() {
 if [ -n "${1:-}" ]; then start_azurite 10000 "$HOME/.cache/velvatix/azurite-data"; else start_azurite 10100 "$(mktemp -d)"; fi
 # A screen for the forms, unless one is given.
 if [ -z "${DISPLAY:-}" ]; then
-  export DISPLAY=:97
+  n=97; while [ -e /tmp/.X$n-lock ]; do n=$((n + 1)); done
+  export DISPLAY=:$n
   Xvfb "$DISPLAY" -screen 0 1280x900x24 -nolisten tcp &
   pids+=($!)
   sleep 1
