@@ -22,40 +22,28 @@ Namespace AzureServices
         Function LoadLayout(pLayoutName As String) As String
     End Interface
 
-    Public NotInheritable Class AzureBlobUploadService
-        Private Sub New()
-        End Sub
-        Public Shared ReadOnly Property Service As IAzureBlobUploadService
-        Public Shared Sub RegisterUIService(pService As IAzureBlobUploadService)
+    ''' <summary>A registry of the one registered service of type T.</summary>
+    Public MustInherit Class ServiceRegistry(Of T)
+        Public Shared ReadOnly Property Service As T
+        Public Shared Sub RegisterUIService(pService As T)
             _Service = pService
         End Sub
+    End Class
+
+    Public NotInheritable Class AzureBlobUploadService
+        Inherits ServiceRegistry(Of IAzureBlobUploadService)
     End Class
 
     Public NotInheritable Class AzureTemplateService
-        Private Sub New()
-        End Sub
-        Public Shared ReadOnly Property Service As IAzureTemplateService
-        Public Shared Sub RegisterUIService(pService As IAzureTemplateService)
-            _Service = pService
-        End Sub
+        Inherits ServiceRegistry(Of IAzureTemplateService)
     End Class
 
     Public NotInheritable Class AzureFormStorageService
-        Private Sub New()
-        End Sub
-        Public Shared ReadOnly Property Service As IAzureFormStorageService
-        Public Shared Sub RegisterUIService(pService As IAzureFormStorageService)
-            _Service = pService
-        End Sub
+        Inherits ServiceRegistry(Of IAzureFormStorageService)
     End Class
 
     Public NotInheritable Class AzureLayoutService
-        Private Sub New()
-        End Sub
-        Public Shared ReadOnly Property Service As IAzureLayoutService
-        Public Shared Sub RegisterUIService(pService As IAzureLayoutService)
-            _Service = pService
-        End Sub
+        Inherits ServiceRegistry(Of IAzureLayoutService)
     End Class
 
 End Namespace
