@@ -65,13 +65,18 @@ if [ "${1:-}" = velvatix ]; then
 fi
 
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
+# The tests run in a home of their own, so Mono's file dialogs start from no remembered folder (one that is gone
+# makes them stop on a message box) and per-user files of earlier runs don't count.
+export HOME=$(mktemp -d)
+mkdir -p "$HOME/Desktop"
 status=0
 passed=0; failed=0
 for dll in tests/*/bin/Debug/net48/*.Tests.dll; do
   xml=$(mktemp)
-  mono "$runner" "$dll" -noshadow -parallel none -xml "$xml" || status=1
-  passed=$((passed + $(grep -o '<assembly [^>]*' "$xml" | sed -n 's/.* passed="\([0-9]*\)".*/\1/p' | head -1)))
-  failed=$((failed + $(grep -o '<assembly [^>]*' "$xml" | sed -n 's/.* failed="\([0-9]*\)".*/\1/p' | head -1)))
+  timeout 1200 mono "$runner" "$dll" -noshadow -parallel none -xml "$xml" || status=1
+  counts=$(grep -o '<assembly [^>]*' "$xml" | sed -n 's/.* passed="\([0-9]*\)".* failed="\([0-9]*\)".*/\1 \2/p' | head -1)
+  read -r p f <<< "${counts:-0 1}"
+  passed=$((passed + p)); failed=$((failed + f))
 done
 echo "$passed passed, $failed failed"
 exit $status
