@@ -7,10 +7,6 @@ Namespace BO.Apps
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("ADAT: building a adat from given values")
-        End Sub
-
         Public Shared Function CreateAndSaveADAT(ParamArray args As Object()) As Object
             Throw New NotImplementedException("ADAT.CreateAndSaveADAT: create and save adat")
         End Function

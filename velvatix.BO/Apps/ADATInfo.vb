@@ -7,10 +7,6 @@ Namespace BO.Apps
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("ADATInfo: building a adatinfo from given values")
-        End Sub
-
         Public Property Code As Object
 
         Public Function DataAccessGroup(ParamArray args As Object()) As Object

@@ -8,10 +8,6 @@ Namespace BO.Apps
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("ADATInfoList: building a adatinfo list from given values")
-        End Sub
-
         Public Shared Function GetADATInfo(ParamArray args As Object()) As Object
             Throw New NotImplementedException("ADATInfoList.GetADATInfo: get adatinfo")
         End Function

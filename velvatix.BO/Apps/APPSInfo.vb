@@ -7,10 +7,6 @@ Namespace BO.Apps
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("APPSInfo: building a appsinfo from given values")
-        End Sub
-
         Public Property AppCode As Object
 
         Public Property BackColor As Object

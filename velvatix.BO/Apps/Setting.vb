@@ -7,10 +7,6 @@ Namespace BO.Apps
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("Setting: building a setting from given values")
-        End Sub
-
         Public Shared Function SaveSetting(ParamArray args As Object()) As Object
             Throw New NotImplementedException("Setting.SaveSetting: save setting")
         End Function

@@ -7,10 +7,6 @@ Namespace BO.DM
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("DMD: building a dmd from given values")
-        End Sub
-
         Public Shared Property GetDMDInfo As Object
     End Class
 

@@ -7,10 +7,6 @@ Namespace BO.DM
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("DOC: building a doc from given values")
-        End Sub
-
         Public Shared Function SubmitFile(ParamArray args As Object()) As Object
             Throw New NotImplementedException("DOC.SubmitFile: submit file")
         End Function

@@ -7,10 +7,6 @@ Namespace BO.DM
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("DOL: building a dol from given values")
-        End Sub
-
         Public Function ApplyEdit(ParamArray args As Object()) As Object
             Throw New NotImplementedException("DOL.ApplyEdit: apply edit")
         End Function

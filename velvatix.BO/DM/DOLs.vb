@@ -8,10 +8,6 @@ Namespace BO.DM
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("DOLs: building a dols from given values")
-        End Sub
-
         Public Shared Function GetNumberOfDOLs_ByReference(ParamArray args As Object()) As Object
             Throw New NotImplementedException("DOLs.GetNumberOfDOLs_ByReference: get number of dols by reference")
         End Function

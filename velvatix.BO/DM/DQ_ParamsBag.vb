@@ -7,10 +7,6 @@ Namespace BO.DM
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("DQ_ParamsBag: building a dq params bag from given values")
-        End Sub
-
         Public Property Reference As Object
 
         Public Property TransType As Object

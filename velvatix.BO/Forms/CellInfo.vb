@@ -8,10 +8,6 @@ Namespace BO.Forms
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("CellInfo: building a cell info from given values")
-        End Sub
-
         Public Property BackColor As Object
 
         Public Property CellAddress As String = String.Empty

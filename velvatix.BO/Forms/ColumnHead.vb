@@ -7,9 +7,6 @@ Namespace BO.Forms
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("ColumnHead: building a column head from given values")
-        End Sub
     End Class
 
 End Namespace

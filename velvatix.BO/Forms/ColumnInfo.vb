@@ -7,10 +7,6 @@ Namespace BO.Forms
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("ColumnInfo: building a column info from given values")
-        End Sub
-
         Public Property ColumnName As Object
 
         Public Property Editable As Object

@@ -7,10 +7,6 @@ Namespace BO.Forms
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("ColumnURLCommand: building a column urlcommand from given values")
-        End Sub
-
         Public Property Confirmation As Object
 
         Public Property Header As Object

@@ -7,10 +7,6 @@ Namespace BO.Forms
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("ExcelUIInfo: building a excel uiinfo from given values")
-        End Sub
-
         Public Property Name As Object
     End Class
 

@@ -7,10 +7,6 @@ Namespace BO.Forms
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("TableRangeInfo: building a table range info from given values")
-        End Sub
-
         Public Property Columns As Object
 
         Public Property GetColumnInfoDic As Object

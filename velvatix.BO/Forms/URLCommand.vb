@@ -7,10 +7,6 @@ Namespace BO.Forms
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("URLCommand: building a urlcommand from given values")
-        End Sub
-
         Public Property Command As Object
 
         Public Property CommandText As Object

@@ -8,10 +8,6 @@ Namespace BO.HR
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("EPRList: building a eprlist from given values")
-        End Sub
-
         Public Shared Function Import(ParamArray args As Object()) As Object
             Throw New NotImplementedException("EPRList.Import: import")
         End Function

@@ -7,10 +7,6 @@ Namespace BO.LA
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("J: building a j from given values")
-        End Sub
-
         Public Shared Function GetHoldJ(ParamArray args As Object()) As Object
             Throw New NotImplementedException("J.GetHoldJ: get hold j")
         End Function

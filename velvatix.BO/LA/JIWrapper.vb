@@ -7,10 +7,6 @@ Namespace BO.LA
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("JIWrapper: building a jiwrapper from given values")
-        End Sub
-
         Public Property _JI As Object
 
         Public Property _Source As Object

@@ -7,9 +7,6 @@ Namespace BO.LA
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("JLine: building a jline from given values")
-        End Sub
     End Class
 
 End Namespace

@@ -7,10 +7,6 @@ Namespace BO.LA
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("LDInfo: building a ldinfo from given values")
-        End Sub
-
         Public Shared Function GetLDInfo(ParamArray args As Object()) As Object
             Throw New NotImplementedException("LDInfo.GetLDInfo: get ldinfo")
         End Function

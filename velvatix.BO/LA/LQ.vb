@@ -7,10 +7,6 @@ Namespace BO.LA
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("LQ: building a lq from given values")
-        End Sub
-
         Public Property Allocation As Object
     End Class
 

@@ -22,10 +22,6 @@ Namespace BO.LA
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("NA: building a na from given values")
-        End Sub
-
         ''' <summary>The commands the edit part offers for an account (besides Save).</summary>
         Public Property myCommands As Object = New String() {"Create", "Delete"} Implements IGenPartObject.myCommands
 

@@ -8,10 +8,6 @@ Namespace BO
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("ALOGInfoList: building a aloginfo list from given values")
-        End Sub
-
         Public Shared Function GetLogForCategory(ParamArray args As Object()) As Object
             Throw New NotImplementedException("ALOGInfoList.GetLogForCategory: get log for category")
         End Function

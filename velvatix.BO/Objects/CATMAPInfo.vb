@@ -7,10 +7,6 @@ Namespace BO
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("CATMAPInfo: building a catmapinfo from given values")
-        End Sub
-
         Public Property FieldHeader As Object
     End Class
 

@@ -7,10 +7,6 @@ Namespace BO
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("CONInfo: building a coninfo from given values")
-        End Sub
-
         Public Shared Function Get_Connection(ParamArray args As Object()) As Object
             Throw New NotImplementedException("CONInfo.Get_Connection: get connection")
         End Function

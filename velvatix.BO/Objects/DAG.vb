@@ -7,10 +7,6 @@ Namespace BO
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("DAG: building a dag from given values")
-        End Sub
-
         Public Shared Function CanAccess(ParamArray args As Object()) As Object
             Throw New NotImplementedException("DAG.CanAccess: can access")
         End Function

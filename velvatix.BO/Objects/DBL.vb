@@ -7,10 +7,6 @@ Namespace BO
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("DBL: building a dbl from given values")
-        End Sub
-
         Public Shared Function DeleteDBL(ParamArray args As Object()) As Object
             Throw New NotImplementedException("DBL.DeleteDBL: delete dbl")
         End Function

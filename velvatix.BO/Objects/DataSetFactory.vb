@@ -7,10 +7,6 @@ Namespace BO
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("DataSetFactory: building a data set factory from given values")
-        End Sub
-
         Public Shared Function GetFakeDataset(ParamArray args As Object()) As Object
             Throw New NotImplementedException("DataSetFactory.GetFakeDataset: get fake dataset")
         End Function

@@ -7,10 +7,6 @@ Namespace BO
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("DataTableDecorator: building a data table decorator from given values")
-        End Sub
-
         Public Shared Function AddImageColumns(ParamArray args As Object()) As Object
             Throw New NotImplementedException("DataTableDecorator.AddImageColumns: add image columns")
         End Function

@@ -7,10 +7,6 @@ Namespace BO
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("DeleteCmd: building a delete cmd from given values")
-        End Sub
-
         Public Shared Function Delete(ParamArray args As Object()) As Object
             Throw New NotImplementedException("DeleteCmd.Delete: delete")
         End Function

@@ -7,10 +7,6 @@ Namespace BO
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("FlexcelRepository: building a flexcel repository from given values")
-        End Sub
-
         Public Shared Function CreateTemplateIfNotExists(ParamArray args As Object()) As Object
             Throw New NotImplementedException("FlexcelRepository.CreateTemplateIfNotExists: create template if not exists")
         End Function

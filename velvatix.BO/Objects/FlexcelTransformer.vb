@@ -7,10 +7,6 @@ Namespace BO
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("FlexcelTransformer: building a flexcel transformer from given values")
-        End Sub
-
         Public Shared Function Transform(ParamArray args As Object()) As Object
             Throw New NotImplementedException("FlexcelTransformer.Transform: transform")
         End Function

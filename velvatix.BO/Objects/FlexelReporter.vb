@@ -7,10 +7,6 @@ Namespace BO
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("FlexelReporter: building a flexel reporter from given values")
-        End Sub
-
         Public Shared Function ConvertNavigationTag2Hyperlink(ParamArray args As Object()) As Object
             Throw New NotImplementedException("FlexelReporter.ConvertNavigationTag2Hyperlink: convert navigation tag2 hyperlink")
         End Function

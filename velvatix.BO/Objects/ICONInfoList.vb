@@ -8,10 +8,6 @@ Namespace BO
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("ICONInfoList: building a iconinfo list from given values")
-        End Sub
-
         Public Shared Function GetICONs_ByColumnName(ParamArray args As Object()) As Object
             Throw New NotImplementedException("ICONInfoList.GetICONs_ByColumnName: get icons by column name")
         End Function

@@ -7,10 +7,6 @@ Namespace BO
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("LookupEditInfo: building a lookup edit info from given values")
-        End Sub
-
         Public Property Description As Object
 
         Public Property Id As Object

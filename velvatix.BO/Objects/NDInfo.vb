@@ -7,10 +7,6 @@ Namespace BO
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("NDInfo: building a ndinfo from given values")
-        End Sub
-
         Public Property Category As Object
 
         Public Property Description As Object

@@ -8,10 +8,6 @@ Namespace BO
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("NDInfoList: building a ndinfo list from given values")
-        End Sub
-
         Public Shared Function GetNDInfo(ParamArray args As Object()) As Object
             Throw New NotImplementedException("NDInfoList.GetNDInfo: get ndinfo")
         End Function

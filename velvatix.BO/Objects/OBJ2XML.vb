@@ -7,10 +7,6 @@ Namespace BO
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("OBJ2XML: building a obj2 xml from given values")
-        End Sub
-
         Public Shared Function DoConvert(ParamArray args As Object()) As Object
             Throw New NotImplementedException("OBJ2XML.DoConvert: do convert")
         End Function

@@ -7,10 +7,6 @@ Namespace BO
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("PFAInfo: building a pfainfo from given values")
-        End Sub
-
         Public Property ActionCode As Object
 
         Public Property Code As Object

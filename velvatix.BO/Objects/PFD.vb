@@ -7,10 +7,6 @@ Namespace BO
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("PFD: building a pfd from given values")
-        End Sub
-
         Public Property Data As Object
 
         Public Property GetPbfInfo As Object

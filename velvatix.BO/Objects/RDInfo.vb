@@ -7,10 +7,6 @@ Namespace BO
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("RDInfo: building a rdinfo from given values")
-        End Sub
-
         Public Property OutputFormat As Object
     End Class
 

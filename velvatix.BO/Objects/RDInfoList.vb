@@ -8,10 +8,6 @@ Namespace BO
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("RDInfoList: building a rdinfo list from given values")
-        End Sub
-
         Public Shared Function ContainsCode(ParamArray args As Object()) As Object
             Throw New NotImplementedException("RDInfoList.ContainsCode: contains code")
         End Function

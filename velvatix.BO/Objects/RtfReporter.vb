@@ -7,10 +7,6 @@ Namespace BO
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("RtfReporter: building a rtf reporter from given values")
-        End Sub
-
         Public Shared Function CreateReport(ParamArray args As Object()) As Object
             Throw New NotImplementedException("RtfReporter.CreateReport: create report")
         End Function

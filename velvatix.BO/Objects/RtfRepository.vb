@@ -7,10 +7,6 @@ Namespace BO
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("RtfRepository: building a rtf repository from given values")
-        End Sub
-
         Public Shared Function GetReportFileName(ParamArray args As Object()) As Object
             Throw New NotImplementedException("RtfRepository.GetReportFileName: get report file name")
         End Function

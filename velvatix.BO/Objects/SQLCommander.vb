@@ -7,10 +7,6 @@ Namespace BO
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("SQLCommander: building a sqlcommander from given values")
-        End Sub
-
         Public Shared Function RunInsertUpdate(ParamArray args As Object()) As Object
             Throw New NotImplementedException("SQLCommander.RunInsertUpdate: run insert update")
         End Function

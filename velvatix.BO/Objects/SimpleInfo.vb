@@ -7,10 +7,6 @@ Namespace BO
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("SimpleInfo: building a simple info from given values")
-        End Sub
-
         Public Property Code As Object
     End Class
 

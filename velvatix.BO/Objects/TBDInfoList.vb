@@ -8,10 +8,6 @@ Namespace BO
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("TBDInfoList: building a tbdinfo list from given values")
-        End Sub
-
         Public Shared Function GetDescription(ParamArray args As Object()) As Object
             Throw New NotImplementedException("TBDInfoList.GetDescription: get description")
         End Function

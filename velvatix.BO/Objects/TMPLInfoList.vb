@@ -8,10 +8,6 @@ Namespace BO
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("TMPLInfoList: building a tmplinfo list from given values")
-        End Sub
-
         Public Shared Property GetTMPLInfoList As List(Of Object)
     End Class
 

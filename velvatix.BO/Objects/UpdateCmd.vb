@@ -7,10 +7,6 @@ Namespace BO
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("UpdateCmd: building a update cmd from given values")
-        End Sub
-
         Public Shared Function InsertUpdate(ParamArray args As Object()) As Object
             Throw New NotImplementedException("UpdateCmd.InsertUpdate: insert update")
         End Function

@@ -7,10 +7,6 @@ Namespace BO.PCM
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("WBIInfo: building a wbiinfo from given values")
-        End Sub
-
         Public Property Level As Object
     End Class
 

@@ -7,9 +7,6 @@ Namespace BO.PI
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("M: building a m from given values")
-        End Sub
     End Class
 
 End Namespace

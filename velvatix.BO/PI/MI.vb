@@ -7,10 +7,6 @@ Namespace BO.PI
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("MI: building a mi from given values")
-        End Sub
-
         Public Property Count As Object
 
         Public Property Hold As Object

@@ -7,10 +7,6 @@ Namespace BO.PI
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("MIWrapper: building a miwrapper from given values")
-        End Sub
-
         Public Property _MI As Object
 
         Public Property _Source As Object

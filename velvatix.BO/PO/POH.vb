@@ -7,10 +7,6 @@ Namespace BO.PO
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("POH: building a poh from given values")
-        End Sub
-
         Public Shared Function ImportFromDataTable(ParamArray args As Object()) As Object
             Throw New NotImplementedException("POH.ImportFromDataTable: import from data table")
         End Function

@@ -8,10 +8,6 @@ Namespace BO.PO
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("POHList: building a pohlist from given values")
-        End Sub
-
         Public Function PostRevision(ParamArray args As Object()) As Object
             Throw New NotImplementedException("POHList.PostRevision: post revision")
         End Function

@@ -8,10 +8,6 @@ Namespace BO.PO
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("PRHList: building a prhlist from given values")
-        End Sub
-
         Public Shared Function PostRevision(ParamArray args As Object()) As Object
             Throw New NotImplementedException("PRHList.PostRevision: post revision")
         End Function

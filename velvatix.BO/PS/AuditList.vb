@@ -8,10 +8,6 @@ Namespace BO.PS
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("AuditList: building a audit list from given values")
-        End Sub
-
         Public Shared Function Audit(ParamArray args As Object()) As Object
             Throw New NotImplementedException("AuditList.Audit: audit")
         End Function

@@ -7,10 +7,6 @@ Namespace BO.PS
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("UTR: building a utr from given values")
-        End Sub
-
         Public Shared Function WriteActivityEvent(ParamArray args As Object()) As Object
             Throw New NotImplementedException("UTR.WriteActivityEvent: write activity event")
         End Function

@@ -7,10 +7,6 @@ Namespace BO.SMS
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("SMDInfo: building a smdinfo from given values")
-        End Sub
-
         Public Function Run(ParamArray args As Object()) As Object
             Throw New NotImplementedException("SMDInfo.Run: run")
         End Function

@@ -8,10 +8,6 @@ Namespace BO.SMS
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("SMDInfoList: building a smdinfo list from given values")
-        End Sub
-
         Public Shared Function GetSMDInfo(ParamArray args As Object()) As Object
             Throw New NotImplementedException("SMDInfoList.GetSMDInfo: get smdinfo")
         End Function

@@ -8,10 +8,6 @@ Namespace BO.SO
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("SOHList: building a sohlist from given values")
-        End Sub
-
         Public Function PostRevision(ParamArray args As Object()) As Object
             Throw New NotImplementedException("SOHList.PostRevision: post revision")
         End Function

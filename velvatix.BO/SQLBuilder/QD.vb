@@ -15,10 +15,6 @@ Namespace BO.SQLBuilder
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("QD: building a qd from given values")
-        End Sub
-
         Public Property QdId As String = String.Empty
         Public Property Description As String = String.Empty
         Public Property DAG As String = String.Empty

@@ -7,10 +7,6 @@ Namespace BO.SQLBuilder
         Public Sub New()
         End Sub
 
-        Public Sub New(arg0 As Object, ParamArray args As Object())
-            Throw New NotImplementedException("QDFactory: building a qdfactory from given values")
-        End Sub
-
         Public Shared Function Load_Query(ParamArray args As Object()) As Object
             Throw New NotImplementedException("QDFactory.Load_Query: load query")
         End Function
