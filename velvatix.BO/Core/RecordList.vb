@@ -96,7 +96,8 @@ End Namespace
 
 Namespace BO.HR
 
-    ''' <summary>An employee: code, names, e-mail and nationality.</summary>
+    ''' <summary>An employee: code, names, e-mail, nationality, and for the spreadsheet functions the user, superior and
+    ''' work location.</summary>
     Public Class EMPInfo
         Implements IInfo
         Public Property EmplCode As String = String.Empty
@@ -105,6 +106,9 @@ Namespace BO.HR
         Public Property LastName As String = String.Empty
         Public Property Email As String = String.Empty
         Public Property Nationality As String = String.Empty
+        Public Property UserCode As String = String.Empty
+        Public Property Superior As String = String.Empty
+        Public Property WLO As String = String.Empty
 
         Public ReadOnly Property Code As String Implements IInfo.Code
             Get

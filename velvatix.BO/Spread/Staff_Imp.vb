@@ -1,6 +1,6 @@
 Namespace BO
 
-    ''' <summary>The employee records: table EMP (EmpCode, EmpName, UserCode, Superior, WLO = work location).</summary>
+    ''' <summary>The employee records: table EMP (EmplCode, FirstName, LastName, UserCode, Superior, WLO = work location).</summary>
     Friend Module Staff
         Friend Function Employees() As DataTable
             Return DataStore.Load("EMP")
@@ -11,7 +11,7 @@ Namespace BO
         End Function
 
         Friend Function Find(pTable As DataTable, pEmpCode As String) As DataRow
-            Return pTable.AsEnumerable().FirstOrDefault(Function(r) Field(pTable, r, "EmpCode", "Code").Equals(pEmpCode, StringComparison.OrdinalIgnoreCase))
+            Return pTable.AsEnumerable().FirstOrDefault(Function(r) Field(pTable, r, "EmplCode", "EmpCode", "Code").Equals(pEmpCode, StringComparison.OrdinalIgnoreCase))
         End Function
 
         ''' <summary>The current user's employee record (by UserCode, else by EmpCode).</summary>
@@ -21,7 +21,7 @@ Namespace BO
         End Function
 
         Friend Function Code(pTable As DataTable, pRow As DataRow) As String
-            Return Field(pTable, pRow, "EmpCode", "Code")
+            Return Field(pTable, pRow, "EmplCode", "EmpCode", "Code")
         End Function
 
         Friend Function Superior(pTable As DataTable, pRow As DataRow) As String

@@ -1,4 +1,4 @@
-' Stand-in for DevExpress.XtraLayout.LayoutControl, DevExpress.XtraLayout.Customization (customization form, buttons
+﻿' Stand-in for DevExpress.XtraLayout.LayoutControl, DevExpress.XtraLayout.Customization (customization form, buttons
 ' panel) and the property-grid wrapper: places the items, saves/restores them as XML, lists hidden and fixed items.
 Imports System.ComponentModel
 Imports System.IO
@@ -230,9 +230,9 @@ Namespace DevExpress.XtraLayout
                     Controls.Remove(_c)
                 Next
                 _captions.Clear()
-                Dim _area = New Rectangle(AutoScrollPosition, ClientSize)
                 Dim _h = DesignHeight(_root)
                 AutoScrollMinSize = New Size(0, If(_h > ClientSize.Height, _h, 0))
+                Dim _area = New Rectangle(AutoScrollPosition, ClientSize)
                 If _h > ClientSize.Height Then _area.Height = _h
                 Place(_root, _area)
                 For Each _i In AllItems().OfType(Of LayoutControlItem).Where(Function(i) i.Control IsNot Nothing AndAlso Not IsShown(i))
@@ -336,6 +336,9 @@ Namespace DevExpress.XtraLayout
                 Dim _item = TryCast(_i, LayoutControlItem)
                 If _item Is Nothing Then Continue For
                 _r = Rectangle.FromLTRB(_r.Left + 2, _r.Top + 2, _r.Right - 2, _r.Bottom - 2)
+                If _item.SizeConstraintsType = SizeConstraintsType.Custom AndAlso _item.MaxSize.Width > 0 AndAlso _r.Width > _item.MaxSize.Width Then
+                    _r = New Rectangle(_r.X + (_r.Width - _item.MaxSize.Width) \ 2, _r.Y, _item.MaxSize.Width, _r.Height)
+                End If
                 If _item.TextVisible AndAlso (_item.Control IsNot Nothing OrElse TypeOf _item Is SimpleLabelItem) Then
                     Dim _label = _item.CaptionLabel
                     _label.Text = _item.Text
