@@ -1,6 +1,7 @@
 ' velvatix.BO core: ExcelReader as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
 Imports FlexCel.Core
 Imports FlexCel.XlsAdapter
+Imports System.Text.RegularExpressions
 
 Namespace BO
 
@@ -90,32 +91,102 @@ Namespace BO
         ''' <summary>A cell's value (a formula gives its result); Nothing for an empty cell.</summary>
         Private Function CellValue(pSheet As Integer, pRow As Integer, pCol As Integer) As Object
             Dim _v = _xls.GetCellValue(pSheet, pRow, pCol)
+            If _readHtmlText AndAlso _v IsNot Nothing Then
+                ' the shown text comes from the workbook behind the stand-in (late bound: BO does not reference ClosedXML)
+                Dim _wb As Object = CallByName(_xls, "XLWorkbook", CallType.Get)
+                _v = _wb.Worksheet(pSheet).Cell(pRow, pCol).GetFormattedString()
+            End If
             If TypeOf _v Is TFormula Then _v = CType(_v, TFormula).Result
             If _v Is Nothing OrElse String.IsNullOrEmpty(Convert.ToString(_v)) Then Return Nothing
             Return _v
         End Function
 
-        Public Property GetNameInfos As List(Of Object)
+        ''' <summary>Every defined name of the workbook (Code = the name), in workbook order.</summary>
+        Public ReadOnly Property GetNameInfos As List(Of SimpleInfo)
+            Get
+                Return Enumerable.Range(1, _xls.NamedRangeCount).Select(Function(i) New SimpleInfo With {.Code = _xls.GetNamedRange(i).Name}).ToList()
+            End Get
+        End Property
 
-        Public Function GetNameInfos_FormControl(ParamArray args As Object()) As Object
-            Throw New NotImplementedException("ExcelReader.GetNameInfos_FormControl: get name infos form control")
+        ''' <summary>The names of the form's single-cell controls: one-cell names other than mapping ranges, grids ("t_",
+        ''' "grid_"), trees ("tree_") and Excel's own names (print area, filters).</summary>
+        Public Function GetNameInfos_FormControl() As List(Of SimpleInfo)
+            Dim _lst As New List(Of SimpleInfo)
+            For _i = 1 To _xls.NamedRangeCount
+                Dim _nr = _xls.GetNamedRange(_i)
+                If _nr.Top <= 0 OrElse _nr.RowCount <> 1 OrElse _nr.ColCount <> 1 Then Continue For
+                If Regex.IsMatch(_nr.Name, "^(MAP\.|t_|grid_|tree_|_xlnm\.|Print_)", RegexOptions.IgnoreCase) Then Continue For
+                _lst.Add(New SimpleInfo With {.Code = _nr.Name})
+            Next
+            Return _lst
         End Function
 
-        Public Function ReadToDataTable(ParamArray args As Object()) As Object
-            Throw New NotImplementedException("ExcelReader.ReadToDataTable: read to data table")
+        ''' <summary>
+        ''' The data a command names in its arguments: "range" gives that named range as a table (first row = column
+        ''' names); "header" with "detail" give a MasterDetailSet of both ranges. Nothing when the arguments name no range.
+        ''' </summary>
+        Public Function ReadToDataTable(pArgs As Dictionary(Of String, String)) As Object
+            If pArgs Is Nothing Then Return Nothing
+            Dim _args As New Dictionary(Of String, String)(pArgs, StringComparer.OrdinalIgnoreCase)
+            If _burnDownFormula Then _xls.Recalc()
+            If _args.ContainsKey("header") AndAlso _args.ContainsKey("detail") Then
+                Return New MasterDetailSet With {._master = ReadNamedTable(_args("header")), ._detail = ReadNamedTable(_args("detail"))}
+            End If
+            If _args.ContainsKey("range") Then Return ReadNamedTable(_args("range"))
+            Return Nothing
         End Function
 
-        Public Function ReadToDictionary(ParamArray args As Object()) As Object
-            Throw New NotImplementedException("ExcelReader.ReadToDictionary: read to dictionary")
+        ''' <summary>A named range as a table, or Nothing when the workbook has no such name.</summary>
+        Private Function ReadNamedTable(pName As String) As DataTable
+            If FindName(pName) Is Nothing Then Return Nothing
+            Return ReadExcelRange(pName)
         End Function
 
-        Public Function ReadToDictionary_LowerCaseNameRange(ParamArray args As Object()) As Object
-            Throw New NotImplementedException("ExcelReader.ReadToDictionary_LowerCaseNameRange: read to dictionary lower case name range")
+        Private Function FindName(pName As String) As TXlsNamedRange
+            For _i = 1 To _xls.NamedRangeCount
+                Dim _nr = _xls.GetNamedRange(_i)
+                If _nr.Name.Equals(pName, StringComparison.OrdinalIgnoreCase) Then Return _nr
+            Next
+            Return Nothing
         End Function
 
-        Public Property _burnDownFormula As Object
+        ''' <summary>The form's variables: each single-cell name with its value (with pSingleCellOnly False, a larger range gives
+        ''' its first cell).</summary>
+        Public Function ReadToDictionary(pSingleCellOnly As Boolean) As Dictionary(Of String, Object)
+            Dim _dic As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
+            For _i = 1 To _xls.NamedRangeCount
+                Dim _nr = _xls.GetNamedRange(_i)
+                If _nr.Top <= 0 OrElse (pSingleCellOnly AndAlso (_nr.RowCount <> 1 OrElse _nr.ColCount <> 1)) Then Continue For
+                If Not _dic.ContainsKey(_nr.Name) Then _dic(_nr.Name) = FirstCell(_nr)
+            Next
+            Return _dic
+        End Function
 
-        Public Property _readHtmlText As Object
+        ''' <summary>The values of the given names (the first cell of each), keyed as asked; names the workbook lacks are left out.</summary>
+        Public Function ReadToDictionary(pNames As List(Of String)) As Dictionary(Of String, Object)
+            Dim _dic As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
+            For Each _name In pNames
+                Dim _nr = FindName(_name)
+                If _nr IsNot Nothing AndAlso _nr.Top > 0 Then _dic(_name) = FirstCell(_nr)
+            Next
+            Return _dic
+        End Function
+
+        ''' <summary>As ReadToDictionary, with the names as keys in lower case.</summary>
+        Public Function ReadToDictionary_LowerCaseNameRange(pNames As List(Of String)) As Dictionary(Of String, Object)
+            Return ReadToDictionary(pNames).ToDictionary(Function(p) p.Key.ToLowerInvariant(), Function(p) p.Value)
+        End Function
+
+        Private Function FirstCell(pRange As TXlsNamedRange) As Object
+            Return If(CellValue(pRange.SheetIndex, pRange.Top, pRange.Left), String.Empty)
+        End Function
+
+        ''' <summary>True (the default): the workbook is recalculated before a table is read, so formulas give current
+        ''' results; False reads the results as they stand (a report just built).</summary>
+        Public Property _burnDownFormula As Boolean = True
+
+        ''' <summary>True: cells are read as the text they show (number formats applied), as an HTML view shows them.</summary>
+        Public Property _readHtmlText As Boolean
     End Class
 
 End Namespace
