@@ -1,4 +1,4 @@
-' velvatix.BO LA: JIWrapper as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+' velvatix.BO LA: JIWrapper, the journals an import hands to the journal import part (JIUC) with where they came from.
 
 Namespace BO.LA
 
@@ -7,9 +7,10 @@ Namespace BO.LA
         Public Sub New()
         End Sub
 
-        Public Property _JI As Object
+        Public Property _JI As JI
 
-        Public Property _Source As Object
+        ''' <summary>Where the journals came from (99: a URL command's table).</summary>
+        Public Property _Source As Integer
     End Class
 
 End Namespace

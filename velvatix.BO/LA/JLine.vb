@@ -1,4 +1,4 @@
-' velvatix.BO LA: JLine as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+' velvatix.BO LA: JLine, a line of a journal (an account's amount: debit positive, credit negative).
 
 Namespace BO.LA
 
@@ -7,6 +7,9 @@ Namespace BO.LA
         Public Sub New()
         End Sub
 
+        Public Property AccntCode As String
+        Public Property Amount As Decimal
+        Public Property Descriptn As String
     End Class
 
 End Namespace

@@ -26,12 +26,16 @@ Namespace BO
 
         Public Property Descriptn As Object
 
-        Public Shared Function GetDashboardCMDInfo(ParamArray args As Object()) As Object
-            Throw New NotImplementedException("CMDInfo.GetDashboardCMDInfo: get dashboard cmdinfo")
+        ''' <summary>The command a part (a dashboard) runs by a URL: the stored command of that context with that text, else
+        ''' one made for it (not stored), so its runs can be logged under the part.</summary>
+        Public Shared Function GetDashboardCMDInfo(pContext As String, pUrlCommand As String) As CMDInfo
+            Return If(CMDInfoList.GetCMDInfoListByObjType(pContext).FirstOrDefault(Function(c) String.Equals(Convert.ToString(c.CmdText), pUrlCommand, StringComparison.OrdinalIgnoreCase)),
+                      New CMDInfo With {.CmdId = String.Empty, .CmdContext = pContext, .CmdText = pUrlCommand, .RefreshAfterRunning = False})
         End Function
 
-        Public Shared Function GetSQLCMDInfo(ParamArray args As Object()) As Object
-            Throw New NotImplementedException("CMDInfo.GetSQLCMDInfo: get sqlcmdinfo")
+        ''' <summary>The command a SQL script runs under: the stored command of that id, else one of that id on the default connection.</summary>
+        Public Shared Function GetSQLCMDInfo(pCmdId As String) As CMDInfo
+            Return If(CMDInfoList.GetCMDInfoByID(pCmdId), New CMDInfo With {.CmdId = pCmdId, .CmdText = pCmdId, .DbConnection = String.Empty})
         End Function
 
         Public Property GetTemplateName As Object
@@ -40,9 +44,10 @@ Namespace BO
 
         Public Property IsSuspended As Object
 
-        Public Function Log(ParamArray args As Object()) As Object
-            Throw New NotImplementedException("CMDInfo.Log: log")
-        End Function
+        ''' <summary>Writes a line of what the command did (a SQL line, an error, the imported data) to the activity log (ALOG).</summary>
+        Public Sub Log(pText As String)
+            ALOG.Log(String.Format("CMD {0}", CmdId), Convert.ToString(CmdContext), pText, MyCommand())
+        End Sub
 
         ''' <summary>The command to run: the shortcut of CmdText (before "?"), e.g. "Update", "Mail" or a part's shortcut.</summary>
         Public Function MyCommand() As String
@@ -73,16 +78,28 @@ Namespace BO
 
         Public Property SaveReport As Object
 
-        Public Function SendMail(ParamArray args As Object()) As Object
-            Throw New NotImplementedException("CMDInfo.SendMail: send mail")
+        ''' <summary>
+        ''' The mail section of the command: when its arguments (CmdText's, then the given ones) name a mail command
+        ''' ("mail=&lt;McdCode&gt;"), that mail goes to its "receipient" with the data as a table (Mail.MCDInfo.Run); else
+        ''' nothing is sent. Returns what was sent, or an empty text.
+        ''' </summary>
+        Public Function SendMail_DataTable(pParams As Dictionary(Of String, String), pData As DataTable) As String
+            Dim _args = ParseAndMergeParams(pParams)
+            Dim _mcd As String = Nothing
+            If Not _args.TryGetValue("mail", _mcd) OrElse String.IsNullOrWhiteSpace(_mcd) Then Return String.Empty
+            Return Mail.MCDInfoList.GetMCDInfo(_mcd).Run(_args, pData)
         End Function
 
-        Public Function SendMail_DataTable(ParamArray args As Object()) As Object
-            Throw New NotImplementedException("CMDInfo.SendMail_DataTable: send mail data table")
+        ''' <summary>As SendMail_DataTable, for one object (a table, or a record written as one row) or none.</summary>
+        Public Function SendMail(pParams As Dictionary(Of String, String), pData As Object) As String
+            Dim _dt = TryCast(pData, DataTable)
+            If _dt Is Nothing AndAlso pData IsNot Nothing Then _dt = List2Table.CreateTable({pData}, pData.GetType().Name)
+            Return SendMail_DataTable(pParams, _dt)
         End Function
 
-        Public Function SendMail_List(ParamArray args As Object()) As Object
-            Throw New NotImplementedException("CMDInfo.SendMail_List: send mail list")
+        ''' <summary>As SendMail_DataTable, for the rows of a sheet (its selected objects).</summary>
+        Public Function SendMail_List(pParams As Dictionary(Of String, String), pSources As List(Of Object)) As String
+            Return SendMail_DataTable(pParams, List2Table.CreateTable(pSources, velvatix.Helper.spcExtensions.Leaf(Convert.ToString(CmdContext))))
         End Function
 
         Public Property Status As Object

@@ -1,4 +1,4 @@
-' velvatix.BO PI: MIWrapper as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+' velvatix.BO PI: MIWrapper, the movements an import hands to the movement import part (MIUC) with where they came from.
 
 Namespace BO.PI
 
@@ -7,9 +7,10 @@ Namespace BO.PI
         Public Sub New()
         End Sub
 
-        Public Property _MI As Object
+        Public Property _MI As MI
 
-        Public Property _Source As Object
+        ''' <summary>Where the movements came from (1: a URL command's table).</summary>
+        Public Property _Source As Integer
     End Class
 
 End Namespace

@@ -1,4 +1,4 @@
-' velvatix.BO PI: MLine as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+' velvatix.BO PI: MLine, a line of a stock movement (an item's quantity: in positive, out negative).
 
 Namespace BO.PI
 
@@ -7,6 +7,9 @@ Namespace BO.PI
         Public Sub New()
         End Sub
 
+        Public Property ItemCode As String
+        Public Property Qty As Decimal
+        Public Property Location As String
     End Class
 
 End Namespace

@@ -1,17 +1,27 @@
-' velvatix.BO PO: POH as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+' velvatix.BO PO: POH, a purchase order as the POHI import command (UCBase) reads and posts it.
 
 Namespace BO.PO
 
+    ''' <summary>A purchase order (table "POH", its lines in "POHLine") of a supplier.</summary>
     Partial Public Class POH
+        Inherits OrderDoc
 
-        Public Sub New()
-        End Sub
+        Public Property SuppCode As String
 
-        Public Shared Function ImportFromDataTable(ParamArray args As Object()) As Object
-            Throw New NotImplementedException("POH.ImportFromDataTable: import from data table")
+        Protected Overrides ReadOnly Property PartyField As String
+            Get
+                Return NameOf(SuppCode)
+            End Get
+        End Property
+
+        ''' <summary>One order per header row; detail rows join the order with the same OrderNo.</summary>
+        Public Shared Function ImportFromDataTable(pMaster As DataTable, pDetail As DataTable) As POHList
+            Return CType(ReadOrders(Of POH)(pMaster, pDetail, New POHList), POHList)
         End Function
 
-        Public Property IsValid As Object
+        Friend Shared Function PostDocs(pList As POHList) As List(Of String)
+            Return PostOrders(pList)
+        End Function
     End Class
 
 End Namespace

@@ -1,15 +1,13 @@
-' velvatix.BO PO: POHList as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+' velvatix.BO PO: POHList, the purchase orders an import command posts.
 
 Namespace BO.PO
 
     Partial Public Class POHList
-        Inherits List(Of Object)
+        Inherits List(Of POH)
 
-        Public Sub New()
-        End Sub
-
-        Public Function PostRevision(ParamArray args As Object()) As Object
-            Throw New NotImplementedException("POHList.PostRevision: post revision")
+        ''' <summary>Posts the valid orders (pAll is kept for the common signature); returns their numbers.</summary>
+        Public Function PostRevision(pAll As Boolean) As List(Of String)
+            Return POH.PostDocs(Me)
         End Function
     End Class
 

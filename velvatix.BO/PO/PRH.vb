@@ -1,17 +1,27 @@
-' velvatix.BO PO: PRH as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+' velvatix.BO PO: PRH, a purchase receipt as the PRHI import command (UCBase) reads and posts it.
 
 Namespace BO.PO
 
+    ''' <summary>A purchase receipt (table "PRH", its lines in "PRHLine") of a supplier.</summary>
     Partial Public Class PRH
+        Inherits OrderDoc
 
-        Public Sub New()
-        End Sub
+        Public Property SuppCode As String
 
-        Public Shared Function ImportFromDataTable(ParamArray args As Object()) As Object
-            Throw New NotImplementedException("PRH.ImportFromDataTable: import from data table")
+        Protected Overrides ReadOnly Property PartyField As String
+            Get
+                Return NameOf(SuppCode)
+            End Get
+        End Property
+
+        ''' <summary>One order per header row; detail rows join the order with the same OrderNo.</summary>
+        Public Shared Function ImportFromDataTable(pMaster As DataTable, pDetail As DataTable) As PRHList
+            Return CType(ReadOrders(Of PRH)(pMaster, pDetail, New PRHList), PRHList)
         End Function
 
-        Public Property IsValid As Object
+        Friend Shared Function PostDocs(pList As PRHList) As List(Of String)
+            Return PostOrders(pList)
+        End Function
     End Class
 
 End Namespace

@@ -1,15 +1,13 @@
-' velvatix.BO PO: PRHList as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+' velvatix.BO PO: PRHList, the purchase receipts an import command posts.
 
 Namespace BO.PO
 
     Partial Public Class PRHList
-        Inherits List(Of Object)
+        Inherits List(Of PRH)
 
-        Public Sub New()
-        End Sub
-
-        Public Shared Function PostRevision(ParamArray args As Object()) As Object
-            Throw New NotImplementedException("PRHList.PostRevision: post revision")
+        ''' <summary>Posts the valid orders (pAll is kept for the common signature); returns their numbers.</summary>
+        Public Function PostRevision(pAll As Boolean) As List(Of String)
+            Return PRH.PostDocs(Me)
         End Function
     End Class
 

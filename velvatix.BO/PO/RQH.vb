@@ -1,17 +1,27 @@
-' velvatix.BO PO: RQH as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+' velvatix.BO PO: RQH, a requisition as the RQHI import command (UCBase) reads and posts it.
 
 Namespace BO.PO
 
+    ''' <summary>A requisition (table "RQH", its lines in "RQHLine") of a requester.</summary>
     Partial Public Class RQH
+        Inherits OrderDoc
 
-        Public Sub New()
-        End Sub
+        Public Property RequestBy As String
 
-        Public Shared Function ImportFromDataTable(ParamArray args As Object()) As Object
-            Throw New NotImplementedException("RQH.ImportFromDataTable: import from data table")
+        Protected Overrides ReadOnly Property PartyField As String
+            Get
+                Return NameOf(RequestBy)
+            End Get
+        End Property
+
+        ''' <summary>One order per header row; detail rows join the order with the same OrderNo.</summary>
+        Public Shared Function ImportFromDataTable(pMaster As DataTable, pDetail As DataTable) As RQHList
+            Return CType(ReadOrders(Of RQH)(pMaster, pDetail, New RQHList), RQHList)
         End Function
 
-        Public Property IsValid As Object
+        Friend Shared Function PostDocs(pList As RQHList) As List(Of String)
+            Return PostOrders(pList)
+        End Function
     End Class
 
 End Namespace

@@ -1,17 +1,27 @@
-' velvatix.BO SO: SOH as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+' velvatix.BO SO: SOH, a sales order as the SOHI import command (UCBase) reads and posts it.
 
 Namespace BO.SO
 
+    ''' <summary>A sales order (table "SOH", its lines in "SOHLine") of a customer.</summary>
     Partial Public Class SOH
+        Inherits OrderDoc
 
-        Public Sub New()
-        End Sub
+        Public Property CustCode As String
 
-        Public Shared Function ImportFromDataTable(ParamArray args As Object()) As Object
-            Throw New NotImplementedException("SOH.ImportFromDataTable: import from data table")
+        Protected Overrides ReadOnly Property PartyField As String
+            Get
+                Return NameOf(CustCode)
+            End Get
+        End Property
+
+        ''' <summary>One order per header row; detail rows join the order with the same OrderNo.</summary>
+        Public Shared Function ImportFromDataTable(pMaster As DataTable, pDetail As DataTable) As SOHList
+            Return CType(ReadOrders(Of SOH)(pMaster, pDetail, New SOHList), SOHList)
         End Function
 
-        Public Property IsValid As Object
+        Friend Shared Function PostDocs(pList As SOHList) As List(Of String)
+            Return PostOrders(pList)
+        End Function
     End Class
 
 End Namespace

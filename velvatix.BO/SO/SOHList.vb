@@ -1,15 +1,13 @@
-' velvatix.BO SO: SOHList as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+' velvatix.BO SO: SOHList, the sales orders an import command posts.
 
 Namespace BO.SO
 
     Partial Public Class SOHList
-        Inherits List(Of Object)
+        Inherits List(Of SOH)
 
-        Public Sub New()
-        End Sub
-
-        Public Function PostRevision(ParamArray args As Object()) As Object
-            Throw New NotImplementedException("SOHList.PostRevision: post revision")
+        ''' <summary>Posts the valid orders (pAll is kept for the common signature); returns their numbers.</summary>
+        Public Function PostRevision(pAll As Boolean) As List(Of String)
+            Return SOH.PostDocs(Me)
         End Function
     End Class
 
