@@ -34,6 +34,13 @@ Namespace BO
             Dim _t As DataTable = Nothing
             If Not _cache.TryGetValue(pDataName, _t) Then
                 _t = DataStore.Load(TableName(pDataName))
+                ' a table the program ships with (its seed) that nobody has read yet starts from the seed, as RecordList does
+                Dim _seed = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Seed", _t.TableName & ".xml")
+                If _t.Columns.Count = 0 AndAlso IO.File.Exists(_seed) Then
+                    Dim _ds As New DataSet
+                    _ds.ReadXml(_seed)
+                    If _ds.Tables.Contains(_t.TableName) Then _t = _ds.Tables(_t.TableName).Copy()
+                End If
                 _cache(pDataName) = _t
             End If
             Return _t
