@@ -110,6 +110,9 @@ Public Class TransImportUC
             _actions = MyBase.MyActions
             _actions.Insert(0, NewDocumentAction("Import", "", "", 32))
             _actions.Insert(0, NewDocumentAction("Post", "", "", 32))
+            ' the previews the import parts route (invalid rows; master then detail) get their buttons too
+            _actions.Insert(2, NewDocumentAction("ShowMarked", "", "", 32))
+            _actions.Insert(3, NewDocumentAction("ZView", "", "", 32))
         End If
         Return _actions
     End Function

@@ -453,7 +453,7 @@ Partial Public Class UCBase
     Protected Sub DeleteImportFileAfterSaving()
         If Not String.IsNullOrEmpty(_IFileName) Then
             With My.Computer.FileSystem
-                Dim backupFile As String = .CombinePath(FileRepository.GetBackupFolder, _IFileName & "_" & Now.ToDateTimeString)
+                Dim backupFile As String = .CombinePath(FileRepository.GetBackupFolder, _IFileName.FileName & "_" & Now.ToDateTimeString)
                 If .FileExists(_IFileName) Then
                     .MoveFile(_IFileName, backupFile, True)
                 End If

@@ -131,14 +131,14 @@ Public Class ADHIUC
             Dim queryNos As String = refs.ConvertToParameter("", ",", "")
             queryNos = "<<" & queryNos
 
-            Dim link As String = String.Format("phoebus://SOHQ?ORDER_NO={0}&window=2", queryNos)
-            Dim cmdArg = velvatixCmdArgs.LinkToData(link, SatResourceProxy.ResStr("Sales order posted"), "SO# {0}", refs.ConvertToParameter("", ",", ""))
+            Dim link As String = String.Format("phoebus://ADHQ?ADV_NO={0}&window=2", queryNos)
+            Dim cmdArg = velvatixCmdArgs.LinkToData(link, SatResourceProxy.ResStr("Advance posted"), "ADH# {0}", refs.ConvertToParameter("", ",", ""))
             part.Alert(cmdArg)
             Return
         ElseIf refs.Count = 1 Then
 
-            Dim link As String = String.Format("phoebus://SOH?ORDER_NO={0}&window=2", refs(0))
-            Dim cmdArg = velvatixCmdArgs.LinkToData(link, SatResourceProxy.ResStr("Sales order posted"), "SO# {0}", refs(0))
+            Dim link As String = String.Format("phoebus://ADH?ADV_NO={0}&window=2", refs(0))
+            Dim cmdArg = velvatixCmdArgs.LinkToData(link, SatResourceProxy.ResStr("Advance posted"), "ADH# {0}", refs(0))
             part.Alert(cmdArg)
             Return
         End If

@@ -236,10 +236,10 @@ Namespace ImportParts
             Assert.NotEqual(-1, _marked)
             _uc.LaunchAction("Post")
             Assert.Single(Rows("ADH"))
-            Assert.Contains(_host.Alerts, Function(a) a.ToUrlCommandString(False).Contains("SOH"))
-            ' no LEX setting: the posted file is moved away as a dated backup copy
+            Assert.Contains(_host.Alerts, Function(a) a.ToUrlCommandString(False).Contains("ADH?ADV_NO=1"))
+            ' no LEX setting: the posted file is moved into the backup folder as a dated copy
             Assert.False(File.Exists(_file))
-            Assert.NotEmpty(Directory.GetFiles(_folder, "adv.xlsx_*", SearchOption.AllDirectories))
+            Assert.NotEmpty(Directory.GetFiles(FileRepository.GetBackupFolder(), "adv.xlsx_*"))
         End Sub
 
         Private Shared Function WorkOrders(ParamArray pRows As String()) As MasterDetailSet
