@@ -41,6 +41,8 @@ Public Class WOIUC
             End If
         End If
         _WOList = New WOList()
+        ' the before-posting commands of the work orders run on Post
+        _commandContext = GetType(velvatix.BO.EAM.WO).ToClassSchemaName()
     End Sub
 
 

@@ -40,6 +40,8 @@ Public Class ADHIUC
             End If
         End If
         _ADHList = New velvatix.BO.HR.ADHList()
+        ' the before-posting commands of the advances run on Post
+        _commandContext = GetType(velvatix.BO.HR.ADH).ToClassSchemaName()
     End Sub
 
     ''' <summary>
