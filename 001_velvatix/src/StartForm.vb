@@ -11,15 +11,8 @@ Imports velvatix.UI.Apps
 Public Class StartForm
     Implements IContainerHost
 
-    ''' <summary>The parts opened by the shell, each in its own window, until that window closes.</summary>
-    Private ReadOnly _parts As New List(Of UCBase)
-
     ''' <summary>The program's command line (set by My.Application): each command runs as if typed once the shell shows.</summary>
     Friend CommandLine As IEnumerable(Of String) = New String() {}
-
-    ''' <summary>UCBaseHostingForm's own way of showing a part in a window with a button per part action.</summary>
-    Private Shared ReadOnly ShowPartMethod As Reflection.MethodInfo = GetType(UCBaseHostingForm).GetMethod("ShowPart",
-        Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Static)
 
     Public Sub New()
         InitializeComponent()
@@ -44,13 +37,7 @@ Public Class StartForm
     Private Sub LoadHomeTiles()
         Try
             HomeTiles.Items.Clear()
-            Dim infos As List(Of TileInfo)
-            Try
-                infos = TileInfo.GetApplication_TileInfos()
-            Catch ex As NotImplementedException
-                ' Pinned parts (velvatix.BO ADATInfoList) can not be read yet: the built-in applications only.
-                infos = APPS_Model.GetBuiltInApps_TileInfos()
-            End Try
+            Dim infos As List(Of TileInfo) = TileInfo.GetApplication_TileInfos()
             For Each ti As TileInfo In infos
                 Dim _tile As New Tile With {.Name = ti.Id, .Group = ti.TileGroup, .Tag = ti}
                 ti.UpdateElements(_tile)
@@ -116,60 +103,40 @@ Public Class StartForm
                 Case "DocExplorer", "NewAuditFile"
                     ShowOwnForm(CmdArgs, FormClosingHandler)
                 Case Else
+                    ' The part made here only decides (open already, permitted); UCBaseHostingForm.LaunchDialog makes
+                    ' the one that shows, in a window with a button per part action.
                     Dim part As UCBase = UCPartFactory.GetPart(CmdArgs)
                     If part Is Nothing Then Exit Sub
                     Dim openPart As UCBase = FindOpenPart(part)
+                    Dim _permitted As Boolean = openPart IsNot Nothing OrElse part.isPermited
+                    Dim _title As String = part.PartTitle
+                    part.Dispose()
                     If openPart IsNot Nothing Then
-                        part.Dispose()
                         openPart.FindForm()?.Activate()
                         openPart.OnShow()
-                        Exit Sub
+                    ElseIf Not _permitted Then
+                        Alert(velvatixCmdArgs.NewTextAlert(SatResourceProxy.ResStr("Function : {0} is not accessible."), _title))
+                    Else
+                        BO.PS.UTR.WriteActivityEvent(Context.velvatixContext.CurrentUserCode(), _title, "", "")
+                        UCBaseHostingForm.LaunchDialog(CmdArgs, FormClosingHandler)
                     End If
-                    If Not part.isPermited Then
-                        Alert(velvatixCmdArgs.NewTextAlert(SatResourceProxy.ResStr("Function : {0} is not accessible."), part.PartTitle))
-                        part.Dispose()
-                        Exit Sub
-                    End If
-                    Try
-                        BO.PS.UTR.WriteActivityEvent(Context.velvatixContext.CurrentUserCode(), part.PartTitle, "", "")
-                    Catch ex As NotImplementedException
-                        ' The activity log (velvatix.BO.PS.UTR) is not written yet; the part still opens.
-                    End Try
-                    ShowPart(part, CmdArgs.GetValueByKey("dialog", "N") = "Y" OrElse CmdArgs._window = "Dialog", FormClosingHandler)
             End Select
         Catch ex As Exception
             Alert(ex.CreateVelvatixCmdArg)
         End Try
     End Sub
 
-    ''' <summary>
-    ''' Shows the part floating in its own window. The window navigates the part away on closing (output
-    ''' arguments, layout, variables) before the caller's handler runs, so the handler sees the output.
-    ''' </summary>
-    Private Sub ShowPart(part As UCBase, pDialog As Boolean, FormClosingHandler As FormClosingEventHandler)
-        part._floatMode = True
-        _parts.Add(part)
-        Dim _closing As FormClosingEventHandler = Sub(s As Object, e As FormClosingEventArgs) _parts.Remove(part)
-        If FormClosingHandler IsNot Nothing Then _closing = CType([Delegate].Combine(_closing, FormClosingHandler), FormClosingEventHandler)
-        Try
-            ShowPartMethod.Invoke(Nothing, New Object() {part, pDialog, Point.Empty, "", _closing, Nothing})
-        Catch ex As Reflection.TargetInvocationException
-            _parts.Remove(part)
-            Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(ex.InnerException).Throw()
-        End Try
-    End Sub
+    ''' <summary>The parts open in their own windows (UCBaseHostingForm), in the order they opened.</summary>
+    Private Shared Function OpenParts() As List(Of UCBase)
+        Return (From w In Application.OpenForms.OfType(Of UCBaseHostingForm)()
+                From c In w.Controls.OfType(Of Control)()
+                From p In c.Controls.OfType(Of UCBase)()
+                Where Not p.IsDisposed Select p).ToList()
+    End Function
 
-    ''' <summary>
-    ''' The program's own forms: DocExplorer opens beside the shell, NewAuditFile as a dialog. A form this
-    ''' build does not hold yet is reported like an unknown command.
-    ''' </summary>
+    ''' <summary>The program's own forms: DocExplorer opens beside the shell, NewAuditFile as a dialog.</summary>
     Private Sub ShowOwnForm(CmdArgs As velvatixCmdArgs, FormClosingHandler As FormClosingEventHandler)
-        Dim formType As Type = GetType(StartForm).Assembly.GetType(If(CmdArgs.ShortCut = "DocExplorer", "velvatix.DocExplorer", "velvatix.NewAuditFileDialog"))
-        If formType Is Nothing Then
-            ShowPart(New ErrorUC(CmdArgs), False, Nothing)
-            Exit Sub
-        End If
-        Dim frm As Form = CType(Activator.CreateInstance(formType), Form)
+        Dim frm As Form = If(CmdArgs.ShortCut = "DocExplorer", CType(New DocExplorer, Form), New NewAuditFileDialog)
         If FormClosingHandler IsNot Nothing Then AddHandler frm.FormClosing, FormClosingHandler
         If CmdArgs.ShortCut = "DocExplorer" Then
             frm.Show()
@@ -183,7 +150,7 @@ Public Class StartForm
     ''' <summary>An open part equal to pPart (same type and id); an error panel is never reused.</summary>
     Private Function FindOpenPart(pPart As UCBase) As UCBase
         If pPart Is Nothing OrElse TypeOf pPart Is ErrorUC Then Return Nothing
-        Return _parts.FirstOrDefault(Function(p) p IsNot pPart AndAlso Not p.IsDisposed AndAlso p.Equals(pPart))
+        Return OpenParts().FirstOrDefault(Function(p) p IsNot pPart AndAlso p.Equals(pPart))
     End Function
 
     Public Function FindPart(CmdArgs As velvatixCmdArgs) As UCBase Implements IContainerHost.FindPart
@@ -198,8 +165,9 @@ Public Class StartForm
     ''' without a name the last opened part. The window's FormClosing handlers run.
     ''' </summary>
     Private Sub ClosePart(pName As String)
-        Dim part As UCBase = If(String.IsNullOrEmpty(pName), _parts.LastOrDefault,
-            _parts.LastOrDefault(Function(p) pName.Equals(p.Name, StringComparison.OrdinalIgnoreCase) OrElse
+        Dim _open As List(Of UCBase) = OpenParts()
+        Dim part As UCBase = If(String.IsNullOrEmpty(pName), _open.LastOrDefault,
+            _open.LastOrDefault(Function(p) pName.Equals(p.Name, StringComparison.OrdinalIgnoreCase) OrElse
                                              pName.Equals(p.PartTitle, StringComparison.OrdinalIgnoreCase) OrElse
                                              pName.Equals(p.FindForm()?.Name, StringComparison.OrdinalIgnoreCase) OrElse
                                              pName.Equals(p.GetType.Name, StringComparison.OrdinalIgnoreCase)))

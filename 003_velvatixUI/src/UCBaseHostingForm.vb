@@ -94,15 +94,16 @@ Public Class UCBaseHostingForm : Inherits DevExpress.XtraEditors.XtraForm : Impl
             PanelControl1.Controls.Add(part)
 
             For Each a As DocumentAction In part.MyActions
-                Dim obj As New BarButtonItem(BarManager1, a.Caption)
+                ' An action without a caption ("-") shows only its image in a WindowsUI bar; here it shows its
+                ' description (its name) too.
+                Dim obj As New BarButtonItem(BarManager1, If(String.IsNullOrEmpty(a.Caption), a.Description, a.Caption))
                 obj.Glyph = a.Image
 
-                ' Only actions that can execute at load time get a click handler; the button is
-                ' added either way and CanExecute is not checked again.
-                If a.Command.CanExecute(Nothing) Then
-                    AddHandler obj.ItemClick, Sub(sender As System.Object, e As ItemClickEventArgs) _
-                                                       a.Command.Execute(Nothing)
-                End If
+                ' CanExecute is asked at each click, so an action that becomes executable later (Save after
+                ' Create) works too.
+                AddHandler obj.ItemClick, Sub(sender As System.Object, e As ItemClickEventArgs)
+                                              If a.Command.CanExecute(Nothing) Then a.Command.Execute(Nothing)
+                                          End Sub
                 Me.Bar1.AddItem(obj)
             Next
         Catch ex As Exception

@@ -1,4 +1,4 @@
-' velvatix.BO Apps: APPSInfo as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+' velvatix.BO Apps: APPSInfo, an application of the program as a home tile shows it (TileInfo.NewTileInfo).
 
 Namespace BO.Apps
 
@@ -7,23 +7,28 @@ Namespace BO.Apps
         Public Sub New()
         End Sub
 
-        Public Property AppCode As Object
+        ''' <summary>The application's code, also the name of its tile image.</summary>
+        Public Property AppCode As String = String.Empty
 
-        Public Property BackColor As Object
+        ''' <summary>Tile colours as HTML colours ("#1E90FF", "Red"); empty for none.</summary>
+        Public Property BackColor As String = String.Empty
 
-        Public Property Category As Object
+        ''' <summary>The tile group the application shows in.</summary>
+        Public Property Category As String = String.Empty
 
-        Public Property Code As Object
+        Public Property Code As String = String.Empty
 
-        Public Property Command As Object
+        ''' <summary>The URL command the tile runs.</summary>
+        Public Property Command As String = String.Empty
 
-        Public Property CurrentVersion As Object
+        Public Property CurrentVersion As String = String.Empty
 
-        Public Property ForeColor As Object
+        Public Property ForeColor As String = String.Empty
 
-        Public Property TileSize As Object
+        ''' <summary>A TileItemSize name (Small, Medium, Wide, Large).</summary>
+        Public Property TileSize As String = "Medium"
 
-        Public Property Title As Object
+        Public Property Title As String = String.Empty
     End Class
 
 End Namespace

@@ -1,4 +1,4 @@
-' velvatix.BO core: DBL as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+' velvatix.BO core: DBL, the dashboard links kept as tiles (data-store table "DBL", keyed by Code).
 
 Namespace BO
 
@@ -7,9 +7,15 @@ Namespace BO
         Public Sub New()
         End Sub
 
-        Public Shared Function DeleteDBL(ParamArray args As Object()) As Object
-            Throw New NotImplementedException("DBL.DeleteDBL: delete dbl")
-        End Function
+        ''' <summary>Deletes the dashboard link with that code (nothing when there is none).</summary>
+        Public Shared Sub DeleteDBL(pCode As String)
+            Dim _t As DataTable = DataStore.Load("DBL")
+            If Not _t.Columns.Contains("Code") Then Exit Sub
+            For Each _row In _t.AsEnumerable().Where(Function(r) Convert.ToString(r("Code")) = pCode).ToList()
+                _t.Rows.Remove(_row)
+            Next
+            DataStore.Save(_t)
+        End Sub
     End Class
 
 End Namespace
