@@ -159,7 +159,7 @@ Public Class BandGridGadget
     Private Sub LoadDataToGridEx()
         ' A template, or a missing query id, means reading the spreadsheet display range;
         ' otherwise the query data is loaded.
-        Dim data As DataTable = If(Not String.IsNullOrWhiteSpace(_template) OrElse String.IsNullOrEmpty(_qdID), ReadData(_displayRange, False), ReadQDData())
+        Dim data As DataTable = If(Not String.IsNullOrWhiteSpace(_template) OrElse String.IsNullOrEmpty(_qdID), ReadData(Me.DataRange, False), ReadQDData())
         GridControl1.DataSource = data
 
         ' Bands are attached to existing grid columns by FieldName, so this must run after the

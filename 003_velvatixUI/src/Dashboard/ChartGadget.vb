@@ -136,7 +136,7 @@ Public Class ChartGadget
         AddSeries(_XAxisName, _Series3)
         AddSeries(_XAxisName, _Series4)
         AddSeries(_XAxisName, _Series5)
-        ChartControl1.DataSource = ReadData(_displayRange, False)
+        ChartControl1.DataSource = ReadData(Me.DataRange, False)
 
     End Sub
     Private Function IsEmptyChart() As Boolean
@@ -217,7 +217,7 @@ Public Class ChartGadget
             If String.IsNullOrWhiteSpace(_template) AndAlso Not String.IsNullOrEmpty(_qdID) Then
                 dt = ReadQDData()
             Else
-                dt = ReadData(_displayRange, False)
+                dt = ReadData(Me.DataRange, False)
             End If
 
             ChartControl1.DataSource = dt

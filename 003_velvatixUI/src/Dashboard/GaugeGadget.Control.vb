@@ -59,7 +59,7 @@ Namespace Dashboard
         ''' <summary>Builds the gauge of the chosen type and sets its value from the display range.</summary>
         Private Sub ShowValue()
             Dim value As Decimal = 0
-            Dim dt = ReadData(_displayRange, False)
+            Dim dt = ReadData(Me.DataRange, False)
             If dt IsNot Nothing Then
                 For Each r As DataRow In dt.Rows
                     For Each v In r.ItemArray

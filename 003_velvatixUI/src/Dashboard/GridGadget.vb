@@ -188,7 +188,7 @@ Public Class GridGadget
         If String.IsNullOrWhiteSpace(_template) AndAlso Not String.IsNullOrEmpty(Me._qdID) Then
             _dt = ReadQDData()
         Else
-            _dt = ReadData(_displayRange, False)
+            _dt = ReadData(Me.DataRange, False)
         End If
 
         GridControl1.DataSource = _dt

@@ -273,7 +273,7 @@ Partial Public Class ListGadget
         If String.IsNullOrWhiteSpace(_template) AndAlso Not (String.IsNullOrEmpty(_qdID)) Then
             dt = ReadQDData()
         Else
-            dt = ReadData(_displayRange, True)
+            dt = ReadData(Me.DataRange, True)
         End If
         ' A Nothing result leaves the grid bound to its previous data.
         If dt IsNot Nothing Then

@@ -119,7 +119,7 @@ Public Class MapGadget
             If String.IsNullOrWhiteSpace(_template) AndAlso Not String.IsNullOrEmpty(_qdID) Then
                 data = ReadQDData()
             Else
-                data = ReadData(_displayRange, False)
+                data = ReadData(Me.DataRange, False)
             End If
             ' The layer and its loader are created only once; later calls reuse layer 0, and a
             ' changed map file is reloaded only by RefreshGadget through _mapChanged.
@@ -155,7 +155,7 @@ Public Class MapGadget
             If String.IsNullOrWhiteSpace(_template) AndAlso Not String.IsNullOrEmpty(_qdID) Then
                 data = ReadQDData()
             Else
-                data = ReadData(_displayRange, False)
+                data = ReadData(Me.DataRange, False)
             End If
             If _mapChanged = True Then
                 ' The flag is cleared before reloading, so a reload that fails is not retried on

@@ -434,7 +434,7 @@ Public Class ColumnNameNameConverter_ForListGadget
             ' With neither a bound table nor a display range there is nothing to read, so an
             ' empty list is returned and free text is still allowed.
             If Not String.IsNullOrWhiteSpace(gadget._displayRange) Then
-                Dim dt As DataTable = gadget.ReadData(gadget._displayRange, False)
+                Dim dt As DataTable = gadget.ReadData(gadget.DataRange, False)
                 Dim columns As String() = (From col In dt.Columns Select CType(col, DataColumn).ColumnName).Distinct().ToArray()
                 Return New StandardValuesCollection(columns)
             Else
@@ -471,7 +471,7 @@ Public Class ColumnNameNameConverter_ForTreeGadget
             Return New StandardValuesCollection(columns)
         Else
             If Not String.IsNullOrWhiteSpace(gadget._displayRange) Then
-                Dim dt As DataTable = gadget.ReadData(gadget._displayRange, False)
+                Dim dt As DataTable = gadget.ReadData(gadget.DataRange, False)
                 Dim columns As String() = (From col In dt.Columns Select CType(col, DataColumn).ColumnName).Distinct().ToArray()
                 Return New StandardValuesCollection(columns)
             Else
@@ -507,7 +507,7 @@ Public Class ColumnNameNameConverter_ForGridLVGadget
             Return New StandardValuesCollection(columns)
         Else
             If Not String.IsNullOrWhiteSpace(gadget._displayRange) Then
-                Dim dt As DataTable = gadget.ReadData(gadget._displayRange, False)
+                Dim dt As DataTable = gadget.ReadData(gadget.DataRange, False)
                 Dim columns As String() = (From col In dt.Columns Select CType(col, DataColumn).ColumnName).Distinct().ToArray()
                 Return New StandardValuesCollection(columns)
             Else
@@ -542,7 +542,7 @@ Public Class ColumnNameNameConverter_ForChartGadget
             ' Chart columns always come from reading the display range, because no bound view
             ' is consulted here.
             If Not String.IsNullOrWhiteSpace(gadget._displayRange) Then
-                Dim dt As DataTable = gadget.ReadData(gadget._displayRange, False)
+                Dim dt As DataTable = gadget.ReadData(gadget.DataRange, False)
                 Dim columns As String() = (From col In dt.Columns Select CType(col, DataColumn).ColumnName).Distinct().ToArray()
                 Return New StandardValuesCollection(columns)
             Else
@@ -577,7 +577,7 @@ Public Class ColumnNameNameConverter_ForTileGadget
             ' Tile columns always come from reading the display range, because no bound view
             ' is consulted here.
             If Not String.IsNullOrWhiteSpace(gadget._displayRange) Then
-                Dim dt As DataTable = gadget.ReadData(gadget._displayRange, False)
+                Dim dt As DataTable = gadget.ReadData(gadget.DataRange, False)
                 Dim columns As String() = (From col In dt.Columns Select CType(col, DataColumn).ColumnName).Distinct().ToArray()
                 Return New StandardValuesCollection(columns)
             Else

@@ -101,7 +101,7 @@ Partial Public Class PivotGadget
             If String.IsNullOrWhiteSpace(_template) AndAlso Not String.IsNullOrEmpty(_qdID) Then
                 dt = ReadQDData()
             Else
-                dt = ReadData(_displayRange, False)
+                dt = ReadData(Me.DataRange, False)
             End If
 
             ' With no data the grid keeps its previous source, and Exit Try skips straight to the
@@ -163,7 +163,7 @@ Partial Public Class PivotGadget
             If String.IsNullOrWhiteSpace(_template) AndAlso Not String.IsNullOrEmpty(_qdID) Then
                 dt = ReadQDData()
             Else
-                dt = ReadData(_displayRange, False)
+                dt = ReadData(Me.DataRange, False)
             End If
             Using ms As New MemoryStream()
                 ' The collapsed state is kept across the data swap so expanded rows survive a

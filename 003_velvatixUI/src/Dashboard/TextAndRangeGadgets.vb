@@ -44,7 +44,7 @@ Namespace Dashboard
         End Sub
 
         Private Sub ShowText()
-            Dim dt = ReadData(_displayRange, True)
+            Dim dt = ReadData(Me.DataRange, True)
             If dt Is Nothing Then
                 Label1.Text = String.Empty
                 Return
@@ -124,7 +124,7 @@ Namespace Dashboard
 
         Private Sub LoadRange()
             Dim data As New Dictionary(Of String, Decimal)
-            Dim dt = ReadData(_displayRange, False)
+            Dim dt = ReadData(Me.DataRange, False)
             If dt IsNot Nothing AndAlso dt.Columns.Count >= 2 Then
                 For Each r As DataRow In dt.Rows
                     Dim k = Convert.ToString(r(0))

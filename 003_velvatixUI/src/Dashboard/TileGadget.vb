@@ -219,7 +219,7 @@ Public Class TileGadget
         If String.IsNullOrWhiteSpace(_template) AndAlso Not String.IsNullOrEmpty(_qdID) Then
             dt = ReadQDData()
         Else
-            dt = ReadData(_displayRange, True)
+            dt = ReadData(Me.DataRange, True)
         End If
 
         If dt IsNot Nothing Then

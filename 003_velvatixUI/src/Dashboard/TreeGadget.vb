@@ -219,7 +219,7 @@ Public Class TreeGadget
         If String.IsNullOrWhiteSpace(_template) AndAlso Not String.IsNullOrEmpty(_qdID) Then
             aTable = ReadQDData()
         Else
-            aTable = ReadData(_displayRange, True)
+            aTable = ReadData(Me.DataRange, True)
         End If
 
         If Not aTable Is Nothing Then

@@ -143,7 +143,7 @@ Public Class GridLVGadget
         If String.IsNullOrWhiteSpace(_template) AndAlso Not String.IsNullOrEmpty(_qdID) Then
             dt = ReadQDData()
         Else
-            dt = ReadData(_displayRange, False)
+            dt = ReadData(Me.DataRange, False)
         End If
         ' The column name is anchored as a pattern, so "Photo" becomes "^Photo$" and only a column
         ' with exactly that name is handled as an image column.
