@@ -147,7 +147,7 @@ Public Class GridLVGadget
         End If
         ' The column name is anchored as a pattern, so "Photo" becomes "^Photo$" and only a column
         ' with exactly that name is handled as an image column.
-        GridControl1.DataSource = BO.DataTableDecorator.AddImageColumns(dt, "^" & _ImageColumnName & "$")
+        GridControl1.DataSource = If(String.IsNullOrEmpty(_ImageColumnName), dt, BO.DataTableDecorator.AddImageColumns(dt, "^" & _ImageColumnName & "$"))
     End Sub
 
     Private Sub LayoutView1_PopupMenuShowing(ByVal sender As Object, ByVal e As DevExpress.XtraGrid.Views.Grid.PopupMenuShowingEventArgs)
