@@ -1,4 +1,4 @@
-' velvatix.BO core: DataSetFactory as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+' velvatix.BO core: DataSetFactory, the data a report runs on when it has none of its own.
 
 Namespace BO
 
@@ -7,8 +7,15 @@ Namespace BO
         Public Sub New()
         End Sub
 
-        Public Shared Function GetFakeDataset(ParamArray args As Object()) As Object
-            Throw New NotImplementedException("DataSetFactory.GetFakeDataset: get fake dataset")
+        ''' <summary>
+        ''' The dataset of a report that takes no data (a template of variables and formulas only): one table "Fake" with
+        ''' one empty record, so a report runs its template once.
+        ''' </summary>
+        Public Shared Function GetFakeDataset() As List(Of DataTable)
+            Dim t As New DataTable("Fake")
+            t.Columns.Add("Fake")
+            t.Rows.Add(String.Empty)
+            Return New List(Of DataTable) From {t}
         End Function
     End Class
 

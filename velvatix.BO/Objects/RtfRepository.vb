@@ -1,4 +1,4 @@
-' velvatix.BO core: RtfRepository as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+' velvatix.BO core: RtfRepository, where Word (RTF) reports are written.
 
 Namespace BO
 
@@ -7,8 +7,9 @@ Namespace BO
         Public Sub New()
         End Sub
 
-        Public Shared Function GetReportFileName(ParamArray args As Object()) As Object
-            Throw New NotImplementedException("RtfRepository.GetReportFileName: get report file name")
+        ''' <summary>The Word report of a template: "&lt;template&gt;.rtf" in the user's report folder (a new report replaces it).</summary>
+        Public Shared Function GetReportFileName(pTemplate As String) As String
+            Return IO.Path.ChangeExtension(FlexcelRepository.GetReportFileName(pTemplate, False), ".rtf")
         End Function
     End Class
 

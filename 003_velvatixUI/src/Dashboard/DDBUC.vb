@@ -459,12 +459,12 @@ Public Class DDBUC
                 End Try
             End If
 
-            ' Keys P0 to P9, P10 and L0 to L9 from the arguments are written onto the dashboard
+            ' Keys P0 to P9, P10 and L1 (the variables a DDB has) from the arguments are written onto the dashboard
             ' properties of the same upper-cased name, e.g. "p3" sets P3. This happens before
             ' LoadGadget, so gadgets load with these values.
             Dim ddic = _args.GetNonEmptyDictionary()
             For Each kvp In ddic
-                If kvp.Key.MatchesRegExp("^P10$|^[P,L][0-9]$", True) Then
+                If kvp.Key.MatchesRegExp("^P10$|^P[0-9]$|^L1$", True) Then
                     Csla.Data.DataMapper.SetPropertyValue(MyDDB, kvp.Key.ToUpper, ddic(kvp.Key))
                 End If
             Next
