@@ -26,11 +26,10 @@ Namespace BO
 
         Public Property Descriptn As Object
 
-        ''' <summary>The command a part (a dashboard) runs by a URL: the stored command of that context with that text, else
-        ''' one made for it (not stored), so its runs can be logged under the part.</summary>
+        ''' <summary>The stored command a part (a dashboard, by its id as context) runs by that URL text; Nothing when the
+        ''' URL is not one of its stored commands (its run is then logged as a plain transfer).</summary>
         Public Shared Function GetDashboardCMDInfo(pContext As String, pUrlCommand As String) As CMDInfo
-            Return If(CMDInfoList.GetCMDInfoListByObjType(pContext).FirstOrDefault(Function(c) String.Equals(Convert.ToString(c.CmdText), pUrlCommand, StringComparison.OrdinalIgnoreCase)),
-                      New CMDInfo With {.CmdId = String.Empty, .CmdContext = pContext, .CmdText = pUrlCommand, .RefreshAfterRunning = False})
+            Return CMDInfoList.GetCMDInfoListByObjType(pContext).FirstOrDefault(Function(c) String.Equals(Convert.ToString(c.CmdText), pUrlCommand, StringComparison.OrdinalIgnoreCase))
         End Function
 
         ''' <summary>The command a SQL script runs under: the stored command of that id, else one of that id on the default connection.</summary>
