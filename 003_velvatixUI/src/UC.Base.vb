@@ -882,8 +882,9 @@ Partial Public Class UCBase
         Dim triggerRefresh As Boolean = velvatixArg.TriggerRefresh
         If data Is Nothing Then ExceptionThower.BusinessRuleStop("Source data table is empty")
         If velvatixArg.ShowUI = False Then
-            Dim src As BO.MasterDetailSet = DirectCast(data, BO.MasterDetailSet)
-            Dim ImportMode As String = MyVariableByName("mode", "I")
+            ' a gadget's range comes as one table: the orders without lines
+            Dim src As BO.MasterDetailSet = If(TypeOf data Is DataTable, New BO.MasterDetailSet With {._master = data}, DirectCast(data, BO.MasterDetailSet))
+            Dim ImportMode As String = dic.GetValueByKey("mode", MyVariableByName("mode", "I"))
             Dim woList As BO.EAM.WOList = BO.EAM.WO.ImportFromDataTable(src, ImportMode)
             Dim HasInvalidWO As Boolean
             For Each wo As BO.EAM.WO In woList
@@ -1067,7 +1068,7 @@ Partial Public Class UCBase
         Dim triggerRefresh As Boolean = velvatixArg.TriggerRefresh
         If data Is Nothing Then ExceptionThower.BusinessRuleStop("Source data table is empty")
         If velvatixArg.ShowUI = False Then
-            Dim src As BO.MasterDetailSet = DirectCast(data, BO.MasterDetailSet)
+            Dim src As BO.MasterDetailSet = If(TypeOf data Is DataTable, New BO.MasterDetailSet With {._master = data}, DirectCast(data, BO.MasterDetailSet))
             Dim ADHList As BO.HR.ADHList = BO.HR.ADH.ImportFromDataTable(src._master, src._detail)
             Dim HasInvalid As Boolean
             For Each header As BO.HR.ADH In ADHList

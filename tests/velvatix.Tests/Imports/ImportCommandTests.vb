@@ -80,6 +80,14 @@ Namespace ImportParts
         End Sub
 
         <Fact>
+        Public Sub Woi_TakesTheModeOfTheCommandAndAGadgetsTable()
+            DataStore.Save(Table("WO", "WoNum,Descriptn", "1|Pump"))
+            _part.RunURLCommand(New velvatixCmdArgs("woi?mode=U&show=N") With {._bo = Table("R", "WoNum,Descriptn", "1|Pump and seal")})
+            Assert.Equal({"Pump and seal"}, Column("WO", "Descriptn"))
+            Assert.True(Alerted("WORQ?ORDER_NO=1"))
+        End Sub
+
+        <Fact>
         Public Sub Journals_AreCheckedHeldAndAHeldBatchPostsRough()
             Dim _lines = Table("J", "JNo,TxnDate,Ledger,AccntCode,Amount", "1|2026-12-01|gl|1000|50", "1|2026-12-01|gl|1000|25", "1|2026-12-01|gl|2000|-75")
             Dim _ji = BO.LA.JI.Import(_lines, True)
