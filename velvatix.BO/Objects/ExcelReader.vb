@@ -34,9 +34,27 @@ Namespace BO
         ''' <summary>The data groups of the mapping ranges ("" for fields without a group), in workbook order.</summary>
         Public ReadOnly Property GetMapDataGroup As List(Of SimpleInfo)
             Get
-                Return MapRanges().Select(Function(m) m.Item1).Distinct(StringComparer.OrdinalIgnoreCase).Select(Function(g) New SimpleInfo With {.Code = g}).ToList()
+                Return MapRanges().Select(Function(m) m.Item1).Distinct(StringComparer.OrdinalIgnoreCase).Select(Function(g) CType(New MapDataGroup With {.Code = g}, SimpleInfo)).ToList()
             End Get
         End Property
+
+        ''' <summary>A data group as a selector lists it (its name is its code).</summary>
+        Private Class MapDataGroup
+            Inherits SimpleInfo
+            Implements velvatix.Helper.IInfo
+
+            Private ReadOnly Property InfoCode As String Implements velvatix.Helper.IInfo.Code
+                Get
+                    Return Convert.ToString(Code)
+                End Get
+            End Property
+
+            Private ReadOnly Property InfoDescription As String Implements velvatix.Helper.IInfo.Description
+                Get
+                    Return Convert.ToString(Code)
+                End Get
+            End Property
+        End Class
 
         ''' <summary>The mapped field names of a data group ("" takes the fields without group, or all when there are none).</summary>
         Public Function GetMapFields(pDataGroup As String) As List(Of String)

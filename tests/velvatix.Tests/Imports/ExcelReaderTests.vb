@@ -29,6 +29,16 @@ Namespace ImportParts
             Assert.Equal("Lines", _rd.ReadToDictionary_LowerCaseNameRange(New List(Of String) From {"Title", "Missing"}).Single().Value)
         End Sub
 
+        <Fact>
+        Public Sub MapDataGroups_AreListedAsTheSelectorTakesThem()
+            Dim _xls As New XlsFile(True)
+            _xls.SetCellValue(1, 1, "E1") : _xls.SetCellValue(1, 2, "E2")
+            _xls.SetNamedRange(New TXlsNamedRange("MAP.Staff.EmplCode", 1, 1, 1, 1, 1))
+            _xls.SetNamedRange(New TXlsNamedRange("MAP.Trainees.EmplCode", 1, 1, 2, 1, 2))
+            Dim _groups = New ExcelReader(_xls).GetMapDataGroup
+            Assert.Equal({"Staff", "Trainees"}, _groups.Cast(Of velvatix.Helper.IInfo)().Select(Function(g) g.Code).ToArray())
+        End Sub
+
     End Class
 
 End Namespace
