@@ -24,6 +24,9 @@ Namespace ImportParts
             Dim _set = CType(_rd.ReadToDataTable(New Dictionary(Of String, String) From {{"header", "Q12"}, {"detail", "Q12"}}), MasterDetailSet)
             Assert.Equal(2, _set._detail.Rows.Count)
             Assert.Null(_rd.ReadToDataTable(New Dictionary(Of String, String) From {{"range", "none"}}))
+            _xls.SetCellValue(2, 2, 1.5)
+            _rd._readHtmlText = True
+            Assert.Equal("1.5", CType(_rd.ReadToDataTable(New Dictionary(Of String, String) From {{"range", "Q12"}}), DataTable).Rows(0)("Qty"))
             Assert.Equal({"Title"}, _rd.GetNameInfos_FormControl().Select(Function(n) CStr(n.Code)).ToArray())
             Assert.Equal("Lines", _rd.ReadToDictionary(True)("title"))
             Assert.Equal("Lines", _rd.ReadToDictionary_LowerCaseNameRange(New List(Of String) From {"Title", "Missing"}).Single().Value)
