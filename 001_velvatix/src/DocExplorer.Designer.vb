@@ -713,6 +713,7 @@ Partial Class DocExplorer
         Me.RibbonPageGroup1.ItemLinks.Add(Me.BarButtonItem3)
         Me.RibbonPageGroup1.ItemLinks.Add(Me.BarButtonExpandAll)
         Me.RibbonPageGroup1.ItemLinks.Add(Me.BarButtonCollapseAll)
+        Me.RibbonPageGroup1.ItemLinks.Add(Me.ButtonItemItemCheckBoxes, True)
         Me.RibbonPageGroup1.Name = "RibbonPageGroup1"
         Me.RibbonPageGroup1.Text = "Level"
         '
