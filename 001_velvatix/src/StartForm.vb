@@ -186,7 +186,8 @@ Public Class StartForm
             Exit Sub
         End If
         Dim _text As String = If(String.IsNullOrEmpty(Args._AlertText), Args.ToUrlCommandString(False), Args._AlertText)
-        Dim item As New ListViewItem(New String() {Args.Caption, _text}) With {.Tag = Args, .ToolTipText = _text}
+        ' A row shows one line: the lines of a longer text are joined there; the tooltip keeps them.
+        Dim item As New ListViewItem(New String() {Args.Caption, String.Join(" ", _text.Split(New Char() {ChrW(13), ChrW(10)}, StringSplitOptions.RemoveEmptyEntries))}) With {.Tag = Args, .ToolTipText = _text}
         If IsLinkAlert(Args) OrElse Args.ShortCut = velvatixCmdArgs.FileAlertCmd Then
             item.ForeColor = Color.Blue
         ElseIf Args.ShortCut = velvatixCmdArgs.ErrorAlertCmd Then
