@@ -45,7 +45,10 @@ Namespace App001
         <Fact>
         Public Sub OutboxGetsTheCheckedEntriesAndCheckedFilesBecomeCarbon()
             Dim frm = OpenExplorerOn(_root)
-            frm.TreeList1.OptionsView.ShowCheckBoxes = True
+            Dim ribbon = frm.Controls.OfType(Of RibbonControl).Single()
+            ' "Item check boxes" of the View page shows the tree's check boxes.
+            ribbon.PerformClick(ribbon.Pages.Cast(Of RibbonPage).SelectMany(Function(p) p.Groups.Cast(Of RibbonPageGroup)).SelectMany(Function(g) g.ItemLinks.Cast(Of BarItemLink)).Single(Function(l) l.Item.Name = "ButtonItemItemCheckBoxes"))
+            Assert.True(frm.TreeList1.OptionsView.ShowCheckBoxes)
             frm.TreeList1.FindNodeByKeyID(Path.Combine(_root, "sub", "plan.xls")).Checked = True
             frm.TreeList1.FindNodeByKeyID(Path.Combine(_root, "sub")).Checked = True
             Dim sent As List(Of String) = Nothing
@@ -53,7 +56,6 @@ Namespace App001
                                                    sent = CType(box.TreeList1.DataSource, List(Of DocEntry)).Select(Function(d) d.DocumentName).ToList()
                                                    box.SimpleButton3.PerformClick()
                                                End Sub)
-            Dim ribbon = frm.Controls.OfType(Of RibbonControl).Single()
             ribbon.PerformClick(New BarItemLink(ribbon.Items.OfType(Of BarItem).Single(Function(i) i.Name = "ButtonItemDocumentsServer")))
             Assert.Equal({"plan", "sub"}, sent.OrderBy(Function(n) n).ToArray())
             Dim docs = CType(frm.TreeList1.DataSource, List(Of DocEntry))
