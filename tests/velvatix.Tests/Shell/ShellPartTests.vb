@@ -49,6 +49,19 @@ Namespace Shell
         End Sub
 
         <Fact>
+        Public Sub RefreshButtonRefreshesThePart()
+            OpenShell()
+            _shell.RunCommandText("DDBL")
+            Dim window = Application.OpenForms.OfType(Of UCBaseHostingForm)().Single()
+            Dim gallery = window.Controls.OfType(Of Control)().SelectMany(Function(c) c.Controls.OfType(Of UCBase)()).Single().Controls.OfType(Of UI.Controls.velvatixGallery)().Single()
+            Dim before = gallery.GalleryControl1.Gallery.GetAllItems().Count
+            Call New BO.Gadget.DDB With {.DdbPage = "P1", .Description = "Sales", ._DTB = Context.velvatixContext.CurrentBECode}.Save()
+            ' After the designer's own button: the gallery's Refresh, then Close.
+            ButtonsOf(window)(1).PerformClick()
+            Assert.Equal(before + 1, gallery.GalleryControl1.Gallery.GetAllItems().Count)
+        End Sub
+
+        <Fact>
         Public Sub ButtonOfAnActionThatBecomesExecutableLaterWorks_ItsAlertShowsInTheShell()
             Call New BO.LA.NA With {.AccntCode = "4000", .Descriptn = "Sales"}.Save()
             OpenShell()
