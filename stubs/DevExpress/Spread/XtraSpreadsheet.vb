@@ -120,6 +120,7 @@ Namespace DevExpress.XtraSpreadsheet
             Controls.Add(_tabs)
             AddHandler _grid.CellBeginEdit, AddressOf Grid_CellBeginEdit
             AddHandler _grid.CellEndEdit, AddressOf Grid_CellEndEdit
+            AddHandler _grid.EditingControlShowing, AddressOf Grid_EditingControlShowing
             AddHandler _grid.CellDoubleClick, Sub(s, e) OnMouseDoubleClick(New MouseEventArgs(MouseButtons.Left, 2, PointToClient(MousePosition).X, PointToClient(MousePosition).Y, 0))
             AddHandler _grid.KeyDown, Sub(s, e) OnKeyDown(e)
             AddHandler _grid.CellClick, AddressOf Grid_CellClick
@@ -200,9 +201,13 @@ Namespace DevExpress.XtraSpreadsheet
                                If(Options.HorizontalScrollbar.Visibility = SpreadsheetScrollbarVisibility.Hidden, ScrollBars.None, ScrollBars.Horizontal)
         End Sub
 
-        ''' <summary>Shows the used part of the active sheet (at least 26 columns by 50 rows).</summary>
+        ''' <summary>Shows the used part of the active sheet (at least 26 columns by 50 rows); the current cell and the
+        ''' scroll position stay where they were.</summary>
         Private Sub Fill()
             _filling = True
+            Dim _current = _grid.CurrentCell, _top = _grid.FirstDisplayedScrollingRowIndex
+            Dim _at As Point? = Nothing
+            If _current IsNot Nothing Then _at = New Point(_current.ColumnIndex, _current.RowIndex)
             _tabs.TabPages.Clear()
             For Each _ws In _document.Worksheets
                 _tabs.TabPages.Add(_ws.Name)
@@ -229,6 +234,8 @@ Namespace DevExpress.XtraSpreadsheet
                 Next
             End If
             ApplyOptions()
+            If _at.HasValue AndAlso _at.Value.Y < _grid.RowCount AndAlso _at.Value.X < _grid.ColumnCount Then _grid.CurrentCell = _grid(_at.Value.X, _at.Value.Y)
+            If _top > 0 AndAlso _top < _grid.RowCount Then _grid.FirstDisplayedScrollingRowIndex = _top
             _filling = False
         End Sub
 
@@ -237,18 +244,45 @@ Namespace DevExpress.XtraSpreadsheet
             Dim _args As New SpreadsheetCellCancelEventArgs With {.Cell = _cell, .Cancel = [ReadOnly]}
             RaiseEvent CellBeginEdit(Me, _args)
             e.Cancel = _args.Cancel
-            If Not e.Cancel AndAlso _cell.HasFormula Then _grid(e.ColumnIndex, e.RowIndex).Value = _cell.Formula
+            _shownText = Convert.ToString(_grid(e.ColumnIndex, e.RowIndex).Value)
+        End Sub
+
+        ''' <summary>The text shown in the cell when its edit began: a cell left as it was is not written again.</summary>
+        Private _shownText As String
+
+        ''' <summary>A formula cell is edited as its formula; the cell goes on showing its result.</summary>
+        Private Sub Grid_EditingControlShowing(sender As Object, e As DataGridViewEditingControlShowingEventArgs)
+            Dim _c = _grid.CurrentCell
+            If _c Is Nothing Then Return
+            Dim _cell = ActiveWorksheet.Cells(_c.RowIndex, _c.ColumnIndex)
+            If _cell.HasFormula Then e.Control.Text = _cell.Formula
+            RemoveHandler e.Control.PreviewKeyDown, AddressOf EditingControl_PreviewKeyDown
+            AddHandler e.Control.PreviewKeyDown, AddressOf EditingControl_PreviewKeyDown
+        End Sub
+
+        ''' <summary>Escape drops the edit: the cell shows its value again and the keyboard goes back to the grid.</summary>
+        Private Sub EditingControl_PreviewKeyDown(sender As Object, e As PreviewKeyDownEventArgs)
+            If e.KeyCode = Keys.Escape Then BeginInvokeFill()
         End Sub
 
         Private Sub Grid_CellEndEdit(sender As Object, e As DataGridViewCellEventArgs)
             Dim _cell = ActiveWorksheet.Cells(e.RowIndex, e.ColumnIndex)
             Dim _old = _cell.Value
             Dim _text = Convert.ToString(_grid(e.ColumnIndex, e.RowIndex).Value)
-            Dim _num As Double
+            Dim _num As Double, _date As Date
+            If _text = _shownText Then
+                BeginInvokeFill()
+                Return
+            End If
             If _text.StartsWith("=") Then
                 _cell.Formula = _text
             ElseIf Double.TryParse(_text, _num) Then
                 _cell.SetValue(_num)
+            ElseIf _text.Equals("TRUE", StringComparison.OrdinalIgnoreCase) OrElse _text.Equals("FALSE", StringComparison.OrdinalIgnoreCase) Then
+                _cell.SetValue(_text.Equals("TRUE", StringComparison.OrdinalIgnoreCase))
+            ElseIf System.Text.RegularExpressions.Regex.IsMatch(_text, "^\d{1,4}[-/.]\d{1,2}[-/.]\d{1,4}$") AndAlso Date.TryParse(_text, _date) Then
+                ' a typed date becomes a date, as in a spreadsheet
+                _cell.SetValue(_date)
             Else
                 _cell.SetValue(_text)
             End If
@@ -256,8 +290,13 @@ Namespace DevExpress.XtraSpreadsheet
             BeginInvokeFill()
         End Sub
 
+        ''' <summary>Shows the sheet again once the edit has ended; the keyboard stays in the grid for the next cell.</summary>
         Private Sub BeginInvokeFill()
-            If IsHandleCreated Then BeginInvoke(New MethodInvoker(AddressOf Fill)) Else Fill()
+            If Not IsHandleCreated Then Fill() : Return
+            BeginInvoke(New MethodInvoker(Sub()
+                                              Fill()
+                                              _grid.Focus()
+                                          End Sub))
         End Sub
 
         Private Sub Grid_CellClick(sender As Object, e As DataGridViewCellEventArgs)
