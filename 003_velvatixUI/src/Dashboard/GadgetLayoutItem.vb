@@ -79,7 +79,7 @@ Public Class GadgetLayoutItem
         End Get
         Set(ByVal value As String)
             value = Nz(value, String.Empty)
-            If Not _template.Equals(value) Then
+            If _template <> value Then
                 _template = value
             End If
         End Set
