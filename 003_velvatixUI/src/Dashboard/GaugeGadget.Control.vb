@@ -11,7 +11,7 @@ Namespace Dashboard
         Inherits UCGadget
 
         Friend WithEvents GaugeControl1 As New GaugeControl With {.Dock = DockStyle.Fill}
-        Friend _gaugeType As String = "Circular"
+        Friend _gaugeType As String = "CircularGauge"
         Friend _minValue As Decimal = 0
         Friend _maxValue As Decimal = 100
         Friend _lowStartValue As Decimal = 0
@@ -70,10 +70,11 @@ Namespace Dashboard
 found:
             GaugeControl1.Gauges.Clear()
             Dim scale As ScaleBase = Nothing
-            Select Case _gaugeType.ToLowerInvariant()
-                Case "digital"
+            ' The type names are those GaugeTypeConverter offers (CircularGauge, LinearGauge, DigitalGauge).
+            Select Case True
+                Case _gaugeType.StartsWith("Digital", StringComparison.OrdinalIgnoreCase)
                     GaugeControl1.AddDigitalGauge().Text = value.ToString()
-                Case "linear"
+                Case _gaugeType.StartsWith("Linear", StringComparison.OrdinalIgnoreCase)
                     Dim g = GaugeControl1.AddLinearGauge()
                     If g.Scales.Count > 0 Then scale = g.Scales(0)
                 Case Else
@@ -103,7 +104,7 @@ found:
 
         Protected Overrides Sub RestoreSettingFromXML(ByVal xmlStr As String)
             MyBase.RestoreSettingFromXML(xmlStr)
-            _gaugeType = StrUtilities.Nz(_settings...<_gaugeType>.Value, "Circular")
+            _gaugeType = StrUtilities.Nz(_settings...<_gaugeType>.Value, "CircularGauge")
             Dim read = Function(n As String, d As Decimal) If(IsNumeric(_settings.Descendants(n).FirstOrDefault()?.Value), CDec(_settings.Descendants(n).First().Value), d)
             _minValue = read("_minValue", _minValue) : _maxValue = read("_maxValue", _maxValue)
             _lowStartValue = read("_lowStartValue", _lowStartValue) : _lowEndValue = read("_lowEndValue", _lowEndValue)
