@@ -2,18 +2,26 @@
 
 Namespace BO.Forms
 
+    ''' <summary>A column of a table range: its name (header), its sheet column and the sample cell new rows copy.</summary>
     Partial Public Class ColumnInfo
 
         Public Sub New()
         End Sub
 
-        Public Property ColumnName As Object
+        Public Property ColumnName As String = String.Empty
 
-        Public Property Editable As Object
+        ''' <summary>Editable unless its sample cell is locked or the column lies outside the form's editable areas.</summary>
+        Public ReadOnly Property Editable As Boolean
+            Get
+                Return _editableV45 AndAlso (SampleCellInfo Is Nothing OrElse Not SampleCellInfo.Format.Locked)
+            End Get
+        End Property
 
-        Public Property ExcelColIdx As Object
+        Public _editableV45 As Boolean = True
 
-        Public Property SampleCellInfo As Object
+        Public Property ExcelColIdx As Integer
+
+        Public Property SampleCellInfo As CellInfo
     End Class
 
 End Namespace

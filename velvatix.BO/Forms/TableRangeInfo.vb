@@ -2,30 +2,53 @@
 
 Namespace BO.Forms
 
+    ''' <summary>
+    ''' A table of a form: a named range ("t_", "grid_", "tree_") whose first row holds the column names and whose next
+    ''' rows hold the data (row handle 0 is the row under the headers). The first data row is the sample row: its
+    ''' formulas and formats are copied into added rows.
+    ''' </summary>
     Partial Public Class TableRangeInfo
 
         Public Sub New()
         End Sub
 
-        Public Property Columns As Object
+        Public Property Columns As New List(Of ColumnInfo)
 
-        Public Property GetColumnInfoDic As Object
-
-        Public Function GetExcelRowIndex(ParamArray args As Object()) As Object
-            Throw New NotImplementedException("TableRangeInfo.GetExcelRowIndex: get excel row index")
+        Public Function GetColumnInfoDic() As Dictionary(Of String, ColumnInfo)
+            Dim _dic As New Dictionary(Of String, ColumnInfo)(StringComparer.OrdinalIgnoreCase)
+            For Each _c In Columns
+                If Not String.IsNullOrEmpty(_c.ColumnName) AndAlso Not _dic.ContainsKey(_c.ColumnName) Then _dic(_c.ColumnName) = _c
+            Next
+            Return _dic
         End Function
 
-        Public Function GetExcelSampleRowIndex(ParamArray args As Object()) As Object
-            Throw New NotImplementedException("TableRangeInfo.GetExcelSampleRowIndex: get excel sample row index")
+        ''' <summary>The sheet row of a row handle.</summary>
+        Public Function GetExcelRowIndex(pRowHandle As Integer) As Integer
+            Return HeaderRow + 1 + pRowHandle
         End Function
 
-        Public Property Name As Object
+        ''' <summary>The sheet row added rows copy (the first data row), -1 when the range has no row under its headers.</summary>
+        Public Function GetExcelSampleRowIndex() As Integer
+            If BottomRow <= HeaderRow Then Return -1
+            Return HeaderRow + 1
+        End Function
 
-        Public Property SheetIdx As Object
+        ''' <summary>The sheet rows of the headers and of the range's last row.</summary>
+        Public Property HeaderRow As Integer
+        Public Property BottomRow As Integer
 
+        Public Property Name As String
+
+        Public Property SheetIdx As Integer
+
+        ''' <summary>The rows (a DataTable with one column per header).</summary>
         Public Property _data As Object
 
-        Public Property _nameRange As Object
+        Public Property _nameRange As String
+
+        Public Overrides Function ToString() As String
+            Return If(_nameRange, Name)
+        End Function
     End Class
 
 End Namespace
