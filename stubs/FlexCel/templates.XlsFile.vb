@@ -104,6 +104,19 @@ Namespace FlexCel.XlsAdapter
             Return New TFlxFormat With {.Format = If(_fmt, String.Empty), .WrapText = _st.Alignment.WrapText, .Locked = _ws.IsProtected AndAlso _st.Protection.Locked}
         End Function
 
+        ''' <summary>Makes a defined name refer to other cells of its sheet (a table range that grew).</summary>
+        Public Sub ResizeNamedRange(pName As String, pRange As TXlsCellRange)
+            For _i = 1 To NamedRangeCount
+                Dim _nr = GetNamedRange(_i)
+                If Not String.Equals(_nr.Name, pName, StringComparison.OrdinalIgnoreCase) Then Continue For
+                Dim _ws = _xl.Worksheet(_nr.SheetIndex)
+                Dim _named = If(_nr.NameSheetIndex > 0, _xl.Worksheet(_nr.NameSheetIndex).NamedRanges.NamedRange(_nr.Name), _xl.NamedRanges.NamedRange(_nr.Name))
+                _named.Ranges.RemoveAll()
+                _named.Ranges.Add(_ws.Range(pRange.Top, pRange.Left, pRange.Bottom, pRange.Right))
+                Return
+            Next
+        End Sub
+
         ''' <summary>The text a cell shows (its number format applied).</summary>
         Public Function GetStringFromCell(pSheet As Integer, pRow As Integer, pCol As Integer) As String
             Try

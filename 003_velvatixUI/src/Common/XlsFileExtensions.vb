@@ -64,10 +64,22 @@ Public Module XlsFileExtensions
         End Using
     End Function
 
-    ''' <summary>Inserts a row before row (1-based) copying the sample row's formats and formulas.</summary>
+    ''' <summary>
+    ''' Inserts a row after row (1-based) of the active sheet with the sample row's formats and formulas (its plain values
+    ''' are left out); a named range that ended on row grows by the new row.
+    ''' </summary>
     <Extension()>
     Public Sub InsertRows(xls As XlsFile, row As Integer, sampleRow As Integer)
-        xls.InsertAndCopyRange(New TXlsCellRange(sampleRow, 1, sampleRow, Math.Max(1, xls.ColCount)), row, 1, 1, TFlxInsertMode.ShiftRowDown, TRangeCopyMode.All)
+        Dim ended = xls.GetNameRanges().Where(Function(n) n.Bottom = row AndAlso n.Top <= row AndAlso n.SheetIndex = xls.ActiveSheet).ToList()
+        Dim cols = Math.Max(1, xls.ColCount)
+        If sampleRow > row Then sampleRow += 1
+        xls.InsertAndCopyRange(New TXlsCellRange(sampleRow, 1, sampleRow, cols), row + 1, 1, 1, TFlxInsertMode.ShiftRowDown, TRangeCopyMode.Formulas)
+        For c = 1 To cols
+            If Not TypeOf xls.GetCellValue(row + 1, c) Is TFormula Then xls.SetCellValue(row + 1, c, Nothing)
+        Next
+        For Each n In ended
+            xls.ResizeNamedRange(n.Name, New TXlsCellRange(n.Top, n.Left, row + 1, n.Right))
+        Next
     End Sub
 
     <Extension()>

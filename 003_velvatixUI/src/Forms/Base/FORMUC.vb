@@ -3,14 +3,61 @@ Imports velvatix.BO
 ''' <summary>
 ''' The part that hosts a generated form (a UserForm): the command's default parameter is the form code (PBF); the
 ''' form's buttons and lookups run their URL commands through this part.
+''' Opened by a command ("FORMUC?&lt;form code&gt;", "pfdataid=&lt;id&gt;" for saved form data), it shows the form's template as
+''' an XlsUserForm (a WorkSheetUserForm when the form's format says "sheet"), saves it to its form data (PFD), prints
+''' or exports it and runs the form's actions (PFA). A form that cannot be built shows an ErrorForm.
 ''' </summary>
 Public Class FORMUC
     Inherits UCBase
 
     Protected _form As Forms.UserForm
+    Private _pbfInfo As PBFInfo
+    Private _pfd As PFD
 
     Public Sub New(args As velvatixCmdArgs)
         MyBase.New(args)
+        If _args Is Nothing Then _args = New velvatixCmdArgs()
+        Dim code = _args.GetValueByKey("pbformcode", _args.GetDefaultParameter())
+        Dim id = _args.GetValueByKey("pfdataid", String.Empty).ToInteger()
+        If id > 0 Then _pfd = PFD.GetPFD(id)
+        If _pfd IsNot Nothing Then code = _pfd.PbfCode
+        _pbfInfo = PBFInfoList.GetPBFInfo(code)
+        If _pbfInfo Is Nothing Then _pbfInfo = New PBFInfo With {.PbfCode = code, .Descriptn = code}
+        If _pfd Is Nothing Then _pfd = PFD.NewPFD(_pbfInfo.PbfCode)
+        SecurityKey = _pbfInfo.PermissionId
+    End Sub
+
+    Public Overrides Function GetIdValue() As Object
+        Return String.Format("FORM:{0}:{1}", _pbfInfo.PbfCode, _pfd.Id)
+    End Function
+
+    Public Overrides ReadOnly Property PartTitle As String
+        Get
+            Return If(_pfd.IsNew, _pbfInfo.Descriptn, String.Format("{0} #{1}", _pbfInfo.Descriptn, _pfd.Id))
+        End Get
+    End Property
+
+    Private Sub FORMUC_Load(sender As Object, e As EventArgs) Handles Me.Load
+        If _form Is Nothing Then LoadForm()
+    End Sub
+
+    ''' <summary>Builds the form of the form data; a form data, template or form that cannot be read shows an ErrorForm.</summary>
+    Private Sub LoadForm()
+        Dim form As Forms.UserForm
+        Try
+            If PBFInfoList.GetPBFInfo(_pbfInfo.PbfCode) Is Nothing Then ExceptionThower.BusinessRuleStop("Form {0} is not defined", _pbfInfo.PbfCode)
+            Dim ro = _pfd.IsLocked.ToString()
+            If _pbfInfo._formFormat.MatchesRegExp("sheet", True) Then
+                form = New Forms.WorkSheetUserForm(_pfd, ro)
+            Else
+                form = New Forms.XlsUserForm(_pfd, ro)
+            End If
+        Catch ex As Exception
+            TextLogger.Log(ex)
+            form = New Forms.ErrorForm(ex, _pbfInfo)
+        End Try
+        Controls.Clear()
+        HostForm(form)
     End Sub
 
     ''' <summary>Puts the form into the part and builds it.</summary>
@@ -19,6 +66,62 @@ Public Class FORMUC
         _form.Dock = DockStyle.Fill
         Controls.Add(_form)
         _form.RenderUserForm()
+    End Sub
+
+    ''' <summary>Save, the outputs, the form's actions (PFA) and Close.</summary>
+    Public Overrides Function MyActions() As List(Of DevExpress.XtraBars.Docking2010.Views.WindowsUI.DocumentAction)
+        Dim list = MyBase.MyActions()
+        Dim i = 0
+        For Each a In {"Save", "Print", "Pdf", "Word", "Excel"}
+            list.Insert(i, NewDocumentAction(a, "", "", 32))
+            i += 1
+        Next
+        For Each pfa In PFAInfoList.GetPFAInfoList(_pbfInfo.PbfCode)
+            list.Insert(i, NewDocumentAction("pfa_" & pfa.ActionCode, Nz(pfa.Descriptn, pfa.ActionCode), "FormAction", 32))
+            i += 1
+        Next
+        Return list
+    End Function
+
+    ''' <summary>Saving and the actions are for form data that no action locked yet.</summary>
+    Protected Overrides Function CanExcecute(cmd As String) As Boolean
+        If cmd = "Save" OrElse cmd = "Word" OrElse cmd.StartsWith("pfa_") Then Return Not _pfd.IsLocked
+        Return MyBase.CanExcecute(cmd)
+    End Function
+
+    Protected Overrides Sub RouteCommand(cmd As String)
+        Try
+            Select Case True
+                Case _form Is Nothing OrElse TypeOf _form Is Forms.ErrorForm
+                    MyBase.RouteCommand(cmd)
+                Case cmd = "Save"
+                    SaveForm()
+                Case cmd = "Print" OrElse cmd = "Pdf" OrElse cmd = "Word" OrElse cmd = "Excel" OrElse cmd = "Preview"
+                    _form.Output(cmd, _pbfInfo)
+                Case cmd.StartsWith("pfa_")
+                    Dim code = cmd.Substring(4)
+                    Dim pfa = PFAInfoList.GetPFAInfoList(_pbfInfo.PbfCode).FirstOrDefault(Function(p) p.ActionCode = code)
+                    If pfa Is Nothing Then Exit Select
+                    ' an action runs on saved form data (it gets its id)
+                    If _pfd.IsNew OrElse _form.IsDirty Then SaveForm()
+                    If Not _pfd.IsNew Then _form.PreparedAndRunAction(pfa, _pfd.Id)
+                Case Else
+                    MyBase.RouteCommand(cmd)
+            End Select
+        Catch ex As Exception
+            SendMsg(ex)
+        End Try
+    End Sub
+
+    ''' <summary>Checks the form's rules (the validation range), reads the form into its form data and stores it.</summary>
+    Public Sub SaveForm()
+        _form.CheckBusinessRules()
+        If _form.ReadUserForm2PFD(_pfd) Then
+            _pfd.Save()
+            _form.MarkOld()
+            RefreshUCPart()
+            Alert(velvatixCmdArgs.NewTextAlert("Form {0} is saved as #{1}", _pbfInfo.PbfCode, _pfd.Id))
+        End If
     End Sub
 
     ''' <summary>Runs the URL command with the form's values (and the given ones) as its arguments.</summary>

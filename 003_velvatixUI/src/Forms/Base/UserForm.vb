@@ -189,24 +189,37 @@ Namespace Forms
             Return String.Empty
         End Function
 
+        ''' <summary>A grid cell was emptied: the value stays in the bound row (a form with a workbook puts its formula back).</summary>
         Friend Overridable Sub ResetCellValue(pGridInfo As TableRangeInfo, Grid As ITabularControl, e As CellChangedArgs)
-            Throw New NotImplementedException("UserForm.ResetCellValue: putting a grid cell back to the form's value")
+            _isDirty = True
         End Sub
 
+        ''' <summary>A grid cell was edited: the grid already wrote it into its bound row, so the form is dirty.</summary>
         Friend Overridable Sub SubmitCellValue(pGridInfo As TableRangeInfo, Grid As ITabularControl, e As CellChangedArgs)
-            Throw New NotImplementedException("UserForm.SubmitCellValue: writing an edited grid cell into the form's data")
+            _isDirty = True
         End Sub
 
+        ''' <summary>Adds a row to the grid's bound rows (a form with a workbook inserts it into the sheet too).</summary>
         Friend Overridable Sub AddRow(pGridInfo As TableRangeInfo, gv As ITabularControl)
-            Throw New NotImplementedException("UserForm.AddRow: adding a row to a grid range of the form")
+            If _isReadonly Then Return
+            Dim grid = TryCast(gv, velvatixGrid)
+            If grid Is Nothing Then Return
+            grid.GridView1.AddNewRow()
+            _isDirty = True
         End Sub
 
+        ''' <summary>Deletes the grid's selected rows.</summary>
         Friend Overridable Sub DeleteRow(pGridInfo As TableRangeInfo, gv As ITabularControl)
-            Throw New NotImplementedException("UserForm.DeleteRow: deleting a row of a grid range of the form")
+            If _isReadonly Then Return
+            For Each h In gv.GetSelectedIndices().OrderByDescending(Function(x) x)
+                gv.DeleteRow(h)
+                _isDirty = True
+            Next
         End Sub
 
+        ''' <summary>Takes the form's values into its form data.</summary>
         Friend Overridable Function ReadUserForm2PFD(pPFD As PFD) As Boolean
-            Throw New NotImplementedException("UserForm.ReadUserForm2PFD: reading the form's values into its form data")
+            Return PFD.ReadMappingRanges2PFD(pPFD, GetFormVariables().ToDictionary(Function(kv) kv.Key, Function(kv) Convert.ToString(kv.Value), StringComparer.OrdinalIgnoreCase))
         End Function
 
         Friend Overridable Sub BurnDownFormulas()
@@ -223,12 +236,18 @@ Namespace Forms
             part.RunURLCommand(velvatixCmdArgs.NewArgsFromURLLink(UrlCmd.DecorateWithDictionary(dic)))
         End Sub
 
+        ''' <summary>Printing or exporting: the template forms print their workbook; a form without one has no print layout.</summary>
         Friend Overridable Sub Output(Target As String, info As PBFInfo)
-            Throw New NotImplementedException("UserForm.Output: printing or exporting the form")
+            Throw New NotImplementedException("UserForm.Output: a form without a workbook (BOUserForm) has no print layout")
         End Sub
 
+        ''' <summary>Runs a form action: its command with its arguments decorated by the form's values, then marks the form data.</summary>
         Friend Overridable Sub PreparedAndRunAction(pAction As PFAInfo, pDataFormId As Integer)
-            Throw New NotImplementedException("UserForm.PreparedAndRunAction: running a form action")
+            Dim m = Me.GetParent(Of UCBase)()
+            If m Is Nothing Then Return
+            If pAction.NeedConfirmation AndAlso MsgBox.Confirm(pAction.Confirmation) <> DialogResult.OK Then Return
+            m.RunURLCommand(pAction.MyCommand, pAction.MyArgs.DecorateWithDictionary(GetFormVariables(), False, ""))
+            pAction.MarkingPFD(pDataFormId)
         End Sub
     End Class
 

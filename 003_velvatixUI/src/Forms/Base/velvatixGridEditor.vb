@@ -26,6 +26,65 @@ Namespace Forms
             GridView1.OptionsView.ColumnAutoWidth = False
             Controls.Add(GridControl1)
             AddHandler GridView1.PopupMenuShowing, AddressOf GridExtentions.GridView_PopupMenuShowing
+            AddHandler GridView1.CellValueChanged, AddressOf GridView1_CellValueChanged
+            AddHandler GridView1.KeyDown, AddressOf GridView1_KeyDown
+        End Sub
+
+        ''' <summary>The grid shows the rows of its range (or list field).</summary>
+        Private Sub velvatixGrid_Load(sender As Object, e As EventArgs) Handles Me.Load
+            If DataSource Is Nothing AndAlso MyGridInfo IsNot Nothing Then DataSource = MyGridInfo._data
+        End Sub
+
+        Private _reloading As Boolean
+
+        ''' <summary>An edited cell goes to the form (an emptied one is reset to the form's value).</summary>
+        Private Sub GridView1_CellValueChanged(sender As Object, e As DevExpress.XtraGrid.Views.Base.CellValueChangedEventArgs)
+            Dim form = MyUserForm()
+            If form Is Nothing OrElse _reloading OrElse e.Column Is Nothing Then Return
+            _reloading = True
+            Try
+                Dim args As New CellChangedArgs With {.FieldName = e.Column.FieldName, .RowHandle = e.RowHandle, .Value = e.Value}
+                If DNz(e.Value, String.Empty) = String.Empty Then
+                    form.ResetCellValue(MyGridInfo, Me, args)
+                Else
+                    form.SubmitCellValue(MyGridInfo, Me, args)
+                End If
+            Finally
+                _reloading = False
+            End Try
+        End Sub
+
+        ''' <summary>Insert adds a row, Delete deletes the selected rows (while the grid is editable).</summary>
+        Private Sub GridView1_KeyDown(sender As Object, e As KeyEventArgs)
+            If Not Editable Then Return
+            If e.KeyCode = Keys.Insert Then
+                AddNewRow()
+            ElseIf e.KeyCode = Keys.Delete Then
+                MyUserForm()?.DeleteRow(MyGridInfo, Me)
+            Else
+                Return
+            End If
+            e.Handled = True
+        End Sub
+
+        ''' <summary>Adds a row through the form; a workbook form's new sheet row (its sample formulas) is shown in a new grid row.</summary>
+        Public Sub AddNewRow()
+            Dim form = MyUserForm()
+            If form Is Nothing Then Return
+            form.AddRow(MyGridInfo, Me)
+            Dim xf = TryCast(form, XlsUserForm)
+            Dim dt = TryCast(DataSource, DataTable)
+            If xf Is Nothing OrElse dt Is Nothing Then Return
+            _reloading = True
+            Try
+                dt.Rows.Add(dt.NewRow())
+                GridView1.RefreshData()
+                xf.GetXLS().Recalc()
+                ReloadRowFromXls(xf.GetXLS(), GridView1.DataRowCount - 1)
+            Finally
+                _reloading = False
+            End Try
+            xf._isDirty = True
         End Sub
 
         ''' <summary>A grid for the range, named "grd&lt;range&gt;"; Nothing for no info.</summary>
@@ -135,6 +194,7 @@ Namespace Forms
                 Dim colName = Convert.ToString(fld.ColumnName)
                 If String.IsNullOrEmpty(colName) OrElse Not row.Table.Columns.Contains(colName) Then Continue For
                 Dim v = pXls.GetCellValue(CInt(MyGridInfo.SheetIdx), CInt(rowInXls), CInt(fld.ExcelColIdx))
+                If TypeOf v Is FlexCel.Core.TFormula Then v = CType(v, FlexCel.Core.TFormula).Result
                 row(colName) = If(v, DBNull.Value)
             Next
         End Sub
@@ -157,9 +217,9 @@ Namespace Forms
             End Get
         End Property
 
-        Public Property SelectCommand As URLCommand Implements ITabularControl.SelectCommand
-        Public Property DeleteCommand As URLCommand Implements ITabularControl.DeleteCommand
-        Public Property InsertUpdateCommand As URLCommand Implements ITabularControl.InsertUpdateCommand
+        Public Property SelectCommand As New URLCommand Implements ITabularControl.SelectCommand
+        Public Property DeleteCommand As New URLCommand Implements ITabularControl.DeleteCommand
+        Public Property InsertUpdateCommand As New URLCommand Implements ITabularControl.InsertUpdateCommand
 #End Region
 
     End Class
