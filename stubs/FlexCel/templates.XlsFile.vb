@@ -117,13 +117,23 @@ Namespace FlexCel.XlsAdapter
             Next
         End Sub
 
-        ''' <summary>The text a cell shows (its number format applied).</summary>
+        ''' <summary>The text a cell shows: a formula's result, a date or number in the cell's format (Excel's month "m" read as .NET's "M").</summary>
         Public Function GetStringFromCell(pSheet As Integer, pRow As Integer, pCol As Integer) As String
+            Dim _v = GetCellValue(pSheet, pRow, pCol)
+            If TypeOf _v Is TFormula Then _v = CType(_v, TFormula).Result
+            If _v Is Nothing Then Return String.Empty
+            Dim _fmt = GetCellFormat(pSheet, pRow, pCol).Format
             Try
-                Return _xl.Worksheet(pSheet).Cell(pRow, pCol).GetFormattedString()
-            Catch ex As Exception
-                Return Convert.ToString(GetCellValue(pSheet, pRow, pCol))
+                If TypeOf _v Is Date Then
+                    If String.IsNullOrEmpty(_fmt) OrElse _fmt.Contains("""") Then Return CDate(_v).ToString("yyyy-MM-dd")
+                    Return CDate(_v).ToString(If(_fmt.IndexOf("h"c) >= 0, _fmt, _fmt.Replace("m"c, "M"c)))
+                End If
+                If (TypeOf _v Is Double OrElse TypeOf _v Is Decimal) AndAlso Not String.IsNullOrEmpty(_fmt) AndAlso _fmt <> "General" AndAlso _fmt.IndexOfAny("0#".ToCharArray()) >= 0 Then
+                    Return CDbl(_v).ToString(_fmt)
+                End If
+            Catch ex As FormatException
             End Try
+            Return Convert.ToString(_v)
         End Function
 
     End Class

@@ -60,6 +60,7 @@ Namespace BO.Forms
             If TypeOf _value Is Date OrElse Regex.IsMatch(_fmt.Format, "^[^""]*(yy|dd|mmm)", RegexOptions.IgnoreCase) Then
                 _info._cellDataType = CellDataType.Date
                 _info.LookupCode = "Date"
+                _info.Format.Format = If(String.IsNullOrEmpty(_fmt.Format), "yyyy-MM-dd", _fmt.Format.Replace("m"c, "M"c))
             ElseIf Regex.IsMatch(_fmt.Format, "^h+:mm", RegexOptions.IgnoreCase) Then
                 _info._cellDataType = CellDataType.Time
                 _info.LookupCode = "Time"

@@ -21,11 +21,29 @@ Public Class FORMUC
         Dim id = _args.GetValueByKey("pfdataid", String.Empty).ToInteger()
         If id > 0 Then _pfd = PFD.GetPFD(id)
         If _pfd IsNot Nothing Then code = _pfd.PbfCode
-        _pbfInfo = PBFInfoList.GetPBFInfo(code)
-        If _pbfInfo Is Nothing Then _pbfInfo = New PBFInfo With {.PbfCode = code, .Descriptn = code}
+        _pbfInfo = If(PBFInfoList.GetPBFInfo(code), RegisterTemplate(code))
         If _pfd Is Nothing Then _pfd = PFD.NewPFD(_pbfInfo.PbfCode)
         SecurityKey = _pbfInfo.PermissionId
     End Sub
+
+    ''' <summary>
+    ''' A template "&lt;code&gt;.xlsx" in the template folder that no form (PBF) names yet becomes a form of that code (its
+    ''' rules in the range "Validation"); without a template the code gives an undefined form (shown as an error).
+    ''' </summary>
+    Private Shared Function RegisterTemplate(code As String) As PBFInfo
+        Dim info As New PBFInfo With {.PbfCode = code, .Descriptn = code}
+        If String.IsNullOrEmpty(code) OrElse Not IO.File.Exists(FlexcelRepository.GetTemplateName(code)) Then Return info
+        Dim t = DataStore.Load("PBF")
+        For Each c In {"PbfCode", "Descriptn", "ObjectClassID", "PermissionId", "ReportTemplate", "ValidationRange", "FormRange", "FormFormat"}
+            If Not t.Columns.Contains(c) Then t.Columns.Add(c, GetType(String))
+        Next
+        Dim r = t.NewRow()
+        r("PbfCode") = code : r("Descriptn") = code : r("ReportTemplate") = code : r("ValidationRange") = "Validation"
+        r("ObjectClassID") = "" : r("PermissionId") = "" : r("FormRange") = "" : r("FormFormat") = "xlsx"
+        t.Rows.Add(r)
+        DataStore.Save(t)
+        Return PBFInfoList.GetPBFInfo(code)
+    End Function
 
     Public Overrides Function GetIdValue() As Object
         Return String.Format("FORM:{0}:{1}", _pbfInfo.PbfCode, _pfd.Id)
