@@ -124,7 +124,7 @@ Public Class XlsUserForm
                 TextLogger.Debug("Check if entered value '{0}' is valid at cell {1}", Info.CellValue, Info.CellAddress)
                 If Not Info.CheckCellValidation(GetXLS(False), NewValue) Then
                     MsgBox.Confirm("{0}:{1}", Info.GetCellErrorMessageHeader(), Info.GetCellErrorMessage())
-                    NewValue = Info.Text
+                    Me.UpdateUserForm_Editors() 'the editor shows the cell's value again
                     Return
                 Else
                     TextLogger.Debug("Value '{0}' is valid at cell {1}", Info.CellValue, Info.CellAddress)
