@@ -58,10 +58,10 @@ Public Module XlsFileExtensions
     ''' <summary>The workbook as base64 text of its xlsx bytes (kept in the form data).</summary>
     <Extension()>
     Public Function SerializeXls(xls As XlsFile) As String
-        Using ms As New MemoryStream
-            xls.Save(ms)
-            Return Convert.ToBase64String(ms.ToArray())
-        End Using
+        Dim ms As New MemoryStream
+        xls.Save(ms)
+        ' not disposed: the workbook behind the stand-in reads its parts again from the stream it last saved to
+        Return Convert.ToBase64String(ms.ToArray())
     End Function
 
     ''' <summary>
