@@ -195,7 +195,10 @@ Namespace DevExpress.Spreadsheet
                         If _depth = 0 Then Exit Do
                         _j += 1
                     Loop
-                    _sb.Append(Literal(CallCustom(pExpr.Substring(_i, Math.Min(_j + 1, pExpr.Length) - _i), pSheet, Nothing)))
+                    Dim _res = CallCustom(pExpr.Substring(_i, Math.Min(_j + 1, pExpr.Length) - _i), pSheet, Nothing)
+                    ' a call left open, such as "=WDayCount(", is no value
+                    If _res Is NoCall Then Throw New FormatException("Unfinished call in " & pExpr)
+                    _sb.Append(Literal(_res))
                     _i = _j + 1
                 ElseIf _m.Groups("range").Success Then
                     ' a range holding formula cells becomes the list of its values (as SUM, MIN, MAX... take them)
