@@ -84,6 +84,7 @@ Partial Public Class UCBase
         pDoc = New DocumentAction(Function() CanExcecute(ActionName), Sub() RouteCommand(ActionName))
         pDoc.Caption = pCaption
         pDoc.Image = imgS
+        pDoc.Description = SatResourceProxy.ResStr(ActionName)
 
         Return pDoc
     End Function
@@ -111,6 +112,7 @@ Partial Public Class UCBase
         pDoc.Type = pType
         pDoc.Caption = pCaption
         pDoc.Image = imgS
+        pDoc.Description = SatResourceProxy.ResStr(ActionName)
         pDoc.Behavior = ActionBehavior.HideBarOnClick
         Return pDoc
     End Function

@@ -93,7 +93,7 @@ Public Class UCBaseHostingForm : Inherits DevExpress.XtraEditors.XtraForm : Impl
             part.Dock = DockStyle.Fill
             PanelControl1.Controls.Add(part)
 
-            For Each a As DocumentAction In part.MyActions
+            For Each a As DocumentAction In part.MyActions.Concat(part.MyContentContainerActions)
                 ' An action without a caption ("-") shows only its image in a WindowsUI bar; here it shows its
                 ' description (its name) too.
                 Dim obj As New BarButtonItem(BarManager1, If(String.IsNullOrEmpty(a.Caption), a.Description, a.Caption))
