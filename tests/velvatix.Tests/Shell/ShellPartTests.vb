@@ -39,10 +39,11 @@ Namespace Shell
             Dim closed As Boolean
             _shell.LaunchCmd(New velvatixCmdArgs("DDBL"), Sub(s, e) closed = True)
             Dim window = Application.OpenForms.OfType(Of UCBaseHostingForm)().Single()
-            ' The designer's own button, then the gallery's Refresh and the Close every part has.
+            ' The designer's own button, then one per action of the gallery and of its content container.
+            Dim part = window.Controls.OfType(Of Control)().SelectMany(Function(c) c.Controls.OfType(Of UCBase)()).Single()
             Dim buttons = ButtonsOf(window)
-            Assert.Equal(3, buttons.Count)
-            buttons.Last().PerformClick()
+            Assert.Equal(1 + part.MyActions.Count + part.MyContentContainerActions.Count, buttons.Count)
+            buttons.Single(Function(b) b.Text = "Close").PerformClick()
             Application.DoEvents()
             Assert.True(closed)
             Assert.Empty(Application.OpenForms.OfType(Of UCBaseHostingForm)())
@@ -56,8 +57,7 @@ Namespace Shell
             Dim gallery = window.Controls.OfType(Of Control)().SelectMany(Function(c) c.Controls.OfType(Of UCBase)()).Single().Controls.OfType(Of UI.Controls.velvatixGallery)().Single()
             Dim before = gallery.GalleryControl1.Gallery.GetAllItems().Count
             Call New BO.Gadget.DDB With {.DdbPage = "P1", .Description = "Sales", ._DTB = Context.velvatixContext.CurrentBECode}.Save()
-            ' After the designer's own button: the gallery's Refresh, then Close.
-            ButtonsOf(window)(1).PerformClick()
+            ButtonsOf(window).First(Function(b) b.Text = "Refresh").PerformClick()
             Assert.Equal(before + 1, gallery.GalleryControl1.Gallery.GetAllItems().Count)
         End Sub
 
