@@ -11,9 +11,10 @@ Namespace BO.BusinessRules
             Throw New NotImplementedException("BrokenRule: building a broken rule from given values")
         End Sub
 
-        Public Property GetMessage As Object
+        ''' <summary>The rule's message (the template forms' validation range gives it).</summary>
+        Public Property GetMessage As String = String.Empty
 
-        Public Property Severity As Object
+        Public Property Severity As Csla.Validation.RuleSeverity = Csla.Validation.RuleSeverity.Error
     End Class
 
 End Namespace

@@ -44,7 +44,7 @@ Namespace Forms
             _reloading = True
             Try
                 Dim args As New CellChangedArgs With {.FieldName = e.Column.FieldName, .RowHandle = e.RowHandle, .Value = e.Value}
-                If DNz(e.Value, String.Empty) = String.Empty Then
+                If Convert.ToString(e.Value) = String.Empty Then
                     form.ResetCellValue(MyGridInfo, Me, args)
                 Else
                     form.SubmitCellValue(MyGridInfo, Me, args)
