@@ -294,7 +294,7 @@ Public Class WorkSheetUserForm
             Case "Print", "Preview"
                 Me._workSheet.PrintControl(Me.GetFormCode)
             Case "Report", "SaveAsPdf", "Word"
-                Dim xls As FlexCel.XlsAdapter.XlsFile = Me.GetXLS
+                Dim xls As FlexCel.XlsAdapter.XlsFile = Me.SpreadToXls() 'the edited sheet, not the workbook it was loaded from
                 xls.OutputXls(Me, info.PbfCode, info.FormRange, Target)
             Case "Excel", "ExcelF"
                 Dim retName As String = velvatix.BO.FlexcelRepository.GetReportFileNameWithTimeStamp(String.Format("{0}#{1}", info.PbfCode, info.FormRange), False)

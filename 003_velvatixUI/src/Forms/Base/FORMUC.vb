@@ -115,7 +115,7 @@ Public Class FORMUC
                 Case cmd = "Save"
                     SaveForm()
                 Case cmd = "Print" OrElse cmd = "Pdf" OrElse cmd = "Word" OrElse cmd = "Excel" OrElse cmd = "Preview"
-                    _form.Output(cmd, _pbfInfo)
+                    _form.Output(If(cmd = "Pdf", "SaveAsPdf", cmd), _pbfInfo)
                 Case cmd.StartsWith("pfa_")
                     Dim code = cmd.Substring(4)
                     Dim pfa = PFAInfoList.GetPFAInfoList(_pbfInfo.PbfCode).FirstOrDefault(Function(p) p.ActionCode = code)
