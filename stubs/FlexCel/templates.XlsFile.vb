@@ -111,8 +111,7 @@ Namespace FlexCel.XlsAdapter
                 If Not String.Equals(_nr.Name, pName, StringComparison.OrdinalIgnoreCase) Then Continue For
                 Dim _ws = _xl.Worksheet(_nr.SheetIndex)
                 Dim _named = If(_nr.NameSheetIndex > 0, _xl.Worksheet(_nr.NameSheetIndex).NamedRanges.NamedRange(_nr.Name), _xl.NamedRanges.NamedRange(_nr.Name))
-                _named.Ranges.RemoveAll()
-                _named.Ranges.Add(_ws.Range(pRange.Top, pRange.Left, pRange.Bottom, pRange.Right))
+                _named.SetRefersTo(_ws.Range(pRange.Top, pRange.Left, pRange.Bottom, pRange.Right))
                 Return
             Next
         End Sub
