@@ -171,7 +171,7 @@ Namespace BO.Forms
 
         Public Property ItemDic As Object
 
-        ''' <summary>The values a lookup offers (the validation list), or Nothing.</summary>
+        ''' <summary>The values a lookup offers (the validation list as LOOKUPInfo), or Nothing.</summary>
         Public Property Items As Object()
 
         Public Property LookupCode As String = String.Empty

@@ -79,7 +79,7 @@ Namespace BO.Forms
                 _info._validationInfo = _dv
                 If _dv.ValidationType = TDataValidationDataType.List Then
                     _info.ValidationList = ReadList(_xls, _dv.FirstFormula, pSheet)
-                    _info.Items = _info.ValidationList.Cast(Of Object)().ToArray()
+                    _info.Items = _info.ValidationList.Select(Function(v) CObj(New LOOKUPInfo With {.Code = v, .Description = v})).ToArray()
                 End If
             End If
             Return _info

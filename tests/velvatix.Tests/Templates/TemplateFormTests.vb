@@ -120,6 +120,9 @@ Public Class TemplateFormTests
         Assert.Equal("Acme", _host.Cmds.Last().GetValueByKey("customer"))
         Assert.True(PFD.GetPFD(1).IsLocked)
         Assert.Equal("Post", PFD.GetPFD(1).Status)
+        _host.Controls.Clear()
+        Dim locked = Open("FORMUC?pfdataid=1")
+        Assert.False(Find(Of UI.Forms.XlsUserForm)(locked).Single().GetMyEditors()("Customer").Editable)
     End Sub
 
     <Fact> Public Sub Worksheet_form_saves_its_sheet()

@@ -24,7 +24,7 @@ Public Class TemplateRuleTests
     <Fact> Public Sub Cells_check_their_list_and_bounds_and_parse_what_is_typed()
         Dim reader As New XlsInfoReader(TemplateBook.NewInvoice())
         Dim status = reader.ReadCellInfo("Status")
-        Assert.Equal({"Draft", "Open", "Closed"}, status.Items.Cast(Of String)())
+        Assert.Equal({"Draft", "Open", "Closed"}, status.Items.Cast(Of LOOKUPInfo)().Select(Function(i) i.Code))
         Assert.True(status.CheckCellValidation(Nothing, "open"))
         Assert.False(status.CheckCellValidation(Nothing, "Paid"))
         Dim discount = reader.ReadCellInfo("Discount")

@@ -54,8 +54,8 @@ Namespace Forms
             Return Convert.ToString(If(_pbfInfo.PbfCode, _pbfInfo.Code))
         End Function
 
-        ''' <summary>Builds the layout: the subclass's items, then the saved layout, then the editors' restored settings.
-        ''' When building fails, the form shows the error instead.</summary>
+        ''' <summary>Builds the layout: the subclass's items, then the saved layout, then the editors' restored settings
+        ''' (all read-only in a read-only form). When building fails, the form shows the error instead.</summary>
         Public Sub RenderUserForm()
             FLC.BeginUpdate()
             Try
@@ -63,6 +63,7 @@ Namespace Forms
                 RestoreLayout()
                 For Each ed In GetMyEditors().Values
                     ed.SettingsAfterRestoring()
+                    If _isReadonly Then ed.Editable = False ' a read-only form (locked form data) takes no edits
                 Next
             Catch ex As Exception
                 TextLogger.Log(ex)
