@@ -104,7 +104,7 @@ Namespace BO.Forms
         End Function
 
         ''' <summary>The kind of editor (the UI's CtrlType value: 0 none/text, 1 check box, 7 combo, 10 label...).</summary>
-        Public Function ControlType(ParamArray args As Object()) As Object
+        Public Function ControlType() As Integer
             Return _controlType
         End Function
         Public _controlType As Integer

@@ -16,7 +16,7 @@ Namespace BO.Forms
         Public Property Image As Object
 
         ''' <summary>The user may run the command (its shortcut is the security key).</summary>
-        Public Function IsPermited(ParamArray args As Object()) As Object
+        Public Function IsPermited() As Boolean
             Return velvatix.UsrMan.Permission.isPermited(New velvatix.Helper.velvatixCmdArgs(Convert.ToString(UrlCommand)).ShortCut)
         End Function
 
