@@ -136,9 +136,18 @@ Public Class TemplateFormTests
         Dim form = Find(Of UI.Forms.WorkSheetUserForm)(part).Single()
         Dim sheet = Find(Of DevExpress.XtraSpreadsheet.SpreadsheetControl)(form).Single()
         sheet.Document.Worksheets(0).Cells(2, 1).SetValue("Bob")
+        Dim a = DataStore.Load("PFA")
+        For Each c In {"PbfCode", "ActionCode", "Descriptn", "Command", "Args"}
+            a.Columns.Add(c)
+        Next
+        a.Rows.Add("InvSheet", "Mail", "Mail", "VOCA", "to=[Customer]")
+        DataStore.Save(a)
         Run(part, "Save")
         Assert.True(Errors() = "", Errors())
         Assert.Equal("Bob", PFD.GetPFD(1).Fields("Customer"))
+        Run(part, "Mail")
+        Assert.Equal("Bob", _host.Cmds.Last().GetValueByKey("to"))
+        Assert.Equal("Mail", PFD.GetPFD(1).Status)
     End Sub
 
     <Fact> Public Sub A_form_that_cannot_be_built_shows_ErrorForm()
