@@ -103,7 +103,7 @@ Public Class FORMUC
 
     ''' <summary>Saving and the actions are for form data that no action locked yet.</summary>
     Protected Overrides Function CanExcecute(cmd As String) As Boolean
-        If cmd = "Save" OrElse cmd = "Word" OrElse cmd.StartsWith("pfa_") Then Return Not _pfd.IsLocked
+        If cmd = "Save" OrElse cmd.StartsWith("pfa_") Then Return Not _pfd.IsLocked
         Return MyBase.CanExcecute(cmd)
     End Function
 
@@ -152,6 +152,17 @@ Public Class FORMUC
         End If
         RunURLCommand(velvatixCmdArgs.NewArgsFromURLLink(url.DecorateWithDictionary(dic)))
     End Sub
+
+    ''' <summary>The part's values with the form's (a Word report of the form fills its tags with them).</summary>
+    Public Overrides Function GetPartDictionary() As Dictionary(Of String, String)
+        Dim dic = MyBase.GetPartDictionary()
+        If _form IsNot Nothing Then
+            For Each kv In _form.GetFormVariables()
+                dic(kv.Key) = Convert.ToString(kv.Value)
+            Next
+        End If
+        Return dic
+    End Function
 
     Public Overrides Sub SaveLayout()
         _form?.SaveLayout()
