@@ -107,7 +107,7 @@ Public Class TemplateFormTests
         Assert.True(_host.Alerts.Where(Function(a) a.Id IsNot Nothing AndAlso File.Exists(a.Id)).Count >= 2, Errors())
         ' reopened, the form data shows its values; an action runs its command and locks the data
         Dim t = DataStore.Load("PFA")
-        For Each c In {"PbfCode", "ActionCode", "Descriptn", "Command", "Args", "Confirmation"}
+        For Each c In {"PbfCode", "ActionCode", "Descriptn", "MyCommand", "MyArgs", "Confirmation"}
             t.Columns.Add(c)
         Next
         t.Rows.Add("Invoice", "Post", "Post", "VOCA", "customer=[Customer]", "")
@@ -137,7 +137,7 @@ Public Class TemplateFormTests
         Dim sheet = Find(Of DevExpress.XtraSpreadsheet.SpreadsheetControl)(form).Single()
         sheet.Document.Worksheets(0).Cells(2, 1).SetValue("Bob")
         Dim a = DataStore.Load("PFA")
-        For Each c In {"PbfCode", "ActionCode", "Descriptn", "Command", "Args"}
+        For Each c In {"PbfCode", "ActionCode", "Descriptn", "MyCommand", "MyArgs"}
             a.Columns.Add(c)
         Next
         a.Rows.Add("InvSheet", "Mail", "Mail", "VOCA", "to=[Customer]")
