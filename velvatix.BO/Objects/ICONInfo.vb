@@ -1,12 +1,18 @@
-' velvatix.BO core: ICONInfo as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+' velvatix.BO core: ICONInfo, the icon a cell value shows.
 
 Namespace BO
 
+    ''' <summary>An icon of a column: the column, the cell value and the image name (ResourceProxy) it shows.</summary>
     Partial Public Class ICONInfo
 
         Public Sub New()
         End Sub
 
+        Public Property ColumnName As String = String.Empty
+
+        Public Property Value As String = String.Empty
+
+        Public Property IconName As String = String.Empty
     End Class
 
 End Namespace

@@ -1,15 +1,25 @@
-' velvatix.BO core: ICONInfoList as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+' velvatix.BO core: ICONInfoList, the cell icons of the columns.
 
 Namespace BO
 
+    ''' <summary>The cell icons: data-store table ICON (ColumnName, Value, IconName).</summary>
     Partial Public Class ICONInfoList
-        Inherits List(Of Object)
+        Inherits RecordList(Of ICONInfo)
 
         Public Sub New()
         End Sub
 
-        Public Shared Function GetICONs_ByColumnName(ParamArray args As Object()) As Object
-            Throw New NotImplementedException("ICONInfoList.GetICONs_ByColumnName: get icons by column name")
+        Protected Overrides ReadOnly Property TableName As String
+            Get
+                Return "ICON"
+            End Get
+        End Property
+
+        ''' <summary>The icons of the column.</summary>
+        Public Shared Function GetICONs_ByColumnName(pColumnName As String) As List(Of ICONInfo)
+            Dim l As New ICONInfoList
+            l.Load()
+            Return l.Where(Function(i) String.Equals(i.ColumnName, pColumnName, StringComparison.OrdinalIgnoreCase)).ToList()
         End Function
     End Class
 

@@ -8,8 +8,10 @@ Namespace BO
         Public Sub New()
         End Sub
 
-        Public Shared Function ContainsCode(ParamArray args As Object()) As Object
-            Throw New NotImplementedException("PFAInfoList.ContainsCode: contains code")
+        ''' <summary>True when the form (PbfCode) has the action (ActionCode) in the data-store table PFA; pInfo then holds it.</summary>
+        Public Shared Function ContainsCode(pPbfCode As String, pActionCode As String, ByRef pInfo As PFAInfo) As Boolean
+            pInfo = New StoreRecords(Of PFAInfo)("PFA").FirstOrDefault(Function(a) String.Equals(Convert.ToString(a.PbfCode), pPbfCode, StringComparison.OrdinalIgnoreCase) AndAlso String.Equals(Convert.ToString(a.ActionCode), pActionCode, StringComparison.OrdinalIgnoreCase))
+            Return pInfo IsNot Nothing
         End Function
     End Class
 

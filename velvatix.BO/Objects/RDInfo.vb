@@ -1,13 +1,16 @@
-' velvatix.BO core: RDInfo as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+' velvatix.BO core: RDInfo, how a report template is output.
 
 Namespace BO
 
+    ''' <summary>A report definition: the template code and its output format (P: Pdf, X: Excel, W: Word, else the screen).</summary>
     Partial Public Class RDInfo
 
         Public Sub New()
         End Sub
 
-        Public Property OutputFormat As Object
+        Public Property Code As String = String.Empty
+
+        Public Property OutputFormat As String = String.Empty
     End Class
 
 End Namespace

@@ -1,15 +1,26 @@
-' velvatix.BO core: RDInfoList as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+' velvatix.BO core: RDInfoList, the report definitions.
 
 Namespace BO
 
+    ''' <summary>The report definitions: data-store table RD (Code, OutputFormat).</summary>
     Partial Public Class RDInfoList
-        Inherits List(Of Object)
+        Inherits RecordList(Of RDInfo)
 
         Public Sub New()
         End Sub
 
-        Public Shared Function ContainsCode(ParamArray args As Object()) As Object
-            Throw New NotImplementedException("RDInfoList.ContainsCode: contains code")
+        Protected Overrides ReadOnly Property TableName As String
+            Get
+                Return "RD"
+            End Get
+        End Property
+
+        ''' <summary>True when the template code has a report definition; pInfo then holds it.</summary>
+        Public Shared Function ContainsCode(pTemplateCode As String, ByRef pInfo As RDInfo) As Boolean
+            Dim l As New RDInfoList
+            l.Load()
+            pInfo = l.FirstOrDefault(Function(r) String.Equals(r.Code, pTemplateCode, StringComparison.OrdinalIgnoreCase))
+            Return pInfo IsNot Nothing
         End Function
     End Class
 

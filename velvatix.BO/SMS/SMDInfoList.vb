@@ -1,15 +1,27 @@
-' velvatix.BO SMS: SMDInfoList as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+' velvatix.BO SMS: SMDInfoList, the stored SMS commands.
 
 Namespace BO.SMS
 
+    ''' <summary>The SMS commands: data-store table SMD (SmdCode, Descriptn, MsgText).</summary>
     Partial Public Class SMDInfoList
-        Inherits List(Of Object)
+        Inherits RecordList(Of SMDInfo)
 
         Public Sub New()
         End Sub
 
-        Public Shared Function GetSMDInfo(ParamArray args As Object()) As Object
-            Throw New NotImplementedException("SMDInfoList.GetSMDInfo: get smdinfo")
+        Protected Overrides ReadOnly Property TableName As String
+            Get
+                Return "SMD"
+            End Get
+        End Property
+
+        ''' <summary>The stored SMS command of that code.</summary>
+        Public Shared Function GetSMDInfo(pSmdCode As String) As SMDInfo
+            Dim l As New SMDInfoList
+            l.Load()
+            Dim info = l.FirstOrDefault(Function(s) String.Equals(s.SmdCode, pSmdCode, StringComparison.OrdinalIgnoreCase))
+            If info Is Nothing Then Throw New ArgumentException(String.Format("SMS command {0} does not exist.", pSmdCode))
+            Return info
         End Function
     End Class
 
