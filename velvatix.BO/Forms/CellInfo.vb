@@ -104,7 +104,7 @@ Namespace BO.Forms
         End Function
 
         ''' <summary>The kind of editor (the UI's CtrlType value: 0 none/text, 1 check box, 7 combo, 10 label...).</summary>
-        Public Function ControlType(ParamArray args As Object()) As Object
+        Public Function ControlType() As Integer
             Return _controlType
         End Function
         Public _controlType As Integer
@@ -171,7 +171,7 @@ Namespace BO.Forms
 
         Public Property ItemDic As Object
 
-        ''' <summary>The values a lookup offers (the validation list), or Nothing.</summary>
+        ''' <summary>The values a lookup offers (the validation list as LOOKUPInfo), or Nothing.</summary>
         Public Property Items As Object()
 
         Public Property LookupCode As String = String.Empty
