@@ -51,7 +51,7 @@ if [ -z "${DISPLAY:-}" ]; then
   export DISPLAY=:$n
   Xvfb "$DISPLAY" -screen 0 1280x900x24 -nolisten tcp &
   pids+=($!)
-  sleep 1
+  for _ in $(seq 50); do [ -S /tmp/.X11-unix/X$n ] && break; sleep 0.2; done
 fi
 
 if [ "${1:-}" = publisher ]; then

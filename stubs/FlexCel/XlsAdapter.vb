@@ -67,13 +67,18 @@ Namespace FlexCel.XlsAdapter
         Public Sub Save(pFileName As String)
             If File.Exists(pFileName) AndAlso Not AllowOverwritingFiles Then Throw New IOException("File already exists: " & pFileName)
             Using _fs = File.Create(pFileName)
-                _xl.SaveAs(_fs)
+                Save(_fs)
             End Using
             ActiveFileName = pFileName
         End Sub
 
+        ''' <summary>ClosedXML reads its parts again from the stream it last saved to, so it saves to a stream of its
+        ''' own that stays open, copied to the target.</summary>
         Public Sub Save(pStream As Stream)
-            _xl.SaveAs(pStream)
+            Dim _own As New MemoryStream
+            _xl.SaveAs(_own)
+            _own.Position = 0
+            _own.CopyTo(pStream)
         End Sub
 
 #Region "Sheets"

@@ -3,14 +3,15 @@ Imports System.Reflection
 ''' <summary>
 ''' Builds the part (UCBase) a command opens: a part class of this library whose name is the command's shortcut
 ''' (e.g. "TransferInUC", "DDBUC", "PDFViewUC"), the short names the program uses ("TIUC", "DDB", "DDBL", "VOCA",
-''' "WFTQ", "FORMS", the imports' "ADHI" and "WOI", and the home tiles' "Language", "Skin", "Image"), or BOEditUC for a
+''' "WFTQ", "FORMS", the imports' "ADHI" and "WOI", the form actions' "UserForm" and "PBSFORM", and the home tiles'
+''' "Language", "Skin", "Image"), or BOEditUC for a
 ''' business object shortcut "velvatix.bo.&lt;Class&gt;". An unknown command gives an ErrorUC that says so.
 ''' </summary>
 Public NotInheritable Class UCPartFactory
     Private Shared ReadOnly _aliases As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase) From {
         {"TIUC", "TransferInUC"}, {"DDB", "DDBUC"}, {"DDBL", "DashboardGalleryUC"}, {"VOCA", "VOCAQUC"},
         {"WFTQ", "WFTQUC"}, {"FORMS", "FORMQUC"}, {"Language", "LanguageUC"}, {"Skin", "SkinUC"}, {"Image", "ImageViewUC"},
-        {"ADHI", "ADHIUC"}, {"WOI", "WOIUC"}}
+        {"ADHI", "ADHIUC"}, {"WOI", "WOIUC"}, {"UserForm", "FORMUC"}, {"PBSFORM", "FORMUC"}}
     Private Shared _parts As Dictionary(Of String, Type)
 
     Private Sub New()

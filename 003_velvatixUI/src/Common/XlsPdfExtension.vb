@@ -22,7 +22,8 @@ Public Module XlsPdfExtension
         For r = top To bottom
             Dim cells As New List(Of String)
             For c = left To right
-                cells.Add(Convert.ToString(xls.GetCellValue(r, c)))
+                Dim v = xls.GetCellValue(r, c)
+                cells.Add(Convert.ToString(If(TypeOf v Is FlexCel.Core.TFormula, CType(v, FlexCel.Core.TFormula).Result, v)))
             Next
             lines.Add(String.Join("  ", cells).TrimEnd())
         Next

@@ -12,7 +12,7 @@ Namespace Extensions
 Public Module ExcelExtensions
     ''' <summary>
     ''' Sends the workbook to the target: "Print", "Preview", "Report", "Excel"/"ExcelF" or
-    ''' "SaveAsPdf"/"Pdf". Any other target does nothing. A Nothing workbook is ignored. Errors are
+    ''' "SaveAsPdf"/"Pdf" or "Word". Any other target does nothing. A Nothing workbook is ignored. Errors are
     ''' logged and shown as an alert on the UCBase that holds ctr.
     ''' </summary>
     <System.Runtime.CompilerServices.Extension()> _
@@ -67,6 +67,8 @@ Public Module ExcelExtensions
                 Case "SaveAsPdf", "Pdf"
                     Dim uc = GetParent(Of UCBase)(ctr)
                     OutputAsPdf(_xls, uc, templatecode, OutputRange)
+                Case "Word"
+                    SaveAsWord(_xls, GetParent(Of UCBase)(ctr), templatecode)
 
             End Select
 #End Region

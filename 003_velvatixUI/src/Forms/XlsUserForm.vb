@@ -607,7 +607,7 @@ Public Class XlsUserForm
                 xls.OutputXls(Me, info.PbfCode, info.FormRange, Target)
             Case "Excel", "ExcelF"
                 Dim outfn = FlexcelRepository.GetReportFileNameWithTimeStamp($"{info.PbfCode}#{info.FormRange}", False)
-                IO.File.WriteAllBytes(outfn, Convert.FromBase64String(GetXLS(False).SerializeXls())) 'the stand-in's workbook reads its last saved stream again: not a closed file
+                GetXLS(False).Save(outfn)
                 Dim m = Me.GetParent(Of UCBase)()
                 If Not m Is Nothing Then
                     m.Alert(velvatixCmdArgs.NewFileAlert(outfn))

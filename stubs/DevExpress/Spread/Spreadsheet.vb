@@ -128,12 +128,16 @@ Namespace DevExpress.Spreadsheet
             End Using
         End Sub
         ''' <summary>Saves as xlsx (ClosedXML writes no xls; every binary format is written as xlsx).</summary>
+        ''' <remarks>ClosedXML reads its parts again from the stream it last saved to: it saves to a stream of its own.</remarks>
         Public Sub SaveDocument(pStream As Stream, pFormat As DocumentFormat) Implements IWorkbook.SaveDocument
-            _xl.SaveAs(pStream)
+            Dim _own As New MemoryStream
+            _xl.SaveAs(_own)
+            _own.Position = 0
+            _own.CopyTo(pStream)
         End Sub
         Public Sub SaveDocument(pFileName As String, Optional pFormat As DocumentFormat = DocumentFormat.OpenXml) Implements IWorkbook.SaveDocument
             Using _fs = File.Create(pFileName)
-                _xl.SaveAs(_fs)
+                SaveDocument(_fs, pFormat)
             End Using
         End Sub
 
