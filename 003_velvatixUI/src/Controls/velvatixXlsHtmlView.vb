@@ -50,6 +50,7 @@ Partial Public Class velvatixXlsHtmlView
             Dim sp = velvatix.BO.FlexcelRepository.GetReportHtmFileNameWithTimeStamp(idValue)
             My.Computer.FileSystem.WriteAllText(sp, lnkHtm, False)
 
+            If XlsHtmlTableView.Needed Then XlsHtmlTableView.ShowOver(WebBrowser1, lnkHtm, Sub(u) WebBrowser1_Navigated(WebBrowser1, New System.Windows.Forms.WebBrowserNavigatingEventArgs(u, "")))
             Me.WebBrowser1.Url = (New Uri(sp))
         Catch ex As Exception
             velvatix.Helper.TextLogger.Log(ex)

@@ -81,7 +81,7 @@ Partial Public Class ExcelGadget
         Dim theTemplate = MyTemplate()
 
         Dim theXls2Htm As New velvatix.BO.Xls2Htm(_xls, theTemplate)
-        Dim htmStr = theXls2Htm.BuildHtmlForm(_displayRange)
+        Dim htmStr = theXls2Htm.BuildHtmlForm(Me.DataRange)
 
         '- replace all images from tag <img src='somedir\mydir\..\Images
         htmStr = System.Text.RegularExpressions.Regex.Replace(htmStr, "\<img src\=\'[^\s]+\/Images\/", "<img src='Images/")
@@ -101,6 +101,7 @@ Partial Public Class ExcelGadget
 
         ' False overwrites the file rather than appending to it.
         My.Computer.FileSystem.WriteAllText(velvatixReports_Html, htmStr, False)
+        If Global.velvatix.UI.Controls.XlsHtmlTableView.Needed Then Global.velvatix.UI.Controls.XlsHtmlTableView.ShowOver(WebBrowser1, htmStr, Sub(u) WebBrowser1_Navigated(WebBrowser1, New WebBrowserNavigatingEventArgs(u, "")))
         ' Setting Url triggers DocumentCompleted, which reapplies zoom and scroll bars.
         WebBrowser1.Url = New Uri(velvatixReports_Html)
     End Sub
