@@ -49,7 +49,8 @@ Namespace BO.Gadget
             End Get
         End Property
 
-#Region "Parameters P0..P10, L0..L9"
+#Region "Parameters P0..P10, L1"
+        ' Setting a parameter (the settings panel binds to them) changes the variable as UpdateVariables does.
         Private Function GetVar(n As String) As String
             Dim v As String = Nothing
             Return If(_variables.TryGetValue(n, v), v, String.Empty)
@@ -62,7 +63,7 @@ Namespace BO.Gadget
                 Return GetVar("P0")
             End Get
             Set(value As String)
-                SetVar("P0", value)
+                UpdateVariables("P0", value, False)
             End Set
         End Property
         Public Property P1 As String
@@ -70,7 +71,7 @@ Namespace BO.Gadget
                 Return GetVar("P1")
             End Get
             Set(value As String)
-                SetVar("P1", value)
+                UpdateVariables("P1", value, False)
             End Set
         End Property
         Public Property P2 As String
@@ -78,7 +79,7 @@ Namespace BO.Gadget
                 Return GetVar("P2")
             End Get
             Set(value As String)
-                SetVar("P2", value)
+                UpdateVariables("P2", value, False)
             End Set
         End Property
         Public Property P3 As String
@@ -86,7 +87,7 @@ Namespace BO.Gadget
                 Return GetVar("P3")
             End Get
             Set(value As String)
-                SetVar("P3", value)
+                UpdateVariables("P3", value, False)
             End Set
         End Property
         Public Property P4 As String
@@ -94,7 +95,7 @@ Namespace BO.Gadget
                 Return GetVar("P4")
             End Get
             Set(value As String)
-                SetVar("P4", value)
+                UpdateVariables("P4", value, False)
             End Set
         End Property
         Public Property P5 As String
@@ -102,7 +103,7 @@ Namespace BO.Gadget
                 Return GetVar("P5")
             End Get
             Set(value As String)
-                SetVar("P5", value)
+                UpdateVariables("P5", value, False)
             End Set
         End Property
         Public Property P6 As String
@@ -110,7 +111,7 @@ Namespace BO.Gadget
                 Return GetVar("P6")
             End Get
             Set(value As String)
-                SetVar("P6", value)
+                UpdateVariables("P6", value, False)
             End Set
         End Property
         Public Property P7 As String
@@ -118,7 +119,7 @@ Namespace BO.Gadget
                 Return GetVar("P7")
             End Get
             Set(value As String)
-                SetVar("P7", value)
+                UpdateVariables("P7", value, False)
             End Set
         End Property
         Public Property P8 As String
@@ -126,7 +127,7 @@ Namespace BO.Gadget
                 Return GetVar("P8")
             End Get
             Set(value As String)
-                SetVar("P8", value)
+                UpdateVariables("P8", value, False)
             End Set
         End Property
         Public Property P9 As String
@@ -134,7 +135,7 @@ Namespace BO.Gadget
                 Return GetVar("P9")
             End Get
             Set(value As String)
-                SetVar("P9", value)
+                UpdateVariables("P9", value, False)
             End Set
         End Property
         ''' <summary>The selection list variable: values joined by "|" (select/unselect commands edit it).</summary>
@@ -143,7 +144,7 @@ Namespace BO.Gadget
                 Return GetVar("L1")
             End Get
             Set(value As String)
-                SetVar("L1", value)
+                UpdateVariables("L1", value, False)
             End Set
         End Property
         Public Property P10 As String
@@ -151,7 +152,7 @@ Namespace BO.Gadget
                 Return GetVar("P10")
             End Get
             Set(value As String)
-                SetVar("P10", value)
+                UpdateVariables("P10", value, False)
             End Set
         End Property
 #End Region

@@ -9,8 +9,9 @@ Namespace BO
 
     ''' <summary>
     ''' Fills a report template (FlexcelRepository.GetTemplateName) with data, as FlexCel reports do: a named range
-    ''' "__Table__" is repeated once per record of the table of that name, its &lt;#Table.Column&gt; tags taking the
-    ''' record's values; a tag &lt;#Name&gt; anywhere takes the value of that variable. A table that no range of the template
+    ''' "__Table__" is repeated once per record of the table of that name (of the data, else of the query definition of
+    ''' that name filtered by the variables), its &lt;#Table.Column&gt; tags taking the record's values; a tag &lt;#Name&gt;
+    ''' anywhere takes the value of that variable. A table that no range of the template
     ''' takes (or every table, when the template has no file) is written on a sheet of its own: its columns' names in
     ''' row 1, its rows under them, the whole named after the table (a query's rows are named after the query id).
     ''' </summary>
@@ -149,7 +150,12 @@ Namespace BO
                 Dim bands = Enumerable.Range(1, xls.NamedRangeCount).Select(Function(i) xls.GetNamedRange(i).Name).Where(Function(n) Regex.IsMatch(n, "^__\w+__$")).ToList()
                 For Each band In bands
                     Dim t = data.FirstOrDefault(Function(x) String.Equals("__" & x.TableName & "__", band, StringComparison.OrdinalIgnoreCase))
-                    If t IsNot Nothing Then placed.Add(t)
+                    If t IsNot Nothing Then
+                        placed.Add(t)
+                    ElseIf SQLBuilder.QD.GetQD(band.Trim("_"c)) IsNot Nothing Then
+                        ' a band named after a query definition takes its rows, filtered by the variables
+                        t = Tables(SQLBuilder.QD.GetQD(band.Trim("_"c)), vars)(0)
+                    End If
                     FillBand(xls, FindName(xls, band), t)
                 Next
             End If
@@ -216,12 +222,17 @@ Namespace BO
         End Sub
 
         ''' <summary>The variables a report needs: the &lt;#Name&gt; tags of its template file and the [Name] placeholders in the
-        ''' filters of the query definition the template is named after.</summary>
+        ''' filters of the query definitions the template and its bands are named after.</summary>
         Public Shared Function GetDesignTimeVariables(pTemplate As String) As Dictionary(Of String, String)
             Dim res As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
             Dim fn = FlexcelRepository.GetTemplateName(pTemplate)
+            Dim queries As New List(Of SQLBuilder.QD) From {SQLBuilder.QD.GetQD(pTemplate)}
             If File.Exists(fn) Then
-                ForEachCell(New XlsFile(fn, True), Sub(s, r, c, v)
+                Dim xls As New XlsFile(fn, True)
+                For i = 1 To xls.NamedRangeCount
+                    If Regex.IsMatch(xls.GetNamedRange(i).Name, "^__\w+__$") Then queries.Add(SQLBuilder.QD.GetQD(xls.GetNamedRange(i).Name.Trim("_"c)))
+                Next
+                ForEachCell(xls, Sub(s, r, c, v)
                                                        If TypeOf v Is String Then
                                                            For Each m As Match In VariableTag.Matches(CStr(v))
                                                                res(m.Groups(1).Value) = String.Empty
@@ -229,10 +240,10 @@ Namespace BO
                                                        End If
                                                    End Sub)
             End If
-            Dim q = SQLBuilder.QD.GetQD(pTemplate)
-            If q Is Nothing Then Return res
-            For Each m As Match In Regex.Matches(String.Join(";", q.Filters), "\[(\w+)\]")
-                res(m.Groups(1).Value) = String.Empty
+            For Each q In queries.Where(Function(x) x IsNot Nothing)
+                For Each m As Match In Regex.Matches(String.Join(";", q.Filters), "\[(\w+)\]")
+                    res(m.Groups(1).Value) = String.Empty
+                Next
             Next
             Return res
         End Function

@@ -1,4 +1,4 @@
-' velvatix.BO core: SimpleInfo as its callers in velvatix.UI use it; members that no job reaches yet say what they are for.
+' velvatix.BO core: SimpleInfo, an entry known by its code only (a workbook's name, a mapping group).
 
 Namespace BO
 
@@ -7,7 +7,7 @@ Namespace BO
         Public Sub New()
         End Sub
 
-        Public Property Code As Object
+        Public Property Code As String
     End Class
 
 End Namespace

@@ -121,6 +121,8 @@ Public Class DDBUC
         root.RegisterFixedItemType(GetType(MapGadgetLayoutItem))
 
         root.RegisterUserCustomizatonForm(GetType(DDBLayout))
+        ' The customization form edits the gadgets through the property wrappers registered above.
+        root.OptionsCustomizationForm.ShowPropertyGrid = True
         ' Registration comes before RestoreLayout, so these item types are already known when the
         ' saved layout is read.
         RestoreLayout()

@@ -238,6 +238,8 @@ Public Class DashboardGalleryUC : Inherits velvatix.UI.UCBase
         _gallery.GalleryControl1.Gallery.Appearance.ItemCaptionAppearance.Hovered.TextOptions.HAlignment = _gallery.GalleryControl1.Gallery.Appearance.ItemCaptionAppearance.Normal.TextOptions.HAlignment
         _gallery.GalleryControl1.Gallery.Appearance.ItemDescriptionAppearance.Hovered.TextOptions.HAlignment = _gallery.GalleryControl1.Gallery.Appearance.ItemDescriptionAppearance.Normal.TextOptions.HAlignment
         _gallery.GalleryControl1.Gallery.AllowMarqueeSelection = False
+        ' The caption appearances set in New are for the items' texts (page and description), so they are shown.
+        _gallery.GalleryControl1.Gallery.ShowItemText = True
         _gallery.GalleryControl1.Gallery.CheckSelectedItemViaKeyboard = True
         _gallery.GalleryControl1.Gallery.ItemCheckMode = DevExpress.XtraBars.Ribbon.Gallery.ItemCheckMode.SingleCheck
         _gallery.GalleryControl1.Gallery.Orientation = Orientation.Vertical

@@ -43,7 +43,7 @@ Public Class GadgetLayoutItem
             value = Nz(value, String.Empty)
             ' Only a real change refreshes the gadget. Assigning the same text, or Nothing when
             ' the field is already empty, does nothing.
-            If Not _template.Equals(value) Then
+            If Not String.Equals(_template, value) Then
                 _template = value
                 OnTemplateChanged()
             End If
@@ -55,7 +55,7 @@ Public Class GadgetLayoutItem
         End Get
         Set(ByVal value As String)
             value = Nz(value, String.Empty)
-            If Not _displayRange.Equals(value) Then
+            If Not String.Equals(_displayRange, value) Then
                 _displayRange = value
                 ' Both fields are pushed together, so changing either one refreshes the gadget
                 ' with the current pair.
@@ -79,7 +79,7 @@ Public Class GadgetLayoutItem
         End Get
         Set(ByVal value As String)
             value = Nz(value, String.Empty)
-            If Not _template.Equals(value) Then
+            If Not String.Equals(_template, value) Then
                 _template = value
             End If
         End Set
