@@ -1,0 +1,223 @@
+Imports System.IO
+Imports FlexCel.Core
+Imports FlexCel.XlsAdapter
+Imports velvatix.BO
+Imports velvatix.BO.Gadget
+Imports velvatix.BO.SQLBuilder
+Imports velvatix.Helper
+Imports velvatix.Helper.Context
+Imports velvatix.UI
+Imports velvatix.UI.Dashboard
+
+''' <summary>A dashboard on a report template: its ranges filled from a query, its parameters, its outputs.</summary>
+<Collection("store")>
+Public Class DashOutputTests
+    Implements IDisposable
+
+    Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "vdout_" & Guid.NewGuid().ToString("N"))
+
+    Public Sub New()
+        StoreSettings.DataFolder = Folder
+        FileRepository.UserDataFolder = Path.Combine(Folder, "user")
+        velvatixContext.CurrentUserCode = "ANNA"
+        velvatixContext.CurrentBECode = "BE1"
+    End Sub
+
+    ''' <summary>A shell that records what a part sends and alerts.</summary>
+    Private Class Host
+        Implements IContainerHost
+        Public ReadOnly Sent As New List(Of velvatixCmdArgs)
+        Public ReadOnly Alerts As New List(Of velvatixCmdArgs)
+        Public Sub LaunchCmd(pActivator As DevExpress.XtraBars.Docking2010.Views.WindowsUI.BaseTile) Implements IContainerHost.LaunchCmd
+        End Sub
+        Public Sub LaunchCmd(CmdArgs As velvatixCmdArgs, Optional FormClosingHandler As FormClosingEventHandler = Nothing) Implements IContainerHost.LaunchCmd
+            Sent.Add(CmdArgs)
+        End Sub
+        Public Sub Alert(Args As velvatixCmdArgs) Implements IContainerHost.Alert
+            Alerts.Add(Args)
+        End Sub
+        Public Sub PartClose(part As DevExpress.XtraBars.Docking2010.Views.WindowsUI.IContentContainer) Implements IContainerHost.PartClose
+        End Sub
+        Public Function FindPart(CmdArgs As velvatixCmdArgs) As UCBase Implements IContainerHost.FindPart
+            Return Nothing
+        End Function
+    End Class
+
+    Private ReadOnly Shell As New Host
+
+    Private Function Open(pCmd As String) As DDBUC
+        Dim part = CType(UCPartFactory.GetPart(velvatixCmdArgs.NewArgsFromURLLink(pCmd)), DDBUC)
+        part.WireUpTo(Shell)
+        Dim f As New Form With {.ShowInTaskbar = False, .Size = New Size(900, 700)}
+        part.Dock = DockStyle.Fill
+        f.Controls.Add(part)
+        f.Show()
+        Application.DoEvents()
+        Return part
+    End Function
+
+    Private Shared Function Find(Of T As Control)(pParent As Control) As T
+        For Each c As Control In pParent.Controls
+            If TypeOf c Is T Then Return CType(c, T)
+            Dim f = Find(Of T)(c)
+            If f IsNot Nothing Then Return f
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' Data SALES, query SALES (Region=[P1]), template SALESREP (title with &lt;#P1&gt;, band __SALES__ under a header,
+    ''' range SalesTable over both) and dashboard 0001 with a grid gadget on SalesTable that watches P1.
+    ''' </summary>
+    Private Function SalesReport(Optional pLink As String = "phoebus://DDB?id=0001") As DDBUC
+        Dim t As New DataTable("SALES")
+        t.Columns.Add("Region") : t.Columns.Add("Amount")
+        t.Rows.Add("EAST", "10") : t.Rows.Add("WEST", "20") : t.Rows.Add("EAST", "30")
+        DataStore.Save(t)
+        Dim q As New DataTable("QD")
+        q.Columns.Add("QdId") : q.Columns.Add("Source") : q.Columns.Add("Filters")
+        q.Rows.Add("SALES", "SALES", "Region=[P1]")
+        DataStore.Save(q)
+        Dim x As New XlsFile(True)
+        x.SetCellValue(1, 1, "Sales of <#P1>")
+        x.SetCellValue(3, 1, "Region") : x.SetCellValue(3, 2, "Amount")
+        x.SetCellValue(4, 1, "<#SALES.Region>") : x.SetCellValue(4, 2, "<#SALES.Amount>")
+        x.SetNamedRange(New TXlsNamedRange("__SALES__", 1, 4, 1, 4, 2))
+        x.SetNamedRange(New TXlsNamedRange("SalesTable", 1, 3, 1, 4, 2))
+        x.Save(FlexcelRepository.GetTemplateName("SALESREP"))
+        Dim d = DDB.BlankDDB()
+        d.DdbPage = "0001" : d.Description = "Sales" : d.P1 = "EAST"
+        Call New RFMSCRepository("GA4").SaveToRepositoryWithLookup("G1", New XElement("Gadget", New XElement("ExcelTemplate", "SALESREP"),
+            New XElement("DisplayRange", "SalesTable"), New XElement("P1", True)).ToString(), False, "ANNA")
+        d._gadgets("itemG1") = New ChildGadget With {.GadgetId = "G1", .GadgetType = GetType(GridGadget).ToString}
+        d.Save()
+        Return Open(pLink)
+    End Function
+
+    ''' <summary>The control of that type on a window the dashboard's form owns (its flyouts).</summary>
+    Private Shared Function Popup(Of T As Control)(pDashboard As DDBUC) As T
+        Return Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Owner Is pDashboard.FindForm()).Select(Function(f) Find(Of T)(f)).FirstOrDefault(Function(x) x IsNot Nothing)
+    End Function
+
+    Private Shared Function Rows(pDashboard As DDBUC) As String
+        Dim dt = CType(Find(Of DevExpress.XtraGrid.GridControl)(pDashboard.MyGadgets().OfType(Of GridGadget)().Single()).DataSource, DataTable)
+        Return String.Join(",", dt.Rows.Cast(Of DataRow)().Select(Function(r) r(0) & r(1)))
+    End Function
+
+    <Fact>
+    Public Sub Template_range_is_filled_from_the_query_with_the_dashboard_variables()
+        Dim d = SalesReport()
+        Assert.Equal("EAST10,EAST30", Rows(d))
+        Assert.Equal("Sales of EAST", Convert.ToString(d.GetCachedXLS()("SALESREP").GetCellValue(1, 1, 1)))
+        d.RunURLCommand("P1", "WEST")
+        Assert.Equal("WEST20", Rows(d))
+    End Sub
+
+    <Fact>
+    Public Sub A_link_with_other_L_variables_opens_the_dashboard()
+        Dim d = SalesReport("phoebus://DDB?id=0001&L2=x&L1=A|B&P1=WEST")
+        Assert.Equal("A|B", d.MyDDB.L1)
+        Assert.Equal("WEST20", Rows(d))
+    End Sub
+
+    <Fact>
+    Public Sub Parameters_changed_in_the_settings_panel_refresh_the_watching_gadgets()
+        Dim d = SalesReport()
+        d.LaunchAction("Parameters")
+        Dim s = Popup(Of DDBSettings)(d)
+        d.MyDDB.P1 = "WEST"
+        CType(s.Controls.Find("btnClose", True).Single(), DevExpress.XtraEditors.SimpleButton).PerformClick()
+        Application.DoEvents()
+        Assert.Equal("WEST20", Rows(d))
+    End Sub
+
+    <Fact>
+    Public Sub Gadget_parameters_open_from_the_settings_panel()
+        Dim d = SalesReport()
+        d.LaunchAction("Parameters")
+        Dim s = Popup(Of DDBSettings)(d)
+        CType(s.Controls.Find("btnGadgets", True).Single(), DevExpress.XtraEditors.SimpleButton).PerformClick()
+        Application.DoEvents()
+        Dim p = Popup(Of GadgetParameters)(d)
+        Assert.True(p IsNot Nothing AndAlso p.Visible)
+    End Sub
+
+    <Fact>
+    Public Sub Excel_Pdf_and_Template_give_one_file_per_template()
+        Dim d = SalesReport()
+        d.LaunchAction("Excel")
+        d.LaunchAction("Pdf")
+        d.LaunchAction("Template")
+        Dim files = Shell.Alerts.Select(Function(a) a.GetDefaultParameter()).ToList()
+        Assert.Equal(3, files.Count)
+        Assert.EndsWith(".xlsx", files(0))
+        Assert.Equal("EAST", Convert.ToString(New XlsFile(files(0)).GetCellValue(1, 4, 1)))
+        Assert.StartsWith("%PDF", File.ReadAllText(files(1)))
+        Assert.Equal(FlexcelRepository.GetTemplateName("SALESREP"), files(2))
+    End Sub
+
+    <Fact>
+    Public Sub Preview_opens_the_pdf_of_the_template()
+        Dim d = SalesReport()
+        d.LaunchAction("Preview")
+        Dim sent = Shell.Sent.Single()
+        Assert.Equal("PDFViewUC", sent.ShortCut)
+        Assert.True(File.Exists(sent.GetDefaultParameter()))
+    End Sub
+
+    ' ---- the rules under the outputs
+
+    <Fact>
+    Public Sub A_band_without_records_empties_its_tags_and_a_band_with_records_grows_its_range()
+        SalesReport().Dispose()
+        Dim x As XlsFile = Nothing
+        FlexelReporter.CreateReportInMemory(x, New List(Of DataTable), "SALESREP", New Dictionary(Of String, String) From {{"P1", "NORTH"}})
+        Assert.Null(x.GetCellValue(1, 4, 1))
+        Dim all As XlsFile = Nothing
+        FlexelReporter.CreateReportInMemory(all, QD.GetQD("SALES"), "SALESREP", Nothing)
+        Dim r = Enumerable.Range(1, all.NamedRangeCount).Select(Function(i) all.GetNamedRange(i)).Single(Function(n) n.Name = "SalesTable")
+        Assert.Equal(3 + 3, r.Bottom)
+    End Sub
+
+    <Fact>
+    Public Sub Query_links_and_formulas_of_the_program_become_hyperlinks()
+        Dim x As New XlsFile(True)
+        x.SetCellValue(1, 1, "West|lanletec://P1?id=WEST")
+        x.SetCellValue(1, 2, New TFormula("=PadLeft(""7"",3,""0"")"))
+        FlexelReporter.ConvertNavigationTag2Hyperlink(x)
+        FlexelReporter.ConvertXLBFormular2Hyperlink(x, "lanletec://ANALYSERUI")
+        Dim htm = New Xls2Htm(x, "T").BuildHtmlForm("")
+        Assert.Contains("<a href=""lanletec://P1?id=WEST"">West</a>", htm)
+        Assert.Contains("<a href=""lanletec://ANALYSERUI?formula=%3DPadLeft", htm)
+    End Sub
+
+    <Fact>
+    Public Sub A_saved_user_query_keeps_only_fixed_and_forced_filters_of_the_current_one()
+        Dim q As New QD With {.QdId = "SALES", .Source = "SALES"}
+        q.AddFilter("!Region=EAST")
+        q.AddFilter("Amount=10")
+        Call New RFMSCRepository().SaveToRepository("ANNA_1", Compressor.Compress(q.ToXElement("", "").ToString), False)
+        Dim saved = QDFactory.Load_Query("ANNA_1")
+        Assert.Equal({"!Region=EAST", "Amount=10"}, saved.Filters.Select(Function(f) f.ToString()).ToArray())
+        saved.RemoveNoncriticalFilters()
+        Assert.Equal({"!Region=EAST"}, saved.Filters.Select(Function(f) f.ToString()).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub Word_report_fills_the_variables_and_lists_the_rows()
+        SalesReport().Dispose()
+        File.WriteAllText(Path.Combine(FlexcelRepository.GetTemplateFolder(), "SALESREP.rtf"), "{\rtf1 Region <#P1>\par <#SALES>}")
+        Dim fn = RtfReporter.CreateReport(QD.GetQD("SALES"), "SALESREP", New Dictionary(Of String, String) From {{"P1", "EAST"}})
+        Dim rtf = File.ReadAllText(fn)
+        Assert.Equal(RtfRepository.GetReportFileName("SALESREP"), fn)
+        Assert.Contains("Region EAST\par \b Region\tab Amount\b0\par EAST\tab 10\par EAST\tab 30\par }", rtf)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        FileRepository.UserDataFolder = Nothing
+        Try
+            Directory.Delete(Folder, True)
+        Catch ex As IOException
+        End Try
+    End Sub
+End Class
