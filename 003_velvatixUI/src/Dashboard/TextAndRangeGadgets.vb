@@ -123,6 +123,13 @@ Namespace Dashboard
         End Sub
 
         Private Sub LoadRange()
+            ' With a chart gadget of the dashboard chosen, the range control shows that chart and its range is what the chart shows.
+            Dim chart = If(String.IsNullOrEmpty(_chartGadget) OrElse MyDashboard() Is Nothing, Nothing, MyDashboard.GetChartGadgetById(_chartGadget))
+            If chart IsNot Nothing Then
+                _keys = New List(Of String)
+                RangeControl1.Client = chart.ChartControl1
+                Return
+            End If
             Dim data As New Dictionary(Of String, Decimal)
             Dim dt = ReadData(Me.DataRange, False)
             If dt IsNot Nothing AndAlso dt.Columns.Count >= 2 Then
@@ -138,10 +145,10 @@ Namespace Dashboard
         End Sub
 
         Private Sub RangeControl1_RangeChanged(sender As Object, e As RangeControlRangeEventArgs)
-            If String.IsNullOrEmpty(_rangeCommand) OrElse _keys.Count = 0 Then Return
-            Dim i1 = Math.Max(0, Math.Min(_keys.Count - 1, CInt(Val(e.Range.Minimum))))
-            Dim i2 = Math.Max(0, Math.Min(_keys.Count - 1, CInt(Val(e.Range.Maximum))))
-            PrepareAndRunCommand(_rangeCommand, New Dictionary(Of String, String) From {{"from", _keys(i1)}, {"to", _keys(i2)}})
+            If String.IsNullOrEmpty(_rangeCommand) Then Return
+            ' The sparkline's values are positions in _keys; a chart's values are its arguments.
+            Dim label = Function(v As Object) If(_keys.Count = 0, Convert.ToString(v), _keys(Math.Max(0, Math.Min(_keys.Count - 1, CInt(Val(v))))))
+            PrepareAndRunCommand(_rangeCommand, New Dictionary(Of String, String) From {{"from", label(e.Range.Minimum)}, {"to", label(e.Range.Maximum)}})
         End Sub
 
         Protected Overrides Function SaveSettingsToXML() As XElement

@@ -216,7 +216,7 @@ Namespace DevExpress.XtraCharts
                     top += CInt(sz.Height) + 2
                 End Using
             Next
-            Dim data = Plot()
+            Dim data = ShownPlot()
             If data.Count = 0 Then Return
             Dim colors = If(PaletteRepository.Palettes.ContainsKey(_palette), PaletteRepository.Palettes(_palette), PaletteRepository.Palettes("Default"))
             Dim args = data.SelectMany(Function(d) d.Item3.Select(Function(p) p.Key)).Distinct().ToList()

@@ -210,6 +210,18 @@ Public Class GadgetTests
         Assert.StartsWith("EAST ALL 10 2025" & Environment.NewLine & "WEST ALL 20 2025", Find(Of DevExpress.XtraEditors.LabelControl)(Gadget(Of TextGadget)(d)).Text)
     End Sub
 
+    <Fact>
+    Public Sub A_range_chosen_on_a_chart_narrows_the_chart_and_runs_the_range_command()
+        Dim d = Open(G(GetType(ChartGadget), "_XAxisName=Region", "_Series1=Amount"), G(GetType(RangeControlGadget), "_chartGadget=K0", "_rangeCommand=phoebus://P1?id=[from]:[to]"))
+        Dim range = Find(Of DevExpress.XtraEditors.RangeControl)(Gadget(Of RangeControlGadget)(d))
+        Assert.Same(Find(Of DevExpress.XtraCharts.ChartControl)(Gadget(Of ChartGadget)(d)), range.Client)
+        For Each m In {"OnMouseDown", "OnMouseUp"}
+            Dim x = CInt(range.Width * If(m = "OnMouseDown", 0.3, 0.7))
+            range.GetType().GetMethod(m, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(range, {New MouseEventArgs(MouseButtons.Left, 1, x, 10, 0)})
+        Next
+        Assert.Equal("WEST:NORTH", d.MyDDB.P1)
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Try
             Directory.Delete(Folder, True)
