@@ -60,7 +60,7 @@ Namespace DevExpress.XtraCharts
             Dim data = Plot()
             If data.Count = 0 OrElse data(0).Item3.Count = 0 Then Return
             Dim pts = data(0).Item3, max = Math.Max(1.0E-300, pts.Max(Function(p) Math.Abs(p.Value)))
-            Dim w = Math.Max(1, e.ContentBounds.Width \ pts.Count - 2)
+            Dim w = Math.Max(1, CInt(e.ContentBounds.Width / pts.Count * 0.5))
             For i = 0 To pts.Count - 1
                 Dim h = CInt(Math.Abs(pts(i).Value) / max * (e.ContentBounds.Height - 14))
                 Dim x = e.CalcX(If(pts.Count < 2, 0, i / (pts.Count - 1))) - w \ 2
