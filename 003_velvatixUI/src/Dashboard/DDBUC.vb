@@ -252,9 +252,9 @@ Public Class DDBUC
                     Dim newDDB As DDB = _DDB.CloneDDB(String.Empty)
                     newDDB.Description = String.Format("({0} {1}){2}", SatResourceProxy.ResStr("Copied from"), _DDB.DdbPage, _DDB.Description)
                     newDDB.Save()
-                    Dim FilePath As String = FileRepository.FullLayoutFileName(newDDB.GetLayoutCode)
                     Dim newEle As XElement = SaveLayout_DashboardAndGadgets_ToXml()
-                    My.Computer.FileSystem.WriteAllText(FilePath, newEle.ToString, False)
+                    ' Written where RestoreLayout reads the combined layout (the layout repository).
+                    Call New LayoutRepository().UploadLayout(newDDB.GetLayoutCode, newEle.ToString)
                     ' The new dashboard is opened by its page and entity codes.
                     SendCmd(New velvatixCmdArgs("DDB") With {.ID = newDDB.DdbPage, ._entity = newDDB._DTB}, Nothing)
                 Case "Pin"

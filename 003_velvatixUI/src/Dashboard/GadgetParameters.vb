@@ -27,7 +27,8 @@ Public Class GadgetParameters
 
     Private Sub GadgetParameters_KeyPress(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         If e.KeyCode = Keys.Escape Then
-            Dim par = Parent
+            Dim par = TryCast(Parent, DevExpress.Utils.FlyoutPanel)
+            If par IsNot Nothing Then par.HidePopup()
         End If
     End Sub
     Private Sub GadgetParameters_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load

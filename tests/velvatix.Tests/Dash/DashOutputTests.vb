@@ -143,6 +143,26 @@ Public Class DashOutputTests
     End Sub
 
     <Fact>
+    Public Sub A_gadget_added_in_the_customization_form_is_saved_and_copied()
+        SalesReport().Dispose()
+        Dim d = Open("phoebus://DDB?id=0002")
+        Dim item As New GridGadgetLayoutItem With {.Name = "itemNew"}
+        CType(item, DevExpress.XtraLayout.IFixedLayoutControlItem).OnInitialize()
+        item.Control = CType(item, DevExpress.XtraLayout.IFixedLayoutControlItem).OnCreateControl()
+        Find(Of DevExpress.XtraLayout.LayoutControl)(d).Root.AddItem(item)
+        item.Template = "SALESREP"
+        item.DisplayRange = "SalesTable"
+        d.SaveLayout()
+        velvatixContext.DesignMode = True
+        Try
+            Open("phoebus://DDB?id=0002").LaunchAction("Copy")
+        Finally
+            velvatixContext.DesignMode = False
+        End Try
+        Assert.Equal("EAST10,WEST20,EAST30", Rows(Open("phoebus://DDB?id=0003")))
+    End Sub
+
+    <Fact>
     Public Sub Excel_Pdf_and_Template_give_one_file_per_template()
         Dim d = SalesReport()
         d.LaunchAction("Excel")
