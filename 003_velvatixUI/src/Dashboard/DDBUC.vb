@@ -253,8 +253,9 @@ Public Class DDBUC
                     newDDB.Description = String.Format("({0} {1}){2}", SatResourceProxy.ResStr("Copied from"), _DDB.DdbPage, _DDB.Description)
                     newDDB.Save()
                     Dim newEle As XElement = SaveLayout_DashboardAndGadgets_ToXml()
-                    ' Written where RestoreLayout reads the combined layout (the layout repository).
-                    Call New LayoutRepository().UploadLayout(newDDB.GetLayoutCode, newEle.ToString)
+                    ' Written where RestoreLayout reads the combined layout (the layout repository), as
+                    ' SaveLayout does when the gadgets are layout items (no gadget list to rebuild from).
+                    If newDDB._gadgets.Count = 0 Then Call New LayoutRepository().UploadLayout(newDDB.GetLayoutCode, newEle.ToString)
                     ' The new dashboard is opened by its page and entity codes.
                     SendCmd(New velvatixCmdArgs("DDB") With {.ID = newDDB.DdbPage, ._entity = newDDB._DTB}, Nothing)
                 Case "Pin"
