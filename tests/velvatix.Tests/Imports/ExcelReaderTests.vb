@@ -24,9 +24,22 @@ Namespace ImportParts
             Dim _set = CType(_rd.ReadToDataTable(New Dictionary(Of String, String) From {{"header", "Q12"}, {"detail", "Q12"}}), MasterDetailSet)
             Assert.Equal(2, _set._detail.Rows.Count)
             Assert.Null(_rd.ReadToDataTable(New Dictionary(Of String, String) From {{"range", "none"}}))
+            _xls.SetCellValue(2, 2, 1.5)
+            _rd._readHtmlText = True
+            Assert.Equal("1.5", CType(_rd.ReadToDataTable(New Dictionary(Of String, String) From {{"range", "Q12"}}), DataTable).Rows(0)("Qty"))
             Assert.Equal({"Title"}, _rd.GetNameInfos_FormControl().Select(Function(n) CStr(n.Code)).ToArray())
             Assert.Equal("Lines", _rd.ReadToDictionary(True)("title"))
             Assert.Equal("Lines", _rd.ReadToDictionary_LowerCaseNameRange(New List(Of String) From {"Title", "Missing"}).Single().Value)
+        End Sub
+
+        <Fact>
+        Public Sub MapDataGroups_AreListedAsTheSelectorTakesThem()
+            Dim _xls As New XlsFile(True)
+            _xls.SetCellValue(1, 1, "E1") : _xls.SetCellValue(1, 2, "E2")
+            _xls.SetNamedRange(New TXlsNamedRange("MAP.Staff.EmplCode", 1, 1, 1, 1, 1))
+            _xls.SetNamedRange(New TXlsNamedRange("MAP.Trainees.EmplCode", 1, 1, 2, 1, 2))
+            Dim _groups = New ExcelReader(_xls).GetMapDataGroup
+            Assert.Equal({"Staff", "Trainees"}, _groups.Cast(Of velvatix.Helper.IInfo)().Select(Function(g) g.Code).ToArray())
         End Sub
 
     End Class
