@@ -398,7 +398,10 @@ Public Class TemplateNameRangeConverter
         Else
             ' Each time the drop-down opens, the workbook is opened and its named ranges are
             ' read again. Names are listed in workbook order and are not de-duplicated.
+            Dim existed As Boolean = IO.File.Exists(FlexcelRepository.GetTemplateName(templateCode))
             Dim fileName As String = FlexcelRepository.CreateTemplateIfNotExists(templateCode)
+            ' A template made just now replaces the workbook the dashboard built while there was none.
+            If Not existed Then TryCast(TryCast(context.Instance, BasePropertyGridObjectWrapper)?.WrappedObject, GadgetLayoutItem)?.controlCore?.MyDashboard()?.InvalidateCache()
             Dim rpt As New ExcelReader(fileName)
             Dim names As String() = (From info In rpt.GetNameInfos Select info.Code).ToArray
             Return New StandardValuesCollection(names)

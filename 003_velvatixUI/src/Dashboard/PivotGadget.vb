@@ -170,6 +170,8 @@ Partial Public Class PivotGadget
                 ' refresh.
                 _pivot.SaveCollapsedStateToStream(ms)
                 _pivot.DataSource = dt
+                ' A pivot given its first data here (a template or range just chosen) offers the data's fields.
+                If _pivot.Fields.Count = 0 AndAlso dt IsNot Nothing Then _pivot.RetrieveFields()
                 _pivot.RefreshData()
                 ' Rewind the stream so the state is read from its start.
                 ms.Seek(0, SeekOrigin.Begin)

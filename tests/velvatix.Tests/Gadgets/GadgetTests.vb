@@ -125,6 +125,47 @@ Public Class GadgetTests
     End Sub
 
     <Fact>
+    Public Sub A_pivot_given_a_template_range_in_its_property_grid_offers_the_fields_of_the_range()
+        Dim d = Open(G(GetType(GridGadget)))
+        Dim root = CType(d.Controls.Find("root", True)(0), DevExpress.XtraLayout.LayoutControl)
+        Dim item As New PivotGadgetLayoutItem With {.Name = "itemPivot"}
+        Dim fixedItem = CType(item, DevExpress.XtraLayout.IFixedLayoutControlItem)
+        fixedItem.Owner = root
+        fixedItem.OnInitialize()
+        item.Control = fixedItem.OnCreateControl()
+        root.Root.AddItem(item)
+        Dim p As New PivotGadgetLayoutItemProperties With {.WrappedObject = item}
+        p.Template = "SALES"
+        Assert.Contains("SALES", New TemplateNameRangeConverter().GetStandardValues(New Ctx(p)).Cast(Of Object)().Select(Function(x) Convert.ToString(x)))
+        p.DisplayRange = "SALES"
+        Dim pivot = Find(Of DevExpress.XtraPivotGrid.PivotGridControl)(CType(item.Control, PivotGadget))
+        Assert.Equal({"Region", "Parent", "Amount", "Year"}, pivot.Fields.Cast(Of DevExpress.XtraPivotGrid.PivotGridField)().Select(Function(f) f.FieldName).ToArray())
+    End Sub
+
+    Private Class Ctx
+        Implements System.ComponentModel.ITypeDescriptorContext
+        Private ReadOnly _instance As Object
+        Public Sub New(pInstance As Object)
+            _instance = pInstance
+        End Sub
+        Public ReadOnly Property Container As System.ComponentModel.IContainer Implements System.ComponentModel.ITypeDescriptorContext.Container
+        Public ReadOnly Property Instance As Object Implements System.ComponentModel.ITypeDescriptorContext.Instance
+            Get
+                Return _instance
+            End Get
+        End Property
+        Public ReadOnly Property PropertyDescriptor As System.ComponentModel.PropertyDescriptor Implements System.ComponentModel.ITypeDescriptorContext.PropertyDescriptor
+        Public Sub OnComponentChanged() Implements System.ComponentModel.ITypeDescriptorContext.OnComponentChanged
+        End Sub
+        Public Function OnComponentChanging() As Boolean Implements System.ComponentModel.ITypeDescriptorContext.OnComponentChanging
+            Return True
+        End Function
+        Public Function GetService(serviceType As Type) As Object Implements IServiceProvider.GetService
+            Return Nothing
+        End Function
+    End Class
+
+    <Fact>
     Public Sub Pivot_sums_by_region_and_drills_down_to_the_rows_of_a_cell()
         Dim d = Open(G(GetType(PivotGadget)))
         Dim pivot = Find(Of DevExpress.XtraPivotGrid.PivotGridControl)(Gadget(Of PivotGadget)(d))
