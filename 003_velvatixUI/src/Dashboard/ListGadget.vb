@@ -295,23 +295,25 @@ Partial Public Class ListGadget
     Friend Overrides Sub AssignDataSourceToCmdArgs(ByVal pArgs As velvatixCmdArgs)
         If pArgs Is Nothing Then
         Else
-            Dim dt As New DataTable(Me.GadgetCode)
+            ' The rows keep the list's columns (a row cannot be added to a table of other columns).
+            Dim source As DataTable = TryCast(GridControl1.DataSource, DataTable)
+            Dim dt As DataTable = If(source Is Nothing, New DataTable(Me.GadgetCode), source.Clone())
             Dim selRange As String = pArgs.GetValueByKey("range", String.Empty)
-            If selRange.MatchesRegExp("Y|Selected", True) Then
+            If selRange.MatchesRegExp("^Y$|^Selected$", True) Then
                 'selected records
                 Dim sRows As Integer() = WinExplorerView1.GetSelectedRows()
                 For Each ri As Integer In sRows
                     ' Negative handles are group rows, which have no data row.
                     If ri >= 0 Then
                         Dim dr As DataRow = WinExplorerView1.GetDataRow(ri)
-                        dt.Rows.Add(dr)
+                        dt.ImportRow(dr)
                     End If
                 Next
-            ElseIf selRange.MatchesRegExp("N|UnSelected", True) Then
+            ElseIf selRange.MatchesRegExp("^N$|^UnSelected$", True) Then
                 For i As Integer = 0 To WinExplorerView1.RowCount - 1
                     If Not (WinExplorerView1.IsRowSelected(i)) Then
                         Dim dr As DataRow = WinExplorerView1.GetDataRow(i)
-                        dt.Rows.Add(dr)
+                        dt.ImportRow(dr)
                     End If
                 Next
             Else
