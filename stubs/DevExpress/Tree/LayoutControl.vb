@@ -547,7 +547,7 @@ Namespace DevExpress.XtraLayout.Customization
             ShowInTaskbar = False
             Controls.AddRange({_list, _toggle, _add, _grid, _defaultPanel})
             _list.BringToFront()
-            AddHandler _list.SelectedIndexChanged, Sub() _grid.SelectedObject = If(_list.SelectedItem Is Nothing, Nothing, OwnerControl?.PropertyGridObject(CType(_list.SelectedItem, BaseLayoutItem)))
+            AddHandler _list.SelectedIndexChanged, Sub() _grid.SelectedObject = If(_list.SelectedItem Is Nothing, Nothing, OwnerControl?.PropertyGridObject(CType(_list.SelectedItem, ItemEntry).Item))
             AddHandler _toggle.Click, Sub() ToggleSelected()
             AddHandler _add.SelectionChangeCommitted, Sub() AddFixedItem()
             AddHandler _grid.PropertyValueChanged, Sub() OwnerControl?.RefreshLayout()
