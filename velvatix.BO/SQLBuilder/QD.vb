@@ -42,9 +42,9 @@ Namespace BO.SQLBuilder
             Return QDInfoList.ContainsCode(pQdId, Nothing)
         End Function
 
-        ''' <summary>The rows of the source table matching the filters, with the listed columns.</summary>
+        ''' <summary>The rows of the source table matching the filters, with the listed columns (in that order).</summary>
         Public Function Extract(pWhere As String, pOrderBy As String) As DataTable
-            Dim src = DataStore.Load(Source)
+            Dim src = QDInfoList.Load(Source)
             Dim res = src.Clone()
             res.TableName = QdId
             Dim conds = Filters.Select(Function(f) Regex.Match(QDFilter.Parse(Convert.ToString(f))._expression, "^\s*(\w+)\s*=(.*)$")).Where(Function(m) m.Success AndAlso m.Groups(2).Value.Trim() <> "" AndAlso src.Columns.Contains(m.Groups(1).Value)).
@@ -56,6 +56,10 @@ Namespace BO.SQLBuilder
                 Dim keep = Columns.Split(","c).Select(Function(c) c.Trim()).ToList()
                 For Each c In res.Columns.Cast(Of DataColumn)().Where(Function(x) Not keep.Contains(x.ColumnName)).ToList()
                     res.Columns.Remove(c)
+                Next
+                ' in the order listed
+                For Each c In keep.Where(Function(k) res.Columns.Contains(k)).Select(Function(k, i) New With {.Name = k, .At = i}).ToList()
+                    res.Columns(c.Name).SetOrdinal(c.At)
                 Next
             End If
             Return res

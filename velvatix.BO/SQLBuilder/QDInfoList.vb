@@ -5,8 +5,19 @@ Namespace BO.SQLBuilder
     Partial Public Class QDInfoList
         Inherits List(Of QDinfo)
 
+        ''' <summary>A data-store table; one the program ships with (Seed\&lt;name&gt;.xml, plain XML rows) starts from its seed.</summary>
+        Friend Shared Function Load(pTable As String) As DataTable
+            Dim seed = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Seed", pTable & ".xml")
+            If Not IO.File.Exists(IO.Path.Combine(StoreSettings.DataFolder, pTable & ".xml")) AndAlso IO.File.Exists(seed) Then
+                Dim ds As New DataSet
+                ds.ReadXml(seed)
+                If ds.Tables.Contains(pTable) Then DataStore.Save(ds.Tables(pTable))
+            End If
+            Return DataStore.Load(pTable)
+        End Function
+
         Friend Shared Function Table() As DataTable
-            Dim t = DataStore.Load("QD")
+            Dim t = Load("QD")
             For Each c In {"QdId", "Descriptn", "DAG", "Source", "Columns", "Filters"}
                 If Not t.Columns.Contains(c) Then t.Columns.Add(c)
             Next

@@ -163,6 +163,24 @@ Public Class DashOutputTests
     End Sub
 
     <Fact>
+    Public Sub A_new_user_shows_the_shipped_query_through_the_template_made_for_it()
+        Dim d = Open("phoebus://DDB?id=0001")
+        Dim item As New GridGadgetLayoutItem With {.Name = "itemNew"}
+        CType(item, DevExpress.XtraLayout.IFixedLayoutControlItem).OnInitialize()
+        item.Control = CType(item, DevExpress.XtraLayout.IFixedLayoutControlItem).OnCreateControl()
+        Find(Of DevExpress.XtraLayout.LayoutControl)(d).Root.AddItem(item)
+        item.Template = "EMP"
+        ' the display range drop-down makes the template of a query that has none
+        FlexcelRepository.CreateTemplateIfNotExists("EMP")
+        item.DisplayRange = "EMP"
+        ' the workbook built before the template file was made is dropped by Refresh
+        d.LaunchAction("Refresh")
+        Dim dt = CType(Find(Of DevExpress.XtraGrid.GridControl)(d.MyGadgets().OfType(Of GridGadget)().Single()).DataSource, DataTable)
+        Assert.Equal({"EmpCode", "EmpName", "Nationality"}, dt.Columns.Cast(Of DataColumn)().Select(Function(c) c.ColumnName).ToArray())
+        Assert.Contains(dt.Rows.Cast(Of DataRow)(), Function(r) CStr(r("EmpName")) = "Anna Nguyen")
+    End Sub
+
+    <Fact>
     Public Sub Excel_Pdf_and_Template_give_one_file_per_template()
         Dim d = SalesReport()
         d.LaunchAction("Excel")
