@@ -475,6 +475,8 @@ Public Class DDBUC
             For Each gd In MyGadgets()
                 gd.LoadGadget()
             Next
+            ' The gadgets loaded with the link's values, so those count as applied.
+            MyDDB._dirtyVariables.Clear()
             ALOG.Log("User", "Dashboard", String.Format("Open Dashboard {0}({1})-{2}", _DDB.DdbPage, _DTB, _DDB.Description), "View")
         End If
     End Sub
@@ -1068,6 +1070,8 @@ Public Class DDBUC
     Public Overrides Sub RefreshUCPart()
         MyBase.RefreshUCPart()
         UpdateGadgets()
+        ' As after SetDDBVariables: the next change is compared against a clean set.
+        MyDDB._dirtyVariables.Clear()
     End Sub
 
     Private Sub SetDDBVariables(ByVal variable As String, ByVal Value As String, LazyMode As Boolean)
