@@ -5,7 +5,8 @@ Namespace BO.SQLBuilder
     Partial Public Class QDInfoList
         Inherits List(Of QDinfo)
 
-        ''' <summary>A data-store table; one the program ships with (Seed\&lt;name&gt;.xml, plain XML rows) starts from its seed.</summary>
+        ''' <summary>A data-store table; one the program ships with (Seed\&lt;name&gt;.xml, plain XML rows) starts from its seed, and one
+        ''' written by hand in that plain form is read too.</summary>
         Friend Shared Function Load(pTable As String) As DataTable
             Dim seed = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Seed", pTable & ".xml")
             If Not IO.File.Exists(IO.Path.Combine(StoreSettings.DataFolder, pTable & ".xml")) AndAlso IO.File.Exists(seed) Then
@@ -13,7 +14,14 @@ Namespace BO.SQLBuilder
                 ds.ReadXml(seed)
                 If ds.Tables.Contains(pTable) Then DataStore.Save(ds.Tables(pTable))
             End If
-            Return DataStore.Load(pTable)
+            Try
+                Return DataStore.Load(pTable)
+            Catch ex As InvalidOperationException
+                ' a table written by hand in the plain form of the seeds (rows without a schema)
+                Dim ds As New DataSet
+                ds.ReadXml(IO.Path.Combine(StoreSettings.DataFolder, pTable & ".xml"))
+                Return If(ds.Tables.Contains(pTable), ds.Tables(pTable), New DataTable(pTable))
+            End Try
         End Function
 
         Friend Shared Function Table() As DataTable

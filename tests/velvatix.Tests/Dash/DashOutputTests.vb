@@ -242,6 +242,16 @@ Public Class DashOutputTests
     End Sub
 
     <Fact>
+    Public Sub A_query_and_its_table_written_by_hand_as_plain_rows_are_read()
+        Directory.CreateDirectory(Folder)
+        File.WriteAllText(Path.Combine(Folder, "QD.xml"), "<QDs><QD><QdId>S</QdId><Source>SALES</Source><Filters>Region=[P1]</Filters></QD></QDs>")
+        File.WriteAllText(Path.Combine(Folder, "SALES.xml"), "<S><SALES><Region>EAST</Region><Amount>10</Amount></SALES><SALES><Region>WEST</Region><Amount>20</Amount></SALES></S>")
+        Dim q = QD.GetQD("S")
+        q.DecorateFilters(New Dictionary(Of String, String) From {{"P1", "WEST"}})
+        Assert.Equal("20", q.Extract("", "").Rows.Cast(Of DataRow)().Single()("Amount"))
+    End Sub
+
+    <Fact>
     Public Sub Word_report_fills_the_variables_and_lists_the_rows()
         SalesReport().Dispose()
         File.WriteAllText(Path.Combine(FlexcelRepository.GetTemplateFolder(), "SALESREP.rtf"), "{\rtf1 Region <#P1>\par <#SALES>}")
