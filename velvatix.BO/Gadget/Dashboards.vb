@@ -376,12 +376,14 @@ Namespace BO.Gadget
         Private Sub New()
         End Sub
 
-        ''' <summary>The dashboard a link names ("BE:page" or a page of the given entity); Nothing when there is none.</summary>
+        ''' <summary>The dashboard a link names ("BE:page", a page of the given entity, or the text of its description);
+        ''' Nothing when there is none.</summary>
         Public Shared Function GetDDB_ByLinkText(pLinkText As String, pBE As String) As DDB
             If String.IsNullOrEmpty(pLinkText) Then Return Nothing
             Dim parts = pLinkText.Split(":"c)
             Dim be = If(parts.Length > 1, parts(0), pBE)
-            Return DDB.GetDDB(parts(parts.Length - 1), be)
+            Return If(DDB.GetDDB(parts(parts.Length - 1), be), DDB.AllPages().FirstOrDefault(Function(d) d._DTB = If(pBE, Helper.Context.velvatixContext.CurrentBECode) AndAlso
+                String.Equals(d.Description, pLinkText, StringComparison.OrdinalIgnoreCase)))
         End Function
 
         Public Shared Function ContainsCode(pBE As String, pPage As String, ByRef pInfo As DDBInfo) As Boolean

@@ -63,6 +63,14 @@ Public Class DashGalleryTests
         Assert.Equal("Finance:0001,0002", Shown(g))
     End Sub
 
+    <Fact>
+    Public Sub A_link_with_a_dashboard_description_opens_that_dashboard()
+        Page("0001", "Finance")
+        Page("0002", "Finance")
+        Dim d = Assert.IsType(Of DDBUC)(UCPartFactory.GetPart(velvatixCmdArgs.NewArgsFromURLLink("phoebus://DDB?id=D0002")))
+        Assert.Equal("0002", d.MyDDB.DdbPage)
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Try
             Directory.Delete(Folder, True)
