@@ -163,6 +163,24 @@ Public Class DashOutputTests
     End Sub
 
     <Fact>
+    Public Sub A_new_user_shows_the_shipped_query_through_the_template_made_for_it()
+        Dim d = Open("phoebus://DDB?id=0001")
+        Dim item As New GridGadgetLayoutItem With {.Name = "itemNew"}
+        CType(item, DevExpress.XtraLayout.IFixedLayoutControlItem).OnInitialize()
+        item.Control = CType(item, DevExpress.XtraLayout.IFixedLayoutControlItem).OnCreateControl()
+        Find(Of DevExpress.XtraLayout.LayoutControl)(d).Root.AddItem(item)
+        item.Template = "EMP"
+        ' the display range drop-down makes the template of a query that has none
+        FlexcelRepository.CreateTemplateIfNotExists("EMP")
+        item.DisplayRange = "EMP"
+        ' the workbook built before the template file was made is dropped by Refresh
+        d.LaunchAction("Refresh")
+        Dim dt = CType(Find(Of DevExpress.XtraGrid.GridControl)(d.MyGadgets().OfType(Of GridGadget)().Single()).DataSource, DataTable)
+        Assert.Equal({"EmpCode", "EmpName", "Nationality"}, dt.Columns.Cast(Of DataColumn)().Select(Function(c) c.ColumnName).ToArray())
+        Assert.Contains(dt.Rows.Cast(Of DataRow)(), Function(r) CStr(r("EmpName")) = "Anna Nguyen")
+    End Sub
+
+    <Fact>
     Public Sub Excel_Pdf_and_Template_give_one_file_per_template()
         Dim d = SalesReport()
         d.LaunchAction("Excel")
@@ -221,6 +239,16 @@ Public Class DashOutputTests
         Assert.Equal({"!Region=EAST", "Amount=10"}, saved.Filters.Select(Function(f) f.ToString()).ToArray())
         saved.RemoveNoncriticalFilters()
         Assert.Equal({"!Region=EAST"}, saved.Filters.Select(Function(f) f.ToString()).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub A_query_and_its_table_written_by_hand_as_plain_rows_are_read()
+        Directory.CreateDirectory(Folder)
+        File.WriteAllText(Path.Combine(Folder, "QD.xml"), "<QDs><QD><QdId>S</QdId><Source>SALES</Source><Filters>Region=[P1]</Filters></QD></QDs>")
+        File.WriteAllText(Path.Combine(Folder, "SALES.xml"), "<S><SALES><Region>EAST</Region><Amount>10</Amount></SALES><SALES><Region>WEST</Region><Amount>20</Amount></SALES></S>")
+        Dim q = QD.GetQD("S")
+        q.DecorateFilters(New Dictionary(Of String, String) From {{"P1", "WEST"}})
+        Assert.Equal("20", q.Extract("", "").Rows.Cast(Of DataRow)().Single()("Amount"))
     End Sub
 
     <Fact>
