@@ -18,7 +18,15 @@ Namespace BO
             SyncLock _lock
                 Dim _table As New DataTable(pTableName)
                 Dim _file = TableFile(pTableName)
-                If File.Exists(_file) Then _table.ReadXml(_file)
+                If Not File.Exists(_file) Then Return _table
+                Try
+                    _table.ReadXml(_file)
+                Catch ex As InvalidOperationException
+                    ' A table written by hand (plain rows, no schema): its columns are inferred from the rows.
+                    Dim _ds As New DataSet
+                    _ds.ReadXml(_file)
+                    If _ds.Tables.Contains(pTableName) Then _table = _ds.Tables(pTableName) : _ds.Tables.Remove(_table)
+                End Try
                 Return _table
             End SyncLock
         End Function

@@ -49,10 +49,11 @@ Namespace Dashboard
         End Sub
 
         Private Sub Apply()
-            Dim gallery = Me.GetParent(Of DashboardGalleryUC)()
+            ' The panel sits in the flyout's popup window: the gallery is the flyout's owner.
+            Dim fp = TryCast(Parent, DevExpress.Utils.FlyoutPanel)
+            Dim gallery = If(Me.GetParent(Of DashboardGalleryUC)(), TryCast(fp?.OwnerControl, DashboardGalleryUC))
             If gallery Is Nothing OrElse String.IsNullOrWhiteSpace(_group.Text) Then Return
             gallery.RunURLCommand(New velvatixCmdArgs("MoveToGroup", _group.Text))
-            Dim fp = TryCast(Parent, DevExpress.Utils.FlyoutPanel)
             fp?.HidePopup()
         End Sub
 

@@ -76,10 +76,10 @@ Namespace App001
 
         <Fact>
         Public Sub RefusedPartIsNotOpenedButAlerted()
-            Dim t As New DataTable(UsrMan.Permission.TableName)
-            t.Columns.Add("UserCode") : t.Columns.Add("SecurityKey") : t.Columns.Add("Granted")
-            t.Rows.Add("*", "*", "N")
-            DataStore.Save(t)
+            ' Written by hand, as the README tells: plain rows, no schema.
+            IO.Directory.CreateDirectory(StoreSettings.DataFolder)
+            IO.File.WriteAllText(IO.Path.Combine(StoreSettings.DataFolder, "USRPERM.xml"),
+                "<USRPERMs><USRPERM><UserCode>*</UserCode><SecurityKey>*</SecurityKey><Granted>N</Granted></USRPERM></USRPERMs>")
             UsrMan.Permission.InvalidateCache()
             _shell.RunCommandText("ImageViewUC")
             Assert.Empty(PartWindows())

@@ -176,8 +176,8 @@ Public Class DashOutputTests
         ' the workbook built before the template file was made is dropped by Refresh
         d.LaunchAction("Refresh")
         Dim dt = CType(Find(Of DevExpress.XtraGrid.GridControl)(d.MyGadgets().OfType(Of GridGadget)().Single()).DataSource, DataTable)
-        Assert.Equal({"EmpCode", "EmpName", "Nationality"}, dt.Columns.Cast(Of DataColumn)().Select(Function(c) c.ColumnName).ToArray())
-        Assert.Contains(dt.Rows.Cast(Of DataRow)(), Function(r) CStr(r("EmpName")) = "Anna Nguyen")
+        Assert.Equal({"EmplCode", "FirstName", "LastName", "Nationality"}, dt.Columns.Cast(Of DataColumn)().Select(Function(c) c.ColumnName).ToArray())
+        Assert.Contains(dt.Rows.Cast(Of DataRow)(), Function(r) CStr(r("FirstName")) = "Anna")
     End Sub
 
     <Fact>
