@@ -237,9 +237,9 @@ Namespace Forms
             part.RunURLCommand(velvatixCmdArgs.NewArgsFromURLLink(UrlCmd.DecorateWithDictionary(dic)))
         End Sub
 
-        ''' <summary>Printing or exporting: the template forms print their workbook; a form without one has no print layout.</summary>
+        ''' <summary>Printing or exporting: the template forms print their workbook; a form without one has no print
+        ''' layout, so nothing is output.</summary>
         Friend Overridable Sub Output(Target As String, info As PBFInfo)
-            Throw New NotImplementedException("UserForm.Output: a form without a workbook (BOUserForm) has no print layout")
         End Sub
 
         ''' <summary>Runs a form action: its command with its arguments decorated by the form's values, then marks the form data.</summary>
