@@ -54,6 +54,14 @@ Partial Public Class BOEditUC
     Private Sub BOEditUC_Load(sender As Object, e As EventArgs) Handles Me.Load
         LoadFormControls()
         SetModeFromBO()
+        ' A caller that asks for a new record (an editor's Plus button) gets the part creating one.
+        If String.Equals(_args.GetValueByKey("action"), "Create", StringComparison.OrdinalIgnoreCase) Then RouteCommand("Create")
+    End Sub
+
+    ''' <summary>The saved record's key goes back to the caller (an editor's Plus button fills it in).</summary>
+    Protected Overrides Sub SetOutputArgs()
+        Dim b = GetBusinessObject()
+        If b IsNot Nothing AndAlso Not b.IsNew Then _args._output = b.ToString()
     End Sub
 
     Private Sub SetModeFromBO()

@@ -23,7 +23,7 @@ Namespace BO.LA
         End Sub
 
         ''' <summary>The commands the edit part offers for an account (besides Save).</summary>
-        Public Property myCommands As Object = New String() {"Create", "Delete"} Implements IGenPartObject.myCommands
+        Public Property myCommands As Object = New String() {"Create"} Implements IGenPartObject.myCommands
 
         Private Function Values() As String
             Return String.Join("|", AccntCode, Descriptn, AccntType, Currency, Suspended)

@@ -52,6 +52,11 @@ Public Class BOUserForm
                 b.ReadValue()
             Next
         Next
+        ' A grid shows the list field of the bound object (its rows are the list's items).
+        For Each grd In GetMyEditors().Values.OfType(Of velvatixGrid)()
+            Dim fld = If(pBO Is Nothing, Nothing, pBO.GetType().GetProperty(Convert.ToString(grd.MyGridInfo.Name)))
+            If fld IsNot Nothing Then grd.DataSource = fld.GetValue(pBO, Nothing)
+        Next
     End Sub
     Public Sub AmendBO(pBO As Object)
         BindBO(pBO)

@@ -231,8 +231,8 @@ Public Class velvatixButtonEdit
     End Sub
 
     Protected Overrides Sub OnClickButton(ByVal buttonInfo As DevExpress.XtraEditors.Drawing.EditorButtonObjectInfoArgs)
-        ' Without a FORMUC ancestor no button does anything, not even the lookup.
-        Dim parentControl = Me.GetParent(Of FORMUC)()
+        ' Without a part around the form (FORMUC, or BOEditUC for a business object) no button does anything.
+        Dim parentControl = Me.GetParent(Of UCBase)()
         If parentControl Is Nothing Then Exit Sub
 
         ' Each button is told apart by its Kind and Tag. Plus runs the new command. A Combo button
@@ -250,7 +250,7 @@ Public Class velvatixButtonEdit
             Dim eduInfo = TryCast(buttonInfo.Button.Tag, ColumnURLCommand)
             If Not eduInfo Is Nothing Then
                 parentControl.KeepEditingStatus(Me)
-                parentControl.PrepareAndRunCommand(eduInfo.UrlCommand, Nothing)
+                Me.GetParent(Of UserForm)()?.PrepareAndRunCommand(eduInfo.UrlCommand, Nothing)
             End If
         Else
             LookupForValue()
@@ -277,6 +277,11 @@ Public Class velvatixButtonEdit
                                   Me.Text.TrimEnd, Nothing, NewCommand)
                 End If
 
+            ElseIf Not IsMultiValues AndAlso LookupCode.MatchesRegExp("^calendar$|^date$", True) Then
+                ' The calendar button asks for a date, the clock button for a time of day.
+                rs = DateSelector.SelectValue(Me.Text.TrimEnd)
+            ElseIf LookupCode.MatchesRegExp("^time$", True) Then
+                rs = TimeSelector.SelectValue(Me.Text.TrimEnd)
             ElseIf LookupCode.MatchesRegExp("^calendar$|^date$|^month$|^period$", True) Then
                 If IsMultiValues Then
                     rs = MultiValueSelector.SelectValues(LookupCode,

@@ -6,11 +6,13 @@ Public Class FormsHost
     Implements IContainerHost
     Public ReadOnly Alerts As New List(Of velvatixCmdArgs)
     Public ReadOnly Commands As New List(Of velvatixCmdArgs)
+    Public ReadOnly Handlers As New List(Of FormClosingEventHandler)
 
     Public Sub LaunchCmd(pActivator As DevExpress.XtraBars.Docking2010.Views.WindowsUI.BaseTile) Implements IContainerHost.LaunchCmd
     End Sub
     Public Sub LaunchCmd(CmdArgs As velvatixCmdArgs, Optional FormClosingHandler As FormClosingEventHandler = Nothing) Implements IContainerHost.LaunchCmd
         Commands.Add(CmdArgs)
+        If FormClosingHandler IsNot Nothing Then Handlers.Add(FormClosingHandler)
     End Sub
     Public Sub Alert(Args As velvatixCmdArgs) Implements IContainerHost.Alert
         Alerts.Add(Args)
