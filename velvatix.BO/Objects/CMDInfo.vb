@@ -88,6 +88,11 @@ Namespace BO
         Public Property Status As Object
 
         Public Property Template As Object
+
+        ''' <summary>The command's id: a command picked from a list gives its id back (ValueSelector.SelectID).</summary>
+        Public Overrides Function ToString() As String
+            Return Convert.ToString(CmdId)
+        End Function
     End Class
 
 End Namespace

@@ -1,0 +1,145 @@
+Imports System.IO
+Imports velvatix.BO
+Imports velvatix.Helper
+Imports velvatix.UI
+
+Namespace Editors
+    ''' <summary>UCSheet's Command picker runs the picked command on the selected rows; Escape takes back the list's edit.</summary>
+    <Collection("store")>
+    Public Class SheetCommandTests
+        Implements IDisposable
+        Private ReadOnly _folder As String = Path.Combine(Path.GetTempPath(), "vtest_" & Guid.NewGuid().ToString("N"))
+        Private ReadOnly _form As New Form
+        Private ReadOnly _host As New velvatix.Tests.FormsHost
+
+        Private Class Sheet
+            Inherits UCSheet
+            Public Sub New(pList As IQueryWorkSheet)
+                MyBase.New(New velvatixCmdArgs("EMPQ"))
+                _List = pList
+            End Sub
+        End Class
+
+        Public Sub New()
+            StoreSettings.DataFolder = _folder
+            Dim t As New DataTable("EMP")
+            t.Columns.Add("EmplCode") : t.Columns.Add("FirstName")
+            t.Rows.Add("E1", "Anna") : t.Rows.Add("E2", "Ben")
+            DataStore.Save(t)
+            Dim c As New DataTable("CMD")
+            For Each n In {"CmdId", "CmdContext", "ButtonName", "CmdText", "CmdSequence", "Status", "Descriptn"}
+                c.Columns.Add(n)
+            Next
+            c.Rows.Add("C1", GetType(BO.HR.EMPInfo).FullName, "", "velvatix.bo.LA.NA?id=[EmplCode]", "1", "0", "Account")
+            c.Rows.Add("C2", GetType(BO.HR.EMPInfo).FullName, "", "EMPQ?emp=[EmplCode]", "2", "0", "Colleagues")
+            DataStore.Save(c)
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            _form.Dispose()
+            If Directory.Exists(_folder) Then Directory.Delete(_folder, True)
+        End Sub
+
+        Private Function Open(pList As IQueryWorkSheet) As Sheet
+            Dim part As New Sheet(pList)
+            part.WireUpTo(_host)
+            _form.Controls.Add(part) : _form.Show() : Application.DoEvents()
+            Return part
+        End Function
+
+        <Fact>
+        Public Sub Command_PicksACommand_AndRunsItOnTheSelectedRow()
+            Dim part = Open(BO.HR.EMPInfoList.GetEMPInfoList())
+            Assert.Contains(part.MyContentContainerActions(), Function(a) a.Caption = "Command")
+            Dim view = CType(part.Controls.Find("GridControl1", True).OfType(Of DevExpress.XtraGrid.GridControl)().Single().MainView, DevExpress.XtraGrid.Views.Grid.GridView)
+            view.SelectRow(1)
+            Dim timer As New Timer With {.Interval = 50}
+            AddHandler timer.Tick, Sub()
+                                       Dim s = Application.OpenForms.OfType(Of ValueSelector)().FirstOrDefault(Function(f) f.Visible)
+                                       If s Is Nothing Then Return
+                                       timer.Stop()
+                                       Dim g = s.Controls.Find("GridEX1", True).OfType(Of DevExpress.XtraGrid.GridControl)().First()
+                                       Dim v = CType(g.MainView, DevExpress.XtraGrid.Views.Grid.GridView)
+                                       v.FocusedRowHandle = 1
+                                       s.GetType().GetMethod("RouteCommand", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(s, {"Select"})
+                                   End Sub
+            timer.Start()
+            part.LaunchAction("Command")
+            Dim sent = _host.Commands.Single()
+            Assert.Equal("EMPQ", sent.ShortCut)
+            Assert.Equal("E2", sent.GetValueByKey("emp"))
+        End Sub
+
+        <Fact>
+        Public Sub Escape_TakesBackTheListsEdit()
+            Dim list As New EditedList With {.Title = "Before"}
+            list.BeginEdit()
+            list.Title = "After"
+            Dim part = Open(list)
+            part.LaunchAction("Escape")
+            Assert.Equal("Before", list.Title)
+        End Sub
+
+        ''' <summary>A list kept as one business object (edited as a whole, so Escape can undo it).</summary>
+        Private Class EditedList
+            Inherits Csla.Core.BusinessBase
+            Implements IQueryWorkSheet, IList
+            Public Property Title As String
+            Private ReadOnly _items As New ArrayList
+            Public ReadOnly Property myFullName As String = "EditedList" Implements IQueryWorkSheet.myFullName
+            Public ReadOnly Property IconName As String = "" Implements IQueryWorkSheet.IconName
+            Public ReadOnly Property IsolatedFileName As String = "EditedList" Implements IQueryWorkSheet.IsolatedFileName
+            Public Function PostRevision(pAll As Boolean) As Integer Implements IQueryWorkSheet.PostRevision
+                Return 0
+            End Function
+            Public Sub UnlockAll() Implements IQueryWorkSheet.UnlockAll
+            End Sub
+#Region "IList"
+            Default Public Property Item(index As Integer) As Object Implements IList.Item
+                Get
+                    Return _items(index)
+                End Get
+                Set(value As Object)
+                    _items(index) = value
+                End Set
+            End Property
+            Public ReadOnly Property IsReadOnly As Boolean Implements IList.IsReadOnly
+            Public ReadOnly Property IsFixedSize As Boolean Implements IList.IsFixedSize
+            Public ReadOnly Property Count As Integer Implements ICollection.Count
+                Get
+                    Return _items.Count
+                End Get
+            End Property
+            Public ReadOnly Property SyncRoot As Object = New Object Implements ICollection.SyncRoot
+            Public ReadOnly Property IsSynchronized As Boolean Implements ICollection.IsSynchronized
+            Public Sub Clear() Implements IList.Clear
+                _items.Clear()
+            End Sub
+            Public Sub Insert(index As Integer, value As Object) Implements IList.Insert
+                _items.Insert(index, value)
+            End Sub
+            Public Sub Remove(value As Object) Implements IList.Remove
+                _items.Remove(value)
+            End Sub
+            Public Sub RemoveAt(index As Integer) Implements IList.RemoveAt
+                _items.RemoveAt(index)
+            End Sub
+            Public Sub CopyTo(array As Array, index As Integer) Implements ICollection.CopyTo
+                _items.CopyTo(array, index)
+            End Sub
+            Public Function Add(value As Object) As Integer Implements IList.Add
+                Return _items.Add(value)
+            End Function
+            Public Function Contains(value As Object) As Boolean Implements IList.Contains
+                Return _items.Contains(value)
+            End Function
+            Public Function IndexOf(value As Object) As Integer Implements IList.IndexOf
+                Return _items.IndexOf(value)
+            End Function
+            Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+                Return _items.GetEnumerator()
+            End Function
+#End Region
+        End Class
+    End Class
+End Namespace
