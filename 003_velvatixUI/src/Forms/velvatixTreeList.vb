@@ -706,7 +706,7 @@ Partial Public Class velvatixTreeList
         Dim actionColumn As TreeListColumn = TreeList1.Columns.ColumnByName(lColName)
         If actionColumn Is Nothing Then
             actionColumn = TreeList1.Columns.Add
-            actionColumn.Name = info.Id
+            actionColumn.Name = lColName
             actionColumn.Caption = info.Header
             actionColumn.Tag = info
             actionColumn.ToolTip = info.ToolTips
