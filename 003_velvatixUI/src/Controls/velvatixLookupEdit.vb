@@ -161,12 +161,18 @@ Public Class velvatixLookupEdit
                         Me.Text = val
                     End If
                 End If
+            ElseIf Not _IsMultiValues AndAlso _lookupCode.MatchesRegExp("^calendar$|^date$", True) Then
+                ' The calendar button asks for a date.
+                Dim val = DateSelector.SelectValue(Me.Text.TrimEnd)
+                If Not String.IsNullOrEmpty(val) Then Me.Text = val
             ElseIf Not String.IsNullOrWhiteSpace(_lookupCode) Then
                 Dim val As String = String.Empty
+                ' The lookup code names the list to pick from (an info list, or a lookup category).
+                Dim lookupList = BO.LinkSources.BuilInfoListFromURL(_lookupCode)
                 If _IsMultiValues Then
-                    val = MultiValueSelector.SelectValues(_lookupCode, String.Format(Helper.SatResourceProxy.ResStr("Select from the list {0}"), Helper.SatResourceProxy.ResStr(_lookupCode)), Me.Text.TrimEnd, Nothing, _newURL)
+                    val = MultiValueSelector.SelectValues(lookupList, String.Format(Helper.SatResourceProxy.ResStr("Select from the list {0}"), Helper.SatResourceProxy.ResStr(_lookupCode)), Me.Text.TrimEnd, Nothing, _newURL)
                 Else
-                    val = ValueSelector.SelectValue(_lookupCode, String.Format(Helper.SatResourceProxy.ResStr("Select from the list {0}"), Helper.SatResourceProxy.ResStr(_lookupCode)), Me.Text.TrimEnd, Nothing, _newURL)
+                    val = ValueSelector.SelectValue(lookupList, String.Format(Helper.SatResourceProxy.ResStr("Select from the list {0}"), Helper.SatResourceProxy.ResStr(_lookupCode)), Me.Text.TrimEnd, Nothing, _newURL)
                 End If
 
                 If Not String.IsNullOrEmpty(val) Then

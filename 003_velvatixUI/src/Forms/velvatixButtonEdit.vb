@@ -283,12 +283,14 @@ Public Class velvatixButtonEdit
             ElseIf LookupCode.MatchesRegExp("^time$", True) Then
                 rs = TimeSelector.SelectValue(Me.Text.TrimEnd)
             ElseIf LookupCode.MatchesRegExp("^calendar$|^date$|^month$|^period$", True) Then
+                ' The periods (or dates) to pick from are the list the code names.
+                Dim periods = LinkSources.BuilInfoListFromURL(LookupCode)
                 If IsMultiValues Then
-                    rs = MultiValueSelector.SelectValues(LookupCode,
+                    rs = MultiValueSelector.SelectValues(periods,
                               String.Format(ResStr("Select from the list {0}"), ResStr(LookupCode)),
                               Me.Text.TrimEnd, Nothing, NewCommand)
                 Else
-                    rs = ValueSelector.SelectValue(LookupCode,
+                    rs = ValueSelector.SelectValue(periods,
                                   String.Format(ResStr("Select from the list {0}"), ResStr(LookupCode)),
                                   Me.Text.TrimEnd, Nothing, NewCommand)
                 End If

@@ -102,5 +102,18 @@ Namespace Editors
             Assert.Equal("4900", ed.Text)
             Assert.Equal("EUR", BO.LA.NA.GetNA("4900").Currency)
         End Sub
+
+        <Fact>
+        Public Sub LookupEdit_PicksFromTheListItsCodeNames()
+            Dim item = velvatix.UI.Controls.velvatixLookupEdit.BuildLayoutControl(New LookupEditInfo With {.Id = "CUR", .Description = "Currency", .LookupCode = "CUR", .IsMultivalue = False, .PresetValue = "EUR"})
+            Dim ed = CType(item.Control, velvatix.UI.Controls.velvatixLookupEdit)
+            _form.Controls.Add(ed) : _form.Show() : Application.DoEvents()
+XX
+                                            s.DialogResult = DialogResult.OK
+                                        End Sub)
+            ed.PerformClick(ed.Properties.Buttons(0))
+            Assert.Equal(2, offered)
+            Assert.Equal("USD", ed.Text)
+        End Sub
     End Class
 End Namespace
