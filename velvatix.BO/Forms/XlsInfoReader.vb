@@ -60,6 +60,7 @@ Namespace BO.Forms
             If TypeOf _value Is Date OrElse Regex.IsMatch(_fmt.Format, "^[^""]*(yy|dd|mmm)", RegexOptions.IgnoreCase) Then
                 _info._cellDataType = CellDataType.Date
                 _info.LookupCode = "Date"
+                _info.Format.Format = If(String.IsNullOrEmpty(_fmt.Format), "yyyy-MM-dd", _fmt.Format.Replace("m"c, "M"c))
             ElseIf Regex.IsMatch(_fmt.Format, "^h+:mm", RegexOptions.IgnoreCase) Then
                 _info._cellDataType = CellDataType.Time
                 _info.LookupCode = "Time"
@@ -78,7 +79,7 @@ Namespace BO.Forms
                 _info._validationInfo = _dv
                 If _dv.ValidationType = TDataValidationDataType.List Then
                     _info.ValidationList = ReadList(_xls, _dv.FirstFormula, pSheet)
-                    _info.Items = _info.ValidationList.Cast(Of Object)().ToArray()
+                    _info.Items = _info.ValidationList.Select(Function(v) CObj(New LOOKUPInfo With {.Code = v, .Description = v})).ToArray()
                 End If
             End If
             Return _info

@@ -124,7 +124,7 @@ Public Class XlsUserForm
                 TextLogger.Debug("Check if entered value '{0}' is valid at cell {1}", Info.CellValue, Info.CellAddress)
                 If Not Info.CheckCellValidation(GetXLS(False), NewValue) Then
                     MsgBox.Confirm("{0}:{1}", Info.GetCellErrorMessageHeader(), Info.GetCellErrorMessage())
-                    NewValue = Info.Text
+                    Me.UpdateUserForm_Editors() 'the editor shows the cell's value again
                     Return
                 Else
                     TextLogger.Debug("Value '{0}' is valid at cell {1}", Info.CellValue, Info.CellAddress)
@@ -607,7 +607,7 @@ Public Class XlsUserForm
                 xls.OutputXls(Me, info.PbfCode, info.FormRange, Target)
             Case "Excel", "ExcelF"
                 Dim outfn = FlexcelRepository.GetReportFileNameWithTimeStamp($"{info.PbfCode}#{info.FormRange}", False)
-                GetXLS(False).Save(outfn)
+                IO.File.WriteAllBytes(outfn, Convert.FromBase64String(GetXLS(False).SerializeXls())) 'the stand-in's workbook reads its last saved stream again: not a closed file
                 Dim m = Me.GetParent(Of UCBase)()
                 If Not m Is Nothing Then
                     m.Alert(velvatixCmdArgs.NewFileAlert(outfn))
