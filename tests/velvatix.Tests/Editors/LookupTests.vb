@@ -108,7 +108,10 @@ Namespace Editors
             Dim item = velvatix.UI.Controls.velvatixLookupEdit.BuildLayoutControl(New LookupEditInfo With {.Id = "CUR", .Description = "Currency", .LookupCode = "CUR", .IsMultivalue = False, .PresetValue = "EUR"})
             Dim ed = CType(item.Control, velvatix.UI.Controls.velvatixLookupEdit)
             _form.Controls.Add(ed) : _form.Show() : Application.DoEvents()
-XX
+            Dim offered = 0
+            WhenShown(Of ValueSelector)(Sub(s)
+                                            offered = CType(s.GetType().GetField("_list", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(s), IEnumerable).Cast(Of Object)().Count()
+                                            s.Code = "USD"
                                             s.DialogResult = DialogResult.OK
                                         End Sub)
             ed.PerformClick(ed.Properties.Buttons(0))
