@@ -8,7 +8,12 @@ Namespace BO
 
         Public Property CallingPoint As Object
 
-        Public Property CanExecute As Object
+        ''' <summary>The command may run: it is neither closed (Status 1) nor suspended (Status 2).</summary>
+        Public ReadOnly Property CanExecute As Boolean
+            Get
+                Return Not IsSuspended AndAlso Convert.ToString(Status) <> "1"
+            End Get
+        End Property
 
         Public Shared Property CanRunScript As Object
 
@@ -42,7 +47,12 @@ Namespace BO
 
         Public Property IconName As Object
 
-        Public Property IsSuspended As Object
+        ''' <summary>The command is suspended (Status 2).</summary>
+        Public ReadOnly Property IsSuspended As Boolean
+            Get
+                Return Convert.ToString(Status) = "2"
+            End Get
+        End Property
 
         ''' <summary>Writes a line of what the command did (a SQL line, an error, the imported data) to the activity log (ALOG).</summary>
         Public Sub Log(pText As String)

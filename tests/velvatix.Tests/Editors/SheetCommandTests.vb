@@ -71,6 +71,17 @@ Namespace Editors
         End Sub
 
         <Fact>
+        Public Sub CmdButtons_RunOnlyWhileTheirCommandIsOpen()
+            Dim c = DataStore.Load("CMD")
+            c.Rows.Add("C3", GetType(BO.HR.EMPInfo).FullName, "Mail", "EMPQ", "3", "0", "Mail")
+            c.Rows.Add("C4", GetType(BO.HR.EMPInfo).FullName, "Pay", "EMPQ", "4", "2", "Pay")
+            DataStore.Save(c)
+            Dim actions = Open(BO.HR.EMPInfoList.GetEMPInfoList()).MyContentContainerActions()
+            Assert.True(actions.Single(Function(a) a.Caption = "Mail").Command.CanExecute(Nothing))
+            Assert.False(actions.Single(Function(a) a.Caption = "Pay").Command.CanExecute(Nothing))
+        End Sub
+
+        <Fact>
         Public Sub Escape_TakesBackTheListsEdit()
             Dim list As New EditedList With {.Title = "Before"}
             list.BeginEdit()
