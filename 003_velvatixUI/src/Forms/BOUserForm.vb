@@ -186,7 +186,10 @@ Public Class BOUserForm
 
         If Not edit Is Nothing Then
             ' A check box here shows a Boolean field, which has no empty (grayed) state.
-            If TypeOf edit Is CheckEdit Then CType(edit, CheckEdit).Properties.AllowGrayed = False
+            If TypeOf edit Is CheckEdit Then
+                CType(edit, CheckEdit).Properties.AllowGrayed = False
+                edit.UpdateDisplayText()
+            End If
             ' Writes to the property named info.Name on every change, and refreshes the editor
             ' when the property changes. Controls that are not a BaseEdit stay unbound.
             Dim bind = New Binding("EditValue", _bindingSource, info.Name, True, DataSourceUpdateMode.OnPropertyChanged)

@@ -41,3 +41,28 @@ Namespace Global.velvatix.BO.Samples
         Public Property Qty As Integer
     End Class
 End Namespace
+
+Namespace Editors
+    ''' <summary>A Boolean field's check box in a record's form has two states: clicks toggle the field, never leave it empty.</summary>
+    <Collection("store")>
+    Public Class BooleanFieldTests
+        <Fact>
+        Public Sub CheckBox_ClicksToggleTheBooleanField()
+            Dim folder = IO.Path.Combine(IO.Path.GetTempPath(), "vtest_" & Guid.NewGuid().ToString("N"))
+            velvatix.BO.StoreSettings.DataFolder = folder
+            Using frm As New Form
+                Dim part As New BOEditUC(New velvatixCmdArgs("velvatix.bo.LA.NA", "4000"))
+                part.WireUpTo(New velvatix.Tests.FormsHost)
+                frm.Controls.Add(part) : frm.Show() : Application.DoEvents()
+                Dim box = part.Controls.Find("chkSuspended", True).Single().Controls.OfType(Of CheckBox)().Single()
+                Dim click = GetType(CheckBox).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                Dim form = part.Controls.OfType(Of BOUserForm)().Single()
+                For Each expected In {True, False, True}
+                    click.Invoke(box, {EventArgs.Empty})
+                    Assert.Equal(expected, form.GetFormVariables()("Suspended"))
+                Next
+            End Using
+            If IO.Directory.Exists(folder) Then IO.Directory.Delete(folder, True)
+        End Sub
+    End Class
+End Namespace
