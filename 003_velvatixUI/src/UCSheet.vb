@@ -391,7 +391,8 @@ Public Class UCSheet
                         If _List Is Nothing Then Exit Select
                         Dim dt = GridView1.GetCurrentDataItem(Of BO.IDocLink)
 
-                        Dim pbA As New BO.DM.DQ_ParamsBag With {.Reference = dt.Get_DOL_Reference, .TransType = dt.Get_TransType}
+                        ' A row that keeps no document link has no reference either.
+                        Dim pbA As New BO.DM.DQ_ParamsBag With {.Reference = If(dt Is Nothing, String.Empty, dt.Get_DOL_Reference), .TransType = If(dt Is Nothing, String.Empty, dt.Get_TransType)}
 
                         If Not String.IsNullOrEmpty(pbA.Reference) Then
                             SendCmd(New Helper.velvatixCmdArgs("DQUI", pbA), Nothing)

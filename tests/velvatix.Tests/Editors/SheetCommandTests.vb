@@ -82,6 +82,37 @@ Namespace Editors
         End Sub
 
         <Fact>
+        Public Sub Document_OpensTheFocusedRowsDocuments()
+            Dim docs As New DocList From {New DocRow With {.Get_DOL_Reference = "INV-7", .Get_TransType = "SI"}}
+            Open(docs).LaunchAction("Document")
+            Dim sent = _host.Commands.Single()
+            Assert.Equal("DQUI", sent.ShortCut)
+            Assert.Equal("INV-7", CType(sent.BO, DM.DQ_ParamsBag).Reference)
+            _form.Controls.Clear()
+            Open(BO.HR.EMPInfoList.GetEMPInfoList()).LaunchAction("Document")
+            Assert.Equal("Document Link Reference is empty", _host.Alerts.Single()._AlertText)
+        End Sub
+
+        Private Class DocRow
+            Implements IDocLink
+            Public Property Get_DOL_Reference As Object Implements IDocLink.Get_DOL_Reference
+            Public Property Get_TransType As Object Implements IDocLink.Get_TransType
+        End Class
+
+        Private Class DocList
+            Inherits System.ComponentModel.BindingList(Of DocRow)
+            Implements IQueryWorkSheet
+            Public ReadOnly Property myFullName As String = "DocList" Implements IQueryWorkSheet.myFullName
+            Public ReadOnly Property IconName As String = "" Implements IQueryWorkSheet.IconName
+            Public ReadOnly Property IsolatedFileName As String = "DocList" Implements IQueryWorkSheet.IsolatedFileName
+            Public Function PostRevision(pAll As Boolean) As Integer Implements IQueryWorkSheet.PostRevision
+                Return 0
+            End Function
+            Public Sub UnlockAll() Implements IQueryWorkSheet.UnlockAll
+            End Sub
+        End Class
+
+        <Fact>
         Public Sub Escape_TakesBackTheListsEdit()
             Dim list As New EditedList With {.Title = "Before"}
             list.BeginEdit()
