@@ -610,9 +610,10 @@ Partial Public Class velvatixTreeList
 #End Region
 
 #Region "Commands"
-    Public Property DeleteCommand() As BO.Forms.URLCommand Implements ITabularControl.DeleteCommand
-    Public Property SelectCommand() As BO.Forms.URLCommand Implements ITabularControl.SelectCommand
-    Public Property InsertUpdateCommand() As BO.Forms.URLCommand Implements ITabularControl.InsertUpdateCommand
+    ' As after a restore, an unused command is one with empty text (the form reads them without a check).
+    Public Property DeleteCommand() As New BO.Forms.URLCommand Implements ITabularControl.DeleteCommand
+    Public Property SelectCommand() As New BO.Forms.URLCommand Implements ITabularControl.SelectCommand
+    Public Property InsertUpdateCommand() As New BO.Forms.URLCommand Implements ITabularControl.InsertUpdateCommand
 
     ''' <summary>
     ''' SelectCommand runs for the newly focused node first. InsertUpdateCommand then runs for the
