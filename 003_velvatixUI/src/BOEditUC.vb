@@ -262,6 +262,8 @@ Partial Public Class BOEditUC
     Private Sub LoadFormControls()
         Dim ncdic = _args.GetNonEmptyDictionary
         _bo = BOFactory.CreateNewIfNotExists(FormInfo.ObjectClassID, _currentId)
+        ' A record that is not stored yet starts with the command's values (its presets).
+        If GetBusinessObject() IsNot Nothing AndAlso GetBusinessObject().IsNew Then BOFactory.ApplyPreset(_bo, ncdic)
 
         _userform = New BOUserForm(FormInfo)
 

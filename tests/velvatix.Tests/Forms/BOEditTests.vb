@@ -95,6 +95,15 @@ Public Class BOEditTests
     End Sub
 
     <Fact>
+    Public Sub NewRecordId_StartsWithTheCommandsPresets_AStoredOneKeepsItsValues()
+        Dim part = OpenNA("4200", "Currency=EUR")
+        Assert.Equal("EUR", Editor(part, "bedCurrency").EditValue)
+        Call New BO.LA.NA With {.AccntCode = "4000", .Descriptn = "Sales", .Currency = "USD"}.Save()
+        _form.Controls.Clear()
+        Assert.Equal("USD", Editor(OpenNA("4000", "Currency=EUR"), "bedCurrency").EditValue)
+    End Sub
+
+    <Fact>
     Public Sub TypingAStoredKey_ShowsThatRecord()
         Dim a As New BO.LA.NA With {.AccntCode = "4000", .Descriptn = "Sales"}
         a.Save()
