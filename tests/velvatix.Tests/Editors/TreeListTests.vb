@@ -64,6 +64,15 @@ Namespace Editors
             Assert.Single(Tree.Columns.Cast(Of DevExpress.XtraTreeList.Columns.TreeListColumn)(), Function(c) c.Caption = "Open")
             Assert.True(_tree.ContainsSumColumn("Amount"))
             Assert.Equal(Color.Red, _tree.LevelAppearances(0).ForeColor)
+            ' the root level's cells show in its colour, the next level keeps the default
+            Dim grd = Tree.Controls.OfType(Of DataGridView)().Single()
+            Dim styleOf = Function(row As Integer)
+                              Dim fe As New DataGridViewCellFormattingEventArgs(1, row, "", GetType(String), New DataGridViewCellStyle)
+                              grd.GetType().GetMethod("OnCellFormatting", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grd, {fe})
+                              Return fe.CellStyle.ForeColor
+                          End Function
+            Assert.Equal(Color.Red, styleOf(0))
+            Assert.NotEqual(Color.Red, styleOf(1))
 
             Tree.FocusedNode = Tree.FindNodeByKeyID(2)
             Assert.Equal("acc=Rent", _host.Commands.Last().GetNonEmptyDictionary().Select(Function(kv) kv.Key & "=" & kv.Value).Single())
