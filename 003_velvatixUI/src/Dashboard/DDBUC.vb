@@ -121,6 +121,8 @@ Public Class DDBUC
         root.RegisterFixedItemType(GetType(MapGadgetLayoutItem))
 
         root.RegisterUserCustomizatonForm(GetType(DDBLayout))
+        ' The customization form edits the gadgets through the property wrappers registered above.
+        root.OptionsCustomizationForm.ShowPropertyGrid = True
         ' Registration comes before RestoreLayout, so these item types are already known when the
         ' saved layout is read.
         RestoreLayout()
@@ -250,9 +252,10 @@ Public Class DDBUC
                     Dim newDDB As DDB = _DDB.CloneDDB(String.Empty)
                     newDDB.Description = String.Format("({0} {1}){2}", SatResourceProxy.ResStr("Copied from"), _DDB.DdbPage, _DDB.Description)
                     newDDB.Save()
-                    Dim FilePath As String = FileRepository.FullLayoutFileName(newDDB.GetLayoutCode)
                     Dim newEle As XElement = SaveLayout_DashboardAndGadgets_ToXml()
-                    My.Computer.FileSystem.WriteAllText(FilePath, newEle.ToString, False)
+                    ' Written where RestoreLayout reads the combined layout (the layout repository), as
+                    ' SaveLayout does when the gadgets are layout items (no gadget list to rebuild from).
+                    If newDDB._gadgets.Count = 0 Then Call New LayoutRepository().UploadLayout(newDDB.GetLayoutCode, newEle.ToString)
                     ' The new dashboard is opened by its page and entity codes.
                     SendCmd(New velvatixCmdArgs("DDB") With {.ID = newDDB.DdbPage, ._entity = newDDB._DTB}, Nothing)
                 Case "Pin"
@@ -472,6 +475,8 @@ Public Class DDBUC
             For Each gd In MyGadgets()
                 gd.LoadGadget()
             Next
+            ' The gadgets loaded with the link's values, so those count as applied.
+            MyDDB._dirtyVariables.Clear()
             ALOG.Log("User", "Dashboard", String.Format("Open Dashboard {0}({1})-{2}", _DDB.DdbPage, _DTB, _DDB.Description), "View")
         End If
     End Sub
@@ -1065,6 +1070,8 @@ Public Class DDBUC
     Public Overrides Sub RefreshUCPart()
         MyBase.RefreshUCPart()
         UpdateGadgets()
+        ' As after SetDDBVariables: the next change is compared against a clean set.
+        MyDDB._dirtyVariables.Clear()
     End Sub
 
     Private Sub SetDDBVariables(ByVal variable As String, ByVal Value As String, LazyMode As Boolean)
