@@ -88,8 +88,8 @@ Public Class velvatixButtonEdit
             Me.Properties.Buttons.Add(New EditorButton(ButtonPredefines.Combo) With {
                 .Image = velvatix.BO.ResourceProxy.GetImg("miniHour", Nothing),
                 .ImageLocation = ImageLocation.MiddleLeft})
-        ElseIf Not String.IsNullOrEmpty(LookupCode) Then
-            'add GO button
+        ElseIf Not String.IsNullOrEmpty(LookupCode) OrElse MyCellinfo.Items IsNot Nothing Then
+            'add GO button (a lookup list, or the cell's own list of values)
             Me.Properties.Buttons.Add(New EditorButton(ButtonPredefines.Glyph))
         End If
 

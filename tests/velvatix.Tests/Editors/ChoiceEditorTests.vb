@@ -54,6 +54,26 @@ Namespace Editors
         End Sub
 
         <Fact>
+        Public Sub ButtonEdit_OverTheCellsList_OffersItsValues()
+            Dim items = {"Draft", "Open"}.Select(Function(v) CObj(New LOOKUPInfo With {.Code = v, .Description = v})).ToArray()
+            Dim ed = CType(Place(New CellInfo With {.Name = "Status", .MappedToField = "Status", .Text = "Draft", .Items = items}, CtrlType.None), velvatixButtonEdit)
+            Dim offered = 0
+            Dim timer As New Timer With {.Interval = 50}
+            AddHandler timer.Tick, Sub()
+                                       Dim s = Application.OpenForms.OfType(Of ValueSelector)().FirstOrDefault(Function(f) f.Visible)
+                                       If s Is Nothing Then Return
+                                       timer.Stop()
+                                       offered = CType(s.GetType().GetField("_list", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(s), IEnumerable).Cast(Of Object)().Count()
+                                       s.Code = "Open"
+                                       s.DialogResult = DialogResult.OK
+                                   End Sub
+            timer.Start()
+            ed.PerformClick(ed.Properties.Buttons.Cast(Of EditorButton)().Single(Function(b) b.Kind = ButtonPredefines.Glyph))
+            Assert.Equal(2, offered)
+            Assert.Equal("Open", ed.Text)
+        End Sub
+
+        <Fact>
         Public Sub Combo_ListsTheLookup_PlusAsksForANewItem_SettingsRoundTrip()
             Dim info As New CellInfo With {.Name = "Currency", .MappedToField = "Currency", .CellAddress = "B2"}
             Dim combo = CType(Place(info, CtrlType.COMBO), velvatixCombo)
