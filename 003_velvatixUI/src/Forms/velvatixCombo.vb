@@ -284,7 +284,7 @@ Namespace Forms
             'maintain the sizing of popup
             form.MinimumSize = New System.Drawing.Size(400, 300)
             ' A size of (0, 0) is raised to the 400x300 minimum.
-            form.Size = New System.Drawing.Size(_width, _height)
+            form.Size = New System.Drawing.Size(Math.Max(_width, form.MinimumSize.Width), Math.Max(_height, form.MinimumSize.Height))
             Dim gridView = Properties.View
 
             Try
@@ -347,6 +347,9 @@ Namespace Forms
                     p.KeepEditingStatus(Me)
                     p.SendCmd(cmdArgs, Sub() p.ResumeEditingStatus(cmdArgs.GetOutputVariable(Of String)()))
                 End If
+            Else
+                ' The drop-down button opens the list as usual.
+                MyBase.OnClickButton(buttonInfo)
             End If
         End Sub
 

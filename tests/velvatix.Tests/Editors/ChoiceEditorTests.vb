@@ -74,6 +74,27 @@ Namespace Editors
         End Sub
 
         <Fact>
+        Public Sub Combo_DropDown_ShowsTheCellsList_AndTakesTheChosenValue()
+            Dim items = {"Draft", "Open"}.Select(Function(v) CObj(New LOOKUPInfo With {.Code = v, .Description = v})).ToArray()
+            Dim combo = CType(Place(New CellInfo With {.Name = "Status", .MappedToField = "Status", .CellAddress = "B5", .Text = "Draft", .Items = items}, CtrlType.COMBO), velvatixCombo)
+            Dim shown = 0
+            Dim timer As New Timer With {.Interval = 300}
+            AddHandler timer.Tick, Sub()
+                                       Dim f = Application.OpenForms.OfType(Of DevExpress.XtraEditors.Popup.PopupSearchLookUpEditForm)().FirstOrDefault(Function(x) x.Visible)
+                                       If f Is Nothing Then Return
+                                       timer.Stop()
+                                       Dim g = f.Controls.OfType(Of DataGridView)().Single()
+                                       shown = g.Rows.Count
+                                       g.CurrentCell = g.Rows(1).Cells(0)
+                                       g.GetType().GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(g, {New KeyEventArgs(Keys.Enter)})
+                                   End Sub
+            timer.Start()
+            combo.PerformClick(combo.Properties.Buttons.Cast(Of EditorButton)().First(Function(b) b.Kind <> ButtonPredefines.Plus))
+            Assert.Equal(2, shown)
+            Assert.Equal("Open", combo.Value)
+        End Sub
+
+        <Fact>
         Public Sub Combo_ListsTheLookup_PlusAsksForANewItem_SettingsRoundTrip()
             Dim info As New CellInfo With {.Name = "Currency", .MappedToField = "Currency", .CellAddress = "B2"}
             Dim combo = CType(Place(info, CtrlType.COMBO), velvatixCombo)
