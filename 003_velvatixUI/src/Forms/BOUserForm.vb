@@ -52,6 +52,11 @@ Public Class BOUserForm
                 b.ReadValue()
             Next
         Next
+        ' A grid shows the list field of the bound object (its rows are the list's items).
+        For Each grd In GetMyEditors().Values.OfType(Of velvatixGrid)()
+            Dim fld = If(pBO Is Nothing, Nothing, pBO.GetType().GetProperty(Convert.ToString(grd.MyGridInfo.Name)))
+            If fld IsNot Nothing Then grd.DataSource = fld.GetValue(pBO, Nothing)
+        Next
     End Sub
     Public Sub AmendBO(pBO As Object)
         BindBO(pBO)
@@ -180,6 +185,11 @@ Public Class BOUserForm
         Dim edit = TryCast(ctrl, BaseEdit)
 
         If Not edit Is Nothing Then
+            ' A check box here shows a Boolean field, which has no empty (grayed) state.
+            If TypeOf edit Is CheckEdit Then
+                CType(edit, CheckEdit).Properties.AllowGrayed = False
+                edit.UpdateDisplayText()
+            End If
             ' Writes to the property named info.Name on every change, and refreshes the editor
             ' when the property changes. Controls that are not a BaseEdit stay unbound.
             Dim bind = New Binding("EditValue", _bindingSource, info.Name, True, DataSourceUpdateMode.OnPropertyChanged)
