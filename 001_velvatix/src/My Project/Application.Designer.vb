@@ -14,6 +14,9 @@ Namespace My
         Protected Overrides Sub OnCreateMainForm()
             My.Forms.StartForm.CommandLine = Me.CommandLineArgs
             Me.MainForm = My.Forms.StartForm
+            ' An error in a part's event shows in the shell's alerts instead of ending the program.
+            AddHandler Global.System.Windows.Forms.Application.ThreadException,
+                Sub(sender, e) My.Forms.StartForm.Alert(velvatix.Helper.spcExtensions.CreateVelvatixCmdArg(e.Exception))
         End Sub
 
     End Class

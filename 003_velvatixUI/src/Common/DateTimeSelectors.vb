@@ -7,12 +7,13 @@ Public NotInheritable Class DateSelector
         Dim d As Date
         If Not Date.TryParse(defaultValue, d) Then d = Date.Today
         Using f As New Form With {.Text = SatResourceProxy.ResStr("Select date"), .FormBorderStyle = FormBorderStyle.FixedDialog, .StartPosition = FormStartPosition.CenterParent,
-            .MinimizeBox = False, .MaximizeBox = False, .ShowInTaskbar = False, .AutoSize = True, .AutoSizeMode = AutoSizeMode.GrowAndShrink}
+            .MinimizeBox = False, .MaximizeBox = False, .ShowInTaskbar = False}
             Dim cal As New MonthCalendar With {.MaxSelectionCount = 1, .Dock = DockStyle.Top}
             cal.SetDate(d)
             Dim ok As New Button With {.Text = "OK", .DialogResult = DialogResult.OK, .Dock = DockStyle.Bottom}
             f.Controls.Add(ok)
             f.Controls.Add(cal)
+            f.ClientSize = New Size(cal.PreferredSize.Width, cal.PreferredSize.Height + ok.Height)
             f.AcceptButton = ok
             AddHandler cal.DateSelected, Sub() f.DialogResult = DialogResult.OK
             If f.ShowDialog(Form.ActiveForm) <> DialogResult.OK Then Return String.Empty
@@ -26,12 +27,13 @@ Public NotInheritable Class DateSelector
         If Not Date.TryParse(If(fromDate, defaultValue), d1) Then d1 = Date.Today
         If Not Date.TryParse(toDate, d2) Then d2 = d1
         Using f As New Form With {.Text = If(String.IsNullOrEmpty(prompt), SatResourceProxy.ResStr("Select dates"), prompt), .FormBorderStyle = FormBorderStyle.FixedDialog,
-            .StartPosition = FormStartPosition.CenterParent, .MinimizeBox = False, .MaximizeBox = False, .ShowInTaskbar = False, .AutoSize = True, .AutoSizeMode = AutoSizeMode.GrowAndShrink}
+            .StartPosition = FormStartPosition.CenterParent, .MinimizeBox = False, .MaximizeBox = False, .ShowInTaskbar = False}
             Dim cal As New MonthCalendar With {.MaxSelectionCount = 366, .Dock = DockStyle.Top}
             cal.SelectionRange = New SelectionRange(d1, d2)
             Dim ok As New Button With {.Text = "OK", .DialogResult = DialogResult.OK, .Dock = DockStyle.Bottom}
             f.Controls.Add(ok)
             f.Controls.Add(cal)
+            f.ClientSize = New Size(cal.PreferredSize.Width, cal.PreferredSize.Height + ok.Height)
             f.AcceptButton = ok
             If f.ShowDialog(Form.ActiveForm) <> DialogResult.OK Then Return False
             fromDate = cal.SelectionStart.ToString("yyyy-MM-dd")

@@ -497,15 +497,22 @@ Namespace DevExpress.XtraTreeList
         End Sub
 
         ''' <summary>Builds the nodes again from the data source, keeping checked and expanded state by key.</summary>
+        ''' <summary>True for a node whose data row was deleted (its values can't be read any more).</summary>
+        Private Shared Function IsDeleted(pNode As TreeListNode) As Boolean
+            Dim _v = TryCast(pNode.Record, DataRowView)
+            Return _v IsNot Nothing AndAlso (_v.Row.RowState = DataRowState.Deleted OrElse _v.Row.RowState = DataRowState.Detached)
+        End Function
+
         Public Sub RefreshDataSource()
             Dim _checked As New HashSet(Of String), _expanded As New HashSet(Of String)
             Dim _focusKey As String = Nothing
             NodesIterator.DoOperation(Sub(n)
+                                          If IsDeleted(n) Then Return
                                           Dim _k = CStr(If(n.GetValue(KeyFieldName), "").ToString())
                                           If n.CheckState <> CheckState.Unchecked Then _checked.Add(_k)
                                           If n.Expanded Then _expanded.Add(_k)
                                       End Sub)
-            If _focusedNode IsNot Nothing Then _focusKey = If(_focusedNode.GetValue(KeyFieldName), "").ToString()
+            If _focusedNode IsNot Nothing AndAlso Not IsDeleted(_focusedNode) Then _focusKey = If(_focusedNode.GetValue(KeyFieldName), "").ToString()
             Nodes.ClearCore()
             _records = RecordList()
             If _records IsNot Nothing Then
