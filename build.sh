@@ -73,7 +73,14 @@ status=0
 passed=0; failed=0
 for dll in tests/*/bin/Debug/net48/*.Tests.dll; do
   xml=$(mktemp)
-  timeout 1200 mono "$runner" "$dll" -noshadow -parallel none -xml "$xml" || status=1
+  rc=0
+  # Mono itself now and then stops at start with a native crash (and waits in its crash dumper): a run that wrote no
+  # results is run once more.
+  for attempt in 1 2; do
+    rc=0; timeout 600 mono "$runner" "$dll" -noshadow -parallel none -xml "$xml" || rc=$?
+    grep -q '<assembly ' "$xml" && break
+  done
+  [ "$rc" = 0 ] || status=1
   counts=$(grep -o '<assembly [^>]*' "$xml" | sed -n 's/.* passed="\([0-9]*\)".* failed="\([0-9]*\)".*/\1 \2/p' | head -1)
   read -r p f <<< "${counts:-0 1}"
   passed=$((passed + p)); failed=$((failed + f))

@@ -15,9 +15,14 @@ Namespace BO
             End Get
         End Property
 
-        Public Shared Property CanRunScript As Object
+        ''' <summary>Whether the user may run SQL scripts: the permission "velvatix.BO.CMDInfo.RunScript".</summary>
+        Public Shared ReadOnly Property CanRunScript As Boolean
+            Get
+                Return velvatix.UsrMan.Permission.isPermited("velvatix.BO.CMDInfo.RunScript")
+            End Get
+        End Property
 
-        Public Property CmdContext As Object
+        Public Property CmdContext As String
 
         Public Property CmdGroup As Object
 
@@ -42,7 +47,7 @@ Namespace BO
             Return If(CMDInfoList.GetCMDInfoByID(pCmdId), New CMDInfo With {.CmdId = pCmdId, .CmdText = pCmdId, .DbConnection = String.Empty})
         End Function
 
-        Public Property GetTemplateName As Object
+        Public Property GetTemplateName As String
 
         Public Property IconName As Object
 
@@ -64,7 +69,7 @@ Namespace BO
             Return If(t.Contains("?"), t.Substring(0, t.IndexOf("?"c)), t).Trim()
         End Function
 
-        Public Property NameRange As Object
+        Public Property NameRange As String
 
         Public Property NeedToAskUser As Object
 
@@ -113,7 +118,7 @@ Namespace BO
 
         Public Property Status As Object
 
-        Public Property Template As Object
+        Public Property Template As String
 
         ''' <summary>The command's id: a command picked from a list gives its id back (ValueSelector.SelectID).</summary>
         Public Overrides Function ToString() As String

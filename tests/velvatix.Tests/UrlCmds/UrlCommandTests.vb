@@ -78,8 +78,6 @@ Public Class UrlCommandTests
 
     <Fact>
     Public Sub SqlScript_RunsItsLinesOnTheDataStore()
-        Dim p = GetType(CMDInfo).GetProperty("CanRunScript")
-        If p.CanWrite Then p.SetValue(Nothing, True) ' the script permission (CMDInfo) is not this test's subject
         Dim script As New DataTable
         script.Columns.Add("Descriptn") : script.Columns.Add("Sql")
         script.Rows.Add("rename", "UPDATE EMP SET FirstName = 'Anne' WHERE EmplCode = 'E1'")
