@@ -183,7 +183,8 @@ Namespace BO
             If Not hasTemplate AndAlso vars.Count > 0 Then
                 xls.AddSheet()
                 Dim row = 0
-                For Each kv In vars
+                ' a variable whose key is no name (a command's default argument has an empty key) gets no cell
+                For Each kv In vars.Where(Function(v) Regex.IsMatch(v.Key, "^[A-Za-z_]\w*$"))
                     row += 1
                     xls.SetCellValue(xls.SheetCount, row, 1, kv.Value)
                     xls.SetNamedRange(New TXlsNamedRange(kv.Key, xls.SheetCount, row, 1, row, 1))
