@@ -93,10 +93,13 @@ Public Class UCBaseHostingForm : Inherits DevExpress.XtraEditors.XtraForm : Impl
             part.Dock = DockStyle.Fill
             PanelControl1.Controls.Add(part)
 
+            Dim shown As New HashSet(Of String)
             For Each a As DocumentAction In part.MyActions.Concat(part.MyContentContainerActions)
                 ' An action without a caption ("-") shows only its image in a WindowsUI bar; here it shows its
-                ' description (its name) too.
-                Dim obj As New BarButtonItem(BarManager1, If(String.IsNullOrEmpty(a.Caption), a.Description, a.Caption))
+                ' description (its name) too. An action that both lists name (Print) gets one button.
+                Dim caption = If(String.IsNullOrEmpty(a.Caption), a.Description, a.Caption)
+                If Not shown.Add(caption) Then Continue For
+                Dim obj As New BarButtonItem(BarManager1, caption)
                 obj.Glyph = a.Image
 
                 ' CanExecute is asked at each click, so an action that becomes executable later (Save after
