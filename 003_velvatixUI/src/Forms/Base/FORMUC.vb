@@ -133,6 +133,8 @@ Public Class FORMUC
 
     ''' <summary>Checks the form's rules (the validation range), reads the form into its form data and stores it.</summary>
     Public Sub SaveForm()
+        ' the bar's buttons take no focus: an editor still being typed in gives its text to the form first
+        _form.ValidateChildren()
         _form.CheckBusinessRules()
         If _form.ReadUserForm2PFD(_pfd) Then
             _pfd.Save()
