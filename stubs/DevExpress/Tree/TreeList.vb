@@ -1,4 +1,4 @@
-' Stand-in for DevExpress.XtraTreeList (TreeList, nodes, columns, menus, operations): a TreeList builds its nodes from
+﻿' Stand-in for DevExpress.XtraTreeList (TreeList, nodes, columns, menus, operations): a TreeList builds its nodes from
 ' its DataSource with KeyFieldName/ParentFieldName and shows them, indented and with check boxes, in a DataGridView.
 Imports System.ComponentModel
 Imports System.IO
@@ -301,6 +301,8 @@ Namespace DevExpress.XtraTreeList
             AddHandler Grid.CellPainting, AddressOf Grid_CellPainting
             AddHandler Grid.ColumnWidthChanged, Sub(s, e) If Not _filling AndAlso TypeOf e.Column.Tag Is TreeListColumn Then CType(e.Column.Tag, TreeListColumn).WidthCore = e.Column.Width
             AddHandler Grid.KeyDown, Sub(s, e) OnKeyDown(e)
+            ' a click gives the tree the keyboard (Mono's grid does not take it by itself)
+            AddHandler Grid.MouseDown, Sub(s, e) If Not Grid.Focused Then Grid.Focus()
             AddHandler Grid.MouseClick, Sub(s, e) OnMouseClick(ToMe(e))
             AddHandler Grid.MouseDoubleClick, Sub(s, e)
                                                   Dim _e = ToMe(e)
