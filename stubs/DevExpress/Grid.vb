@@ -1,4 +1,4 @@
-' Stand-in for DevExpress.XtraGrid (GridControl, views, columns, bands, hit info, event args): a GridControl shows its
+﻿' Stand-in for DevExpress.XtraGrid (GridControl, views, columns, bands, hit info, event args): a GridControl shows its
 ' main view's rows in a DataGridView; a view returns the bound rows by handle (focused/selected) and raises its events.
 Imports System.ComponentModel
 Imports System.Drawing
@@ -49,7 +49,11 @@ Namespace DevExpress.XtraGrid
                                           OnKeyDown(e)
                                       End Sub
             AddHandler Table.MouseUp, AddressOf Table_MouseUp
-            AddHandler Table.MouseDown, Sub(s, e) _mainView?.RaiseMouseDown(e)
+            AddHandler Table.MouseDown, Sub(s, e)
+                                            ' a click gives the grid the keyboard (Mono's grid does not take it by itself)
+                                            If Not Table.ContainsFocus Then Table.Focus()
+                                            _mainView?.RaiseMouseDown(e)
+                                        End Sub
             AddHandler Table.CellFormatting, Sub(s, e) _mainView?.OnTableCellFormatting(e)
             AddHandler Table.DataError, Sub(s, e) e.ThrowException = False
             AddHandler Table.ColumnDisplayIndexChanged, Sub(s, e) If Not _binding Then _mainView?.OnTableColumnMoved(e.Column)
