@@ -22,15 +22,7 @@ Namespace Dashboard
         Friend _highEndValue As Decimal = 100
 
         Sub New(ByVal id As String)
-            MyBase.New()
-            If String.IsNullOrWhiteSpace(id) Then
-                _gadgetID = Guid.NewGuid.GetHashCode
-                _isNew = True
-            Else
-                _gadgetID = id
-                _isNew = False
-            End If
-            Name = String.Format("G{0}", _gadgetID)
+            MyBase.New(id)
             GadgetRootPanel.Controls.Add(GaugeControl1)
         End Sub
 

@@ -9,15 +9,7 @@ Namespace Dashboard
         Friend ReadOnly Label1 As New LabelControl With {.Dock = DockStyle.Fill, .AllowHtmlString = True, .AutoSizeMode = LabelAutoSizeMode.None}
 
         Sub New(ByVal id As String)
-            MyBase.New()
-            If String.IsNullOrWhiteSpace(id) Then
-                _gadgetID = Guid.NewGuid.GetHashCode
-                _isNew = True
-            Else
-                _gadgetID = id
-                _isNew = False
-            End If
-            Name = String.Format("G{0}", _gadgetID)
+            MyBase.New(id)
             GadgetRootPanel.Controls.Add(Label1)
         End Sub
 
@@ -87,15 +79,7 @@ Namespace Dashboard
         Private _keys As New List(Of String)
 
         Sub New(ByVal id As String)
-            MyBase.New()
-            If String.IsNullOrWhiteSpace(id) Then
-                _gadgetID = Guid.NewGuid.GetHashCode
-                _isNew = True
-            Else
-                _gadgetID = id
-                _isNew = False
-            End If
-            Name = String.Format("G{0}", _gadgetID)
+            MyBase.New(id)
             GadgetRootPanel.Controls.Add(RangeControl1)
             AddHandler RangeControl1.RangeChanged, AddressOf RangeControl1_RangeChanged
         End Sub

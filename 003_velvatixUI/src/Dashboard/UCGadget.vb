@@ -74,6 +74,19 @@ Public Class UCGadget
 
     End Sub
 
+    ''' <summary>The gadget of the given id; with no id a new gadget with an id of its own.</summary>
+    Protected Sub New(ByVal id As String)
+        Me.New()
+        If String.IsNullOrWhiteSpace(id) Then
+            _gadgetID = Guid.NewGuid.GetHashCode
+            _isNew = True
+        Else
+            _gadgetID = id
+            _isNew = False
+        End If
+        Name = String.Format("G{0}", _gadgetID)
+    End Sub
+
     Public ReadOnly Property GadgetID As String Implements IGadget.GadgetID
         Get
             Return _gadgetID
