@@ -23,46 +23,10 @@ Public Class DashOutputTests
         velvatixContext.CurrentBECode = "BE1"
     End Sub
 
-    ''' <summary>A shell that records what a part sends and alerts.</summary>
-    Private Class Host
-        Implements IContainerHost
-        Public ReadOnly Sent As New List(Of velvatixCmdArgs)
-        Public ReadOnly Alerts As New List(Of velvatixCmdArgs)
-        Public Sub LaunchCmd(pActivator As DevExpress.XtraBars.Docking2010.Views.WindowsUI.BaseTile) Implements IContainerHost.LaunchCmd
-        End Sub
-        Public Sub LaunchCmd(CmdArgs As velvatixCmdArgs, Optional FormClosingHandler As FormClosingEventHandler = Nothing) Implements IContainerHost.LaunchCmd
-            Sent.Add(CmdArgs)
-        End Sub
-        Public Sub Alert(Args As velvatixCmdArgs) Implements IContainerHost.Alert
-            Alerts.Add(Args)
-        End Sub
-        Public Sub PartClose(part As DevExpress.XtraBars.Docking2010.Views.WindowsUI.IContentContainer) Implements IContainerHost.PartClose
-        End Sub
-        Public Function FindPart(CmdArgs As velvatixCmdArgs) As UCBase Implements IContainerHost.FindPart
-            Return Nothing
-        End Function
-    End Class
-
-    Private ReadOnly Shell As New Host
+    Private ReadOnly Shell As New FormsHost
 
     Private Function Open(pCmd As String) As DDBUC
-        Dim part = CType(UCPartFactory.GetPart(velvatixCmdArgs.NewArgsFromURLLink(pCmd)), DDBUC)
-        part.WireUpTo(Shell)
-        Dim f As New Form With {.ShowInTaskbar = False, .Size = New Size(900, 700)}
-        part.Dock = DockStyle.Fill
-        f.Controls.Add(part)
-        f.Show()
-        Application.DoEvents()
-        Return part
-    End Function
-
-    Private Shared Function Find(Of T As Control)(pParent As Control) As T
-        For Each c As Control In pParent.Controls
-            If TypeOf c Is T Then Return CType(c, T)
-            Dim f = Find(Of T)(c)
-            If f IsNot Nothing Then Return f
-        Next
-        Return Nothing
+        Return CType(FormsHost.ShowPart(pCmd, Shell), DDBUC)
     End Function
 
     ''' <summary>
@@ -96,11 +60,11 @@ Public Class DashOutputTests
 
     ''' <summary>The control of that type on a window the dashboard's form owns (its flyouts).</summary>
     Private Shared Function Popup(Of T As Control)(pDashboard As DDBUC) As T
-        Return Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Owner Is pDashboard.FindForm()).Select(Function(f) Find(Of T)(f)).FirstOrDefault(Function(x) x IsNot Nothing)
+        Return Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Owner Is pDashboard.FindForm()).Select(Function(f) FormsHost.Find(Of T)(f)).FirstOrDefault(Function(x) x IsNot Nothing)
     End Function
 
     Private Shared Function Rows(pDashboard As DDBUC) As String
-        Dim dt = CType(Find(Of DevExpress.XtraGrid.GridControl)(pDashboard.MyGadgets().OfType(Of GridGadget)().Single()).DataSource, DataTable)
+        Dim dt = CType(FormsHost.Find(Of DevExpress.XtraGrid.GridControl)(pDashboard.MyGadgets().OfType(Of GridGadget)().Single()).DataSource, DataTable)
         Return String.Join(",", dt.Rows.Cast(Of DataRow)().Select(Function(r) r(0) & r(1)))
     End Function
 
@@ -149,7 +113,7 @@ Public Class DashOutputTests
         Dim item As New GridGadgetLayoutItem With {.Name = "itemNew"}
         CType(item, DevExpress.XtraLayout.IFixedLayoutControlItem).OnInitialize()
         item.Control = CType(item, DevExpress.XtraLayout.IFixedLayoutControlItem).OnCreateControl()
-        Find(Of DevExpress.XtraLayout.LayoutControl)(d).Root.AddItem(item)
+        FormsHost.Find(Of DevExpress.XtraLayout.LayoutControl)(d).Root.AddItem(item)
         item.Template = "SALESREP"
         item.DisplayRange = "SalesTable"
         d.SaveLayout()
@@ -168,14 +132,14 @@ Public Class DashOutputTests
         Dim item As New GridGadgetLayoutItem With {.Name = "itemNew"}
         CType(item, DevExpress.XtraLayout.IFixedLayoutControlItem).OnInitialize()
         item.Control = CType(item, DevExpress.XtraLayout.IFixedLayoutControlItem).OnCreateControl()
-        Find(Of DevExpress.XtraLayout.LayoutControl)(d).Root.AddItem(item)
+        FormsHost.Find(Of DevExpress.XtraLayout.LayoutControl)(d).Root.AddItem(item)
         item.Template = "EMP"
         ' the display range drop-down makes the template of a query that has none
         FlexcelRepository.CreateTemplateIfNotExists("EMP")
         item.DisplayRange = "EMP"
         ' the workbook built before the template file was made is dropped by Refresh
         d.LaunchAction("Refresh")
-        Dim dt = CType(Find(Of DevExpress.XtraGrid.GridControl)(d.MyGadgets().OfType(Of GridGadget)().Single()).DataSource, DataTable)
+        Dim dt = CType(FormsHost.Find(Of DevExpress.XtraGrid.GridControl)(d.MyGadgets().OfType(Of GridGadget)().Single()).DataSource, DataTable)
         Assert.Equal({"EmplCode", "FirstName", "LastName", "Nationality"}, dt.Columns.Cast(Of DataColumn)().Select(Function(c) c.ColumnName).ToArray())
         Assert.Contains(dt.Rows.Cast(Of DataRow)(), Function(r) CStr(r("FirstName")) = "Anna")
     End Sub
@@ -198,7 +162,7 @@ Public Class DashOutputTests
     Public Sub Preview_opens_the_pdf_of_the_template()
         Dim d = SalesReport()
         d.LaunchAction("Preview")
-        Dim sent = Shell.Sent.Single()
+        Dim sent = Shell.Commands.Single()
         Assert.Equal("PDFViewUC", sent.ShortCut)
         Assert.True(File.Exists(sent.GetDefaultParameter()))
     End Sub

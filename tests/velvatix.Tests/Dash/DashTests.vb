@@ -27,13 +27,7 @@ Public Class DashTests
 
     ''' <summary>Opens a part as the shell does (UCPartFactory) on a shown form.</summary>
     Private Shared Function Open(pCmd As String) As UCBase
-        Dim part = UCPartFactory.GetPart(velvatixCmdArgs.NewArgsFromURLLink(pCmd))
-        Dim f As New Form With {.ShowInTaskbar = False}
-        part.Dock = DockStyle.Fill
-        f.Controls.Add(part)
-        f.Show()
-        Application.DoEvents()
-        Return part
+        Return FormsHost.ShowPart(pCmd)
     End Function
 
     <Fact>
@@ -83,16 +77,7 @@ Public Class DashTests
     End Sub
 
     Private Shared Function Texts(pDashboard As DDBUC) As String
-        Return String.Join(",", pDashboard.MyGadgets().OfType(Of HyperLinkGadget)().OrderBy(Function(x) x.GadgetID).Select(Function(x) Find(Of DevExpress.XtraEditors.HyperLinkEdit)(x).Text))
-    End Function
-
-    Private Shared Function Find(Of T As Control)(pParent As Control) As T
-        For Each c As Control In pParent.Controls
-            If TypeOf c Is T Then Return CType(c, T)
-            Dim f = Find(Of T)(c)
-            If f IsNot Nothing Then Return f
-        Next
-        Return Nothing
+        Return String.Join(",", pDashboard.MyGadgets().OfType(Of HyperLinkGadget)().OrderBy(Function(x) x.GadgetID).Select(Function(x) FormsHost.Find(Of DevExpress.XtraEditors.HyperLinkEdit)(x).Text))
     End Function
 
     <Fact>
@@ -220,7 +205,7 @@ Public Class DashTests
         Dim d = CType(Open("phoebus://DDB?id=0001"), DDBUC)
         d.LaunchAction("Parameters")
         Application.DoEvents()
-        Dim s = Application.OpenForms.Cast(Of Form)().Select(Function(f) Find(Of DDBSettings)(f)).FirstOrDefault(Function(x) x IsNot Nothing)
+        Dim s = Application.OpenForms.Cast(Of Form)().Select(Function(f) FormsHost.Find(Of DDBSettings)(f)).FirstOrDefault(Function(x) x IsNot Nothing)
         Assert.NotNull(s)
         Assert.True(s.Visible)
         d.LaunchAction("Share")
@@ -267,7 +252,7 @@ Public Class DashTests
         d.Save()
         Dim ui = CType(Open("phoebus://DDB?id=0001"), DDBUC)
         Dim e = ui.MyGadgets().OfType(Of ErrorGadget)().Single()
-        Assert.Contains("NoSuchGadget", Find(Of TextBox)(e).Text)
+        Assert.Contains("NoSuchGadget", FormsHost.Find(Of TextBox)(e).Text)
         Assert.Equal("Region EAST,Year [P2]", Texts(ui))
     End Sub
 
@@ -287,34 +272,17 @@ Public Class DashTests
     End Sub
 
 
-    ''' <summary>A shell that records the commands a part sends.</summary>
-    Private Class Host
-        Implements IContainerHost
-        Public ReadOnly Sent As New List(Of velvatixCmdArgs)
-        Public Sub LaunchCmd(pActivator As DevExpress.XtraBars.Docking2010.Views.WindowsUI.BaseTile) Implements IContainerHost.LaunchCmd
-        End Sub
-        Public Sub LaunchCmd(CmdArgs As velvatixCmdArgs, Optional FormClosingHandler As FormClosingEventHandler = Nothing) Implements IContainerHost.LaunchCmd
-            Sent.Add(CmdArgs)
-        End Sub
-        Public Sub Alert(Args As velvatixCmdArgs) Implements IContainerHost.Alert
-        End Sub
-        Public Sub PartClose(part As DevExpress.XtraBars.Docking2010.Views.WindowsUI.IContentContainer) Implements IContainerHost.PartClose
-        End Sub
-        Public Function FindPart(CmdArgs As velvatixCmdArgs) As UCBase Implements IContainerHost.FindPart
-            Return Nothing
-        End Function
-    End Class
 
     <Fact>
     Public Sub Gallery_double_click_opens_the_dashboard()
         LinkDashboard()
         Dim g = Open("phoebus://DDBL?v45=1")
-        Dim h As New Host
+        Dim h As New FormsHost
         g.WireUpTo(h)
         Dim gal = g.Controls.OfType(Of velvatix.UI.Controls.velvatixGallery)().Single().GalleryControl1.Gallery
         Dim item = gal.Groups(0).Items.Cast(Of DevExpress.XtraBars.Ribbon.GalleryItem)().Single()
         gal.GetType().GetMethod("DoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(gal, {item})
-        Dim sent = h.Sent.Single()
+        Dim sent = h.Commands.Single()
         Dim d = Assert.IsType(Of DDBUC)(UCPartFactory.GetPart(sent))
         Assert.Equal("0001", d.MyDDB.DdbPage)
     End Sub
@@ -352,17 +320,17 @@ Public Class DashTests
     <Fact>
     Public Sub Gallery_Create_opens_a_new_dashboard_in_design_mode()
         Dim g = Open("phoebus://DDBL?v45=1")
-        Dim h As New Host
+        Dim h As New FormsHost
         g.WireUpTo(h)
         g.LaunchAction("Create")
-        Assert.Empty(h.Sent)
+        Assert.Empty(h.Commands)
         velvatixContext.DesignMode = True
         Try
             g.LaunchAction("Create")
         Finally
             velvatixContext.DesignMode = False
         End Try
-        Dim d = Assert.IsType(Of DDBUC)(UCPartFactory.GetPart(h.Sent.Single()))
+        Dim d = Assert.IsType(Of DDBUC)(UCPartFactory.GetPart(h.Commands.Single()))
         Assert.True(d.MyDDB.IsNew)
         Assert.Equal("0001", d.MyDDB.DdbPage)
     End Sub

@@ -23,4 +23,26 @@ Public Class FormsHost
     Public Function FindPart(CmdArgs As velvatixCmdArgs) As UCBase Implements IContainerHost.FindPart
         Return Nothing
     End Function
+
+    ''' <summary>The part a link opens, shown in a form of its own (900 x 700), wired to the host when one is given.</summary>
+    Public Shared Function ShowPart(pLink As String, Optional pHost As IContainerHost = Nothing) As UCBase
+        Dim part = UCPartFactory.GetPart(velvatixCmdArgs.NewArgsFromURLLink(pLink))
+        If pHost IsNot Nothing Then part.WireUpTo(pHost)
+        Dim f As New Form With {.ShowInTaskbar = False, .Size = New Size(900, 700)}
+        part.Dock = DockStyle.Fill
+        f.Controls.Add(part)
+        f.Show()
+        Application.DoEvents()
+        Return part
+    End Function
+
+    ''' <summary>The first control of type T under the parent (depth first).</summary>
+    Public Shared Function Find(Of T As Control)(pParent As Control) As T
+        For Each c As Control In pParent.Controls
+            If TypeOf c Is T Then Return CType(c, T)
+            Dim f = Find(Of T)(c)
+            If f IsNot Nothing Then Return f
+        Next
+        Return Nothing
+    End Function
 End Class

@@ -41,13 +41,7 @@ Public Class GadgetTests
     End Function
 
     Private Shared Function Show(pCmd As String) As DDBUC
-        Dim part = CType(UCPartFactory.GetPart(velvatixCmdArgs.NewArgsFromURLLink(pCmd)), DDBUC)
-        Dim f As New Form With {.ShowInTaskbar = False, .Width = 900, .Height = 700}
-        part.Dock = DockStyle.Fill
-        f.Controls.Add(part)
-        f.Show()
-        Application.DoEvents()
-        Return part
+        Return CType(FormsHost.ShowPart(pCmd), DDBUC)
     End Function
 
     ''' <summary>A gadget on query SALES with these settings.</summary>
@@ -60,15 +54,6 @@ Public Class GadgetTests
         Return Tuple.Create(pType, x)
     End Function
 
-    Private Shared Function Find(Of T As Control)(pParent As Control) As T
-        For Each c As Control In pParent.Controls
-            If TypeOf c Is T Then Return CType(c, T)
-            Dim f = Find(Of T)(c)
-            If f IsNot Nothing Then Return f
-        Next
-        Return Nothing
-    End Function
-
     Private Shared Function Gadget(Of T As UCGadget)(pDashboard As DDBUC) As T
         Return pDashboard.MyGadgets().OfType(Of T)().Single()
     End Function
@@ -77,10 +62,10 @@ Public Class GadgetTests
     Public Sub Grid_cards_and_list_show_the_query_rows()
         Dim d = Open(G(GetType(GridGadget)), G(GetType(GridLVGadget)), G(GetType(ListGadget), "_TextColumn=Region", "_DescriptionColumn=Amount"))
         For Each gad In {CType(Gadget(Of GridGadget)(d), UCGadget), Gadget(Of GridLVGadget)(d), Gadget(Of ListGadget)(d)}
-            Assert.Equal(4, Find(Of DevExpress.XtraGrid.GridControl)(gad).MainView.RowCount)
+            Assert.Equal(4, FormsHost.Find(Of DevExpress.XtraGrid.GridControl)(gad).MainView.RowCount)
         Next
-        Assert.IsType(Of DevExpress.XtraGrid.Views.Layout.LayoutView)(Find(Of DevExpress.XtraGrid.GridControl)(Gadget(Of GridLVGadget)(d)).MainView)
-        Dim list = CType(Find(Of DevExpress.XtraGrid.GridControl)(Gadget(Of ListGadget)(d)).MainView, DevExpress.XtraGrid.Views.WinExplorer.WinExplorerView)
+        Assert.IsType(Of DevExpress.XtraGrid.Views.Layout.LayoutView)(FormsHost.Find(Of DevExpress.XtraGrid.GridControl)(Gadget(Of GridLVGadget)(d)).MainView)
+        Dim list = CType(FormsHost.Find(Of DevExpress.XtraGrid.GridControl)(Gadget(Of ListGadget)(d)).MainView, DevExpress.XtraGrid.Views.WinExplorer.WinExplorerView)
         Assert.Equal("Region", list.ColumnSet.TextColumn.FieldName)
         Assert.Equal("Amount", list.ColumnSet.DescriptionColumn.FieldName)
     End Sub
@@ -94,7 +79,7 @@ Public Class GadgetTests
         x.SetNamedRange(New FlexCel.Core.TXlsNamedRange("HDR", 1, 1, 1, 2, 3))
         x.Save(FlexcelRepository.GetTemplateName("SALESB"))
         Dim d = Open(G(GetType(BandGridGadget), "ExcelTemplate=SALESB", "_headerRange=HDR"))
-        Dim v = CType(Find(Of DevExpress.XtraGrid.GridControl)(Gadget(Of BandGridGadget)(d)).MainView, DevExpress.XtraGrid.Views.BandedGrid.BandedGridView)
+        Dim v = CType(FormsHost.Find(Of DevExpress.XtraGrid.GridControl)(Gadget(Of BandGridGadget)(d)).MainView, DevExpress.XtraGrid.Views.BandedGrid.BandedGridView)
         Assert.Equal({"Region", "Sales"}, v.Bands.Cast(Of DevExpress.XtraGrid.Views.BandedGrid.GridBand)().Select(Function(b) b.Caption).ToArray())
         Assert.Equal({"Amount", "Year"}, v.Columns.Cast(Of DevExpress.XtraGrid.Columns.GridColumn)().Where(Function(c) CType(c, DevExpress.XtraGrid.Views.BandedGrid.BandedGridColumn).OwnerBand Is v.Bands(1)).Select(Function(c) c.FieldName).ToArray())
         Assert.Equal(4, v.RowCount)
@@ -118,7 +103,7 @@ Public Class GadgetTests
         p.Title = "Regions"
         d.OnNavigatedFrom(Nothing)
         Dim tg = Gadget(Of TreeGadget)(Show("phoebus://DDB?id=0001"))
-        Dim tree = Find(Of DevExpress.XtraTreeList.TreeList)(tg)
+        Dim tree = FormsHost.Find(Of DevExpress.XtraTreeList.TreeList)(tg)
         Assert.Equal("ALL", tree.Nodes.Single().GetValue("Region"))
         Assert.Equal({"EAST", "WEST"}, tree.Nodes(0).Nodes.Cast(Of DevExpress.XtraTreeList.Nodes.TreeListNode)().Select(Function(n) CStr(n.GetValue("Region"))).ToArray())
         Assert.Equal("NORTH", tree.Nodes(0).Nodes(0).Nodes.Single().GetValue("Region"))
@@ -138,7 +123,7 @@ Public Class GadgetTests
         p.Template = "SALES"
         Assert.Contains("SALES", New TemplateNameRangeConverter().GetStandardValues(New Ctx(p)).Cast(Of Object)().Select(Function(x) Convert.ToString(x)))
         p.DisplayRange = "SALES"
-        Dim pivot = Find(Of DevExpress.XtraPivotGrid.PivotGridControl)(CType(item.Control, PivotGadget))
+        Dim pivot = FormsHost.Find(Of DevExpress.XtraPivotGrid.PivotGridControl)(CType(item.Control, PivotGadget))
         Assert.Equal({"Region", "Parent", "Amount", "Year"}, pivot.Fields.Cast(Of DevExpress.XtraPivotGrid.PivotGridField)().Select(Function(f) f.FieldName).ToArray())
     End Sub
 
@@ -168,7 +153,7 @@ Public Class GadgetTests
     <Fact>
     Public Sub Pivot_sums_by_region_and_drills_down_to_the_rows_of_a_cell()
         Dim d = Open(G(GetType(PivotGadget)))
-        Dim pivot = Find(Of DevExpress.XtraPivotGrid.PivotGridControl)(Gadget(Of PivotGadget)(d))
+        Dim pivot = FormsHost.Find(Of DevExpress.XtraPivotGrid.PivotGridControl)(Gadget(Of PivotGadget)(d))
         pivot.Fields("Region").Area = DevExpress.XtraPivotGrid.PivotArea.RowArea
         pivot.Fields("Amount").Area = DevExpress.XtraPivotGrid.PivotArea.DataArea
         pivot.RefreshData()
@@ -176,7 +161,7 @@ Public Class GadgetTests
         Dim t As New Timer With {.Interval = 200}
         AddHandler t.Tick, Sub()
                                For Each f As Form In Application.OpenForms
-                                   Dim grid = Find(Of DevExpress.XtraGrid.GridControl)(f)
+                                   Dim grid = FormsHost.Find(Of DevExpress.XtraGrid.GridControl)(f)
                                    If grid Is Nothing OrElse f.Modal = False Then Continue For
                                    shown = String.Join(",", Enumerable.Range(0, grid.MainView.RowCount).Select(Function(r) CType(grid.MainView, DevExpress.XtraGrid.Views.Grid.GridView).GetRowCellValue(r, "Region")))
                                    t.Stop()
@@ -185,7 +170,7 @@ Public Class GadgetTests
                                Next
                            End Sub
         t.Start()
-        Dim table = Find(Of DataGridView)(pivot)
+        Dim table = FormsHost.Find(Of DataGridView)(pivot)
         Dim row = table.Rows.Cast(Of DataGridViewRow)().First(Function(r) Convert.ToString(r.Cells(0).Value) = "WEST")
         Assert.Equal("20", Convert.ToString(row.Cells(1).Value))
         table.GetType().GetMethod("OnCellDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(table, {New DataGridViewCellEventArgs(1, row.Index)})
@@ -196,7 +181,7 @@ Public Class GadgetTests
     <Fact>
     Public Sub Chart_draws_the_value_column_over_the_argument_column()
         Dim d = Open(G(GetType(ChartGadget), "_XAxisName=Region", "_Series1=Amount"))
-        Dim chart = Find(Of DevExpress.XtraCharts.ChartControl)(Gadget(Of ChartGadget)(d))
+        Dim chart = FormsHost.Find(Of DevExpress.XtraCharts.ChartControl)(Gadget(Of ChartGadget)(d))
         Dim s = chart.Series.Cast(Of DevExpress.XtraCharts.Series)().Single()
         Assert.Equal("Region", s.ArgumentDataMember)
         Assert.Equal(4, CType(chart.DataSource, DataTable).Rows.Count)
@@ -207,7 +192,7 @@ Public Class GadgetTests
         ShapeRepository.UploadShape("Regions.shp", Convert.FromBase64String("AAAnCgAAAAAAAAAAAAAAAAAAAAAAAAAAAAAA/ugDAAAFAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAADRAAAAAAAAANEAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAEAAABABQAAAAAAAAAAACRAAAAAAAAAAAAAAAAAAAA0QAAAAAAAACRAAQAAAAUAAAAAAAAAAAAAAAAAJEAAAAAAAAAAAAAAAAAAADRAAAAAAAAAAAAAAAAAAAA0QAAAAAAAACRAAAAAAAAAJEAAAAAAAAAkQAAAAAAAACRAAAAAAAAAAAAAAAACAAAAQAUAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAJEAAAAAAAAAkQAEAAAAFAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAkQAAAAAAAAAAAAAAAAAAAJEAAAAAAAAAkQAAAAAAAAAAAAAAAAAAAJEAAAAAAAAAAAAAAAAAAAAAAAAAAAwAAAEAFAAAAAAAAAAAAAAAAAAAAAAAkQAAAAAAAADRAAAAAAAAANEABAAAABQAAAAAAAAAAAAAAAAAAAAAAAAAAACRAAAAAAAAANEAAAAAAAAAkQAAAAAAAADRAAAAAAAAANEAAAAAAAAAAAAAAAAAAADRAAAAAAAAAAAAAAAAAAAAkQA=="))
         ShapeRepository.UploadShape("Regions.dbf", Convert.FromBase64String("A34MDwMAAABBAAsAAAAAAAAAAAAAAAAAAAAAAAAAAABDT0RFAAAAAAAAAEMAAAAACgAAAAAAAAAAAAAAAAAAAA0gRUFTVCAgICAgICBXRVNUICAgICAgIE5PUlRIICAgICAa"))
         Dim d = Open(G(GetType(MapGadget), "_mapFile=Regions.shp", "_shapeId=CODE", "_shapeValue=Amount"))
-        Dim lines = Find(Of DevExpress.XtraMap.MapControl)(Gadget(Of MapGadget)(d)).GetPrintLines()
+        Dim lines = FormsHost.Find(Of DevExpress.XtraMap.MapControl)(Gadget(Of MapGadget)(d)).GetPrintLines()
         Dim names = lines(0).Split(ControlChars.Tab).ToList()
         Assert.Equal({"EAST 10", "WEST 20", "NORTH 30"}, lines.Skip(1).Select(Function(l) l.Split(ControlChars.Tab)).Select(Function(c) c(names.IndexOf("CODE")) & " " & c(names.IndexOf("Amount"))).ToArray())
     End Sub
@@ -215,7 +200,7 @@ Public Class GadgetTests
     <Fact>
     Public Sub Tiles_show_a_tile_per_row_with_the_mapped_columns()
         Dim d = Open(G(GetType(TileGadget), "_text=Region", "_textA1=Amount"))
-        Dim tiles = Find(Of DevExpress.XtraEditors.TileControl)(Gadget(Of TileGadget)(d))
+        Dim tiles = FormsHost.Find(Of DevExpress.XtraEditors.TileControl)(Gadget(Of TileGadget)(d))
         Dim items = tiles.Groups.Cast(Of DevExpress.XtraEditors.TileGroup)().SelectMany(Function(grp) grp.Items.Cast(Of DevExpress.XtraEditors.TileItem)()).ToList()
         Assert.Equal({"EAST 10", "WEST 20", "NORTH 30", "ALL 5"}, items.Select(Function(i) String.Join(" ", i.Elements.Cast(Of DevExpress.XtraEditors.TileItemElement)().Select(Function(e) e.Text))).ToArray())
     End Sub
@@ -224,9 +209,9 @@ Public Class GadgetTests
     Public Sub A_button_sets_the_dashboard_variable_a_link_watches()
         Dim d = Open(Tuple.Create(GetType(ButtonGadget), New XElement("Gadget", New XElement("Text", "Pick"), New XElement("_selectCommand", "phoebus://P1?id=WEST"))),
                      Tuple.Create(GetType(HyperLinkGadget), New XElement("Gadget", New XElement("P1", True), New XElement("Text", "Region [P1]"))))
-        Find(Of DevExpress.XtraEditors.SimpleButton)(Gadget(Of ButtonGadget)(d)).PerformClick()
+        FormsHost.Find(Of DevExpress.XtraEditors.SimpleButton)(Gadget(Of ButtonGadget)(d)).PerformClick()
         Assert.Equal("WEST", d.MyDDB.P1)
-        Assert.Equal("Region WEST", Find(Of DevExpress.XtraEditors.HyperLinkEdit)(Gadget(Of HyperLinkGadget)(d)).Text)
+        Assert.Equal("Region WEST", FormsHost.Find(Of DevExpress.XtraEditors.HyperLinkEdit)(Gadget(Of HyperLinkGadget)(d)).Text)
     End Sub
 
     <Fact>
@@ -236,7 +221,7 @@ Public Class GadgetTests
         x.SetNamedRange(New FlexCel.Core.TXlsNamedRange("PAGE", 1, 1, 1, 1, 2))
         x.Save(FlexcelRepository.GetTemplateName("LINKS"))
         Dim d = Open(Tuple.Create(GetType(ExcelGadget), New XElement("Gadget", New XElement("ExcelTemplate", "LINKS"), New XElement("DisplayRange", "PAGE"))))
-        Dim view = Find(Of DataGridView)(Gadget(Of ExcelGadget)(d))
+        Dim view = FormsHost.Find(Of DataGridView)(Gadget(Of ExcelGadget)(d))
         Assert.Equal("West", view.Rows(0).Cells(0).Value)
         Assert.IsType(Of DataGridViewLinkCell)(view.Rows(0).Cells(1))
         view.GetType().GetMethod("OnCellContentClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(view, {New DataGridViewCellEventArgs(1, 0)})
@@ -246,16 +231,16 @@ Public Class GadgetTests
     <Fact>
     Public Sub Gauge_and_text_show_the_first_value_of_their_range()
         Dim d = Open(G(GetType(GaugeGadget), "_gaugeType=DigitalGauge"), G(GetType(TextGadget)), G(GetType(SpreadGadget)))
-        Dim gauge = Find(Of DevExpress.XtraGauges.Win.GaugeControl)(Gadget(Of GaugeGadget)(d))
+        Dim gauge = FormsHost.Find(Of DevExpress.XtraGauges.Win.GaugeControl)(Gadget(Of GaugeGadget)(d))
         Assert.Equal("10", CType(gauge.Gauges.Single(), DevExpress.XtraGauges.Win.Gauges.Digital.DigitalGauge).Text)
-        Assert.StartsWith("EAST ALL 10 2025" & Environment.NewLine & "WEST ALL 20 2025", Find(Of DevExpress.XtraEditors.LabelControl)(Gadget(Of TextGadget)(d)).Text)
+        Assert.StartsWith("EAST ALL 10 2025" & Environment.NewLine & "WEST ALL 20 2025", FormsHost.Find(Of DevExpress.XtraEditors.LabelControl)(Gadget(Of TextGadget)(d)).Text)
     End Sub
 
     <Fact>
     Public Sub A_range_chosen_on_a_chart_narrows_the_chart_and_runs_the_range_command()
         Dim d = Open(G(GetType(ChartGadget), "_XAxisName=Region", "_Series1=Amount"), G(GetType(RangeControlGadget), "_chartGadget=K0", "_rangeCommand=phoebus://P1?id=[from]:[to]"))
-        Dim range = Find(Of DevExpress.XtraEditors.RangeControl)(Gadget(Of RangeControlGadget)(d))
-        Assert.Same(Find(Of DevExpress.XtraCharts.ChartControl)(Gadget(Of ChartGadget)(d)), range.Client)
+        Dim range = FormsHost.Find(Of DevExpress.XtraEditors.RangeControl)(Gadget(Of RangeControlGadget)(d))
+        Assert.Same(FormsHost.Find(Of DevExpress.XtraCharts.ChartControl)(Gadget(Of ChartGadget)(d)), range.Client)
         For Each m In {"OnMouseDown", "OnMouseUp"}
             Dim x = CInt(range.Width * If(m = "OnMouseDown", 0.3, 0.7))
             range.GetType().GetMethod(m, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(range, {New MouseEventArgs(MouseButtons.Left, 1, x, 10, 0)})
