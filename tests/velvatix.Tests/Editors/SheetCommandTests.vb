@@ -12,20 +12,9 @@ Namespace Editors
         Private ReadOnly _form As New Form
         Private ReadOnly _host As New velvatix.Tests.FormsHost
 
-        Private Class Sheet
-            Inherits UCSheet
-            Public Sub New(pList As IQueryWorkSheet)
-                MyBase.New(New velvatixCmdArgs("EMPQ"))
-                _List = pList
-            End Sub
-        End Class
-
         Public Sub New()
             StoreSettings.DataFolder = _folder
-            Dim t As New DataTable("EMP")
-            t.Columns.Add("EmplCode") : t.Columns.Add("FirstName")
-            t.Rows.Add("E1", "Anna") : t.Rows.Add("E2", "Ben")
-            DataStore.Save(t)
+            TestSheet.SaveEmployees()
             Dim c As New DataTable("CMD")
             For Each n In {"CmdId", "CmdContext", "ButtonName", "CmdText", "CmdSequence", "Status", "Descriptn"}
                 c.Columns.Add(n)
@@ -40,8 +29,8 @@ Namespace Editors
             If Directory.Exists(_folder) Then Directory.Delete(_folder, True)
         End Sub
 
-        Private Function Open(pList As IQueryWorkSheet) As Sheet
-            Dim part As New Sheet(pList)
+        Private Function Open(pList As IQueryWorkSheet) As TestSheet
+            Dim part As New TestSheet(New velvatixCmdArgs("EMPQ"), pList)
             part.WireUpTo(_host)
             _form.Controls.Add(part) : _form.Show() : Application.DoEvents()
             Return part

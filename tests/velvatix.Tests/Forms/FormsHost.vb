@@ -46,3 +46,20 @@ Public Class FormsHost
         Return Nothing
     End Function
 End Class
+
+''' <summary>A query sheet (UCSheet) over a list: the employees unless another is given.</summary>
+Public Class TestSheet
+    Inherits UCSheet
+    Public Sub New(pArgs As velvatixCmdArgs, Optional pList As BO.IQueryWorkSheet = Nothing)
+        MyBase.New(pArgs)
+        _List = If(pList, BO.HR.EMPInfoList.GetEMPInfoList())
+    End Sub
+
+    ''' <summary>Employees E1 Anna and E2 Ben in table EMP.</summary>
+    Public Shared Sub SaveEmployees()
+        Dim t As New DataTable("EMP")
+        t.Columns.Add("EmplCode") : t.Columns.Add("FirstName")
+        t.Rows.Add("E1", "Anna") : t.Rows.Add("E2", "Ben")
+        BO.DataStore.Save(t)
+    End Sub
+End Class

@@ -11,20 +11,9 @@ Public Class UCSheetTests
     Private ReadOnly _form As New Form
     Private ReadOnly _host As New FormsHost
 
-    Private Class EmpSheet
-        Inherits UCSheet
-        Public Sub New(pArgs As velvatixCmdArgs)
-            MyBase.New(pArgs)
-            _List = BO.HR.EMPInfoList.GetEMPInfoList()
-        End Sub
-    End Class
-
     Public Sub New()
         StoreSettings.DataFolder = _folder
-        Dim t As New DataTable("EMP")
-        t.Columns.Add("EmplCode") : t.Columns.Add("FirstName")
-        t.Rows.Add("E1", "Anna") : t.Rows.Add("E2", "Ben")
-        DataStore.Save(t)
+        TestSheet.SaveEmployees()
         Dim c As New DataTable("CMD")
         For Each n In {"CmdId", "CmdContext", "ButtonName", "CmdText", "CmdSequence", "Status"}
             c.Columns.Add(n)
@@ -38,8 +27,8 @@ Public Class UCSheetTests
         If Directory.Exists(_folder) Then Directory.Delete(_folder, True)
     End Sub
 
-    Private Function Open() As EmpSheet
-        Dim part As New EmpSheet(New velvatixCmdArgs("EMPQ"))
+    Private Function Open() As TestSheet
+        Dim part As New TestSheet(New velvatixCmdArgs("EMPQ"))
         part.WireUpTo(_host)
         _form.Controls.Add(part) : _form.Show() : Application.DoEvents()
         Return part

@@ -10,22 +10,11 @@ Public Class UrlCommandTests
     Private ReadOnly _folder As String = Path.Combine(Path.GetTempPath(), "vtest_" & Guid.NewGuid().ToString("N"))
     Private ReadOnly _form As New Form
     Private ReadOnly _host As New FormsHost
-    Private ReadOnly _part As EmpSheet
-
-    Private Class EmpSheet
-        Inherits UCSheet
-        Public Sub New(pArgs As velvatixCmdArgs)
-            MyBase.New(pArgs)
-            _List = BO.HR.EMPInfoList.GetEMPInfoList()
-        End Sub
-    End Class
+    Private ReadOnly _part As TestSheet
 
     Public Sub New()
         StoreSettings.DataFolder = _folder
-        Dim t As New DataTable("EMP")
-        t.Columns.Add("EmplCode") : t.Columns.Add("FirstName")
-        t.Rows.Add("E1", "Anna") : t.Rows.Add("E2", "Ben")
-        DataStore.Save(t)
+        TestSheet.SaveEmployees()
         Dim c As New DataTable("CMD")
         For Each n In {"CmdId", "CmdContext", "ButtonName", "CmdText", "CmdSequence", "Status", "Template", "NameRange"}
             c.Columns.Add(n)
@@ -33,7 +22,7 @@ Public Class UrlCommandTests
         ' a template command: its template (none on file) lays the selected rows on a sheet, read back by name range
         c.Rows.Add("C1", "Dashboard", "Copy", "insertupdate?table=CONTACT&key=EmplCode&Source=EMP", "1", "0", "copy", "EMPInfo")
         DataStore.Save(c)
-        _part = New EmpSheet(New velvatixCmdArgs("EMPQ"))
+        _part = New TestSheet(New velvatixCmdArgs("EMPQ"))
         _part.WireUpTo(_host)
         _form.Controls.Add(_part) : _form.Show() : Application.DoEvents()
     End Sub
