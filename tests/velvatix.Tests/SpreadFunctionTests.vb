@@ -65,7 +65,7 @@ Public Class SpreadFunctionTests
 
     <Fact>
     Public Sub Staff_ListsStaffSuperiorsAndTheUser()
-        Table("EMP", "EmpCode,EmpName,UserCode,Superior,WLO", "E1|Boss|BOSS||HN", "E2|Anna|ANNA|E1|HCM", "E3|Binh||E2|HCM", "E4|Chi||E2|HN", "E5|Dung||E3|HN")
+        Table("EMP", "EmplCode,EmpName,UserCode,Superior,WLO", "E1|Boss|BOSS||HN", "E2|Anna|ANNA|E1|HCM", "E3|Binh||E2|HCM", "E4|Chi||E2|HN", "E5|Dung||E3|HN")
         Table("WLO", "Code,Descriptn", "HN|Ha Noi office", "HCM|Ho Chi Minh office")
         Table("USR", "UserCode,DAG", "ANNA|SALES", "BOSS|ALL")
         Cells("E3")

@@ -11,17 +11,17 @@ Namespace BO
         End Function
 
         Friend Function Find(pTable As DataTable, pEmpCode As String) As DataRow
-            Return pTable.AsEnumerable().FirstOrDefault(Function(r) Field(pTable, r, "EmplCode", "EmpCode", "Code").Equals(pEmpCode, StringComparison.OrdinalIgnoreCase))
+            Return pTable.AsEnumerable().FirstOrDefault(Function(r) Code(pTable, r).Equals(pEmpCode, StringComparison.OrdinalIgnoreCase))
         End Function
 
-        ''' <summary>The current user's employee record (by UserCode, else by EmpCode).</summary>
+        ''' <summary>The current user's employee record (by UserCode, else by EmplCode).</summary>
         Friend Function Mine(pTable As DataTable) As DataRow
             Dim _user = SpreadArgs.CurrentUser()
             Return If(pTable.AsEnumerable().FirstOrDefault(Function(r) Field(pTable, r, "UserCode").Equals(_user, StringComparison.OrdinalIgnoreCase)), Find(pTable, _user))
         End Function
 
         Friend Function Code(pTable As DataTable, pRow As DataRow) As String
-            Return Field(pTable, pRow, "EmplCode", "EmpCode", "Code")
+            Return Field(pTable, pRow, "EmplCode", "Code")
         End Function
 
         Friend Function Superior(pTable As DataTable, pRow As DataRow) As String
