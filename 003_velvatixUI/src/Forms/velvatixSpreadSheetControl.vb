@@ -30,18 +30,18 @@ Public Class WorkSheetUserForm
     Private Function SpreadToXls() As FlexCel.XlsAdapter.XlsFile
         Dim retXls As New FlexCel.XlsAdapter.XlsFile(True)
 
-        ' not disposed: the workbook behind the spreadsheet stand-in reads its parts again from the stream it last saved to
-        Dim stream As New System.IO.MemoryStream
-        If BO.FlexelReporter._XLSX Then
-            _workSheet.SaveDocument(stream, DevExpress.Spreadsheet.DocumentFormat.OpenXml)
-        Else
-            _workSheet.SaveDocument(stream, DevExpress.Spreadsheet.DocumentFormat.Xls)
+        Using stream As New System.IO.MemoryStream
+            If BO.FlexelReporter._XLSX Then
+                _workSheet.SaveDocument(stream, DevExpress.Spreadsheet.DocumentFormat.OpenXml)
+            Else
+                _workSheet.SaveDocument(stream, DevExpress.Spreadsheet.DocumentFormat.Xls)
 
-        End If
-        stream.Flush()
-        stream.Position = 0
-        retXls.Open(stream)
+            End If
+            stream.Flush()
+            stream.Position = 0
+            retXls.Open(stream)
 
+        End Using
 
         Return retXls
 
@@ -298,9 +298,7 @@ Public Class WorkSheetUserForm
                 xls.OutputXls(Me, info.PbfCode, info.FormRange, Target)
             Case "Excel", "ExcelF"
                 Dim retName As String = velvatix.BO.FlexcelRepository.GetReportFileNameWithTimeStamp(String.Format("{0}#{1}", info.PbfCode, info.FormRange), False)
-                Dim ms As New System.IO.MemoryStream ' kept open: the stand-in's workbook reads its last saved stream again
-                Me._workSheet.SaveDocument(ms, DevExpress.Spreadsheet.DocumentFormat.OpenXml)
-                IO.File.WriteAllBytes(retName, ms.ToArray())
+                Me._workSheet.SaveDocument(retName)
                 Dim pParent As velvatix.UI.UCBase = Me.GetParent(Of UCBase)()
                 If pParent IsNot Nothing Then
                     pParent.Alert(velvatix.Helper.velvatixCmdArgs.NewFileAlert(retName))
