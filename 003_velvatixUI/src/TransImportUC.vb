@@ -256,8 +256,8 @@ Public Class TransImportUC
 
         For Each info As CMDInfo In infoLst
             If info.Status = ObjectStatus.Active AndAlso info.CallingPoint.Contains("BeforePosting") Then
-                ' a command that finds errors stops the posting itself (Validate_UpdateBO); the others let it go on
                 ProcessTransImport(info)
+                ExceptionThower.BusinessRuleStop("Not implemented command for this action")
             End If
         Next
     End Sub

@@ -115,14 +115,15 @@ Namespace ImportParts
         End Sub
 
         <Fact>
-        Public Sub Post_RunsTheTypesBeforePostingCommandsAndGoesOn()
+        Public Sub Post_RunsTheTypesBeforePostingCommandThenStops()
             DataStore.Save(Table("CMD", "CmdId,CmdContext,CallingPoint,CmdText,CmdSequence,Descriptn,Status", "C1|velvatix.BO.HR.ADH|BeforePosting|Update|1|Check advances|0"))
             Dim _uc As New UI.HR.ADHIUC(New velvatixCmdArgs With {._bo = New MasterDetailSet With {._master = Table("H", "EmplCode,AdvDate,TxnAmount", "E1|2026-12-01|10")}})
             _uc.WireUpTo(_host)
             _uc.RefreshUCPart()
             _uc.LaunchAction("Post")
             Assert.True(Alerted("Template is required for command Check advances"))
-            Assert.Equal({"1"}, Column("ADH", "AdvNo"))
+            Assert.True(Alerted("Not implemented command for this action"))
+            Assert.Empty(Column("ADH", "AdvNo"))
         End Sub
 
         <Fact>
