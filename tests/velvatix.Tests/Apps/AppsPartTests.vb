@@ -43,10 +43,14 @@ Public Class AppsPartTests
         RESInfoList.InvalidateCache()
     End Sub
 
-    ''' <summary>Opens the part the command names in the host and shows it (its Load runs).</summary>
     Private Function Open(pCmd As String) As UCBase
-        Dim _part = UCPartFactory.GetPart(New velvatixCmdArgs(pCmd))
-        Assert.False(TypeOf _part Is ErrorUC, pCmd & " gives ErrorUC")
+        Return Open(New velvatixCmdArgs(pCmd))
+    End Function
+
+    ''' <summary>Opens the part the command names in the host and shows it (its Load runs).</summary>
+    Private Function Open(pArgs As velvatixCmdArgs) As UCBase
+        Dim _part = UCPartFactory.GetPart(pArgs)
+        Assert.False(TypeOf _part Is ErrorUC, pArgs.ShortCut & " gives ErrorUC")
         _part.WireUpTo(_host)
         _host.Controls.Add(_part)
         _host.Show()
@@ -254,14 +258,9 @@ Public Class AppsPartTests
     <InlineData("SYS:IMAGE", "ImageViewUC")>
     <InlineData("SYS:Workflow", "WFTQUC")>
     <InlineData("SYS:Forms", "FORMQUC")>
-    Public Sub Home_tile_command_gives_its_part(pTile As String, pPart As String)
+    Public Sub Home_tile_command_opens_its_part(pTile As String, pPart As String)
         Dim _ti = Apps.APPS_Model.GetBuiltInApps_TileInfos().Single(Function(t) t.Id = pTile)
-        Assert.Equal(pPart, UCPartFactory.GetPart(_ti.MyArgs).GetType().Name)
-    End Sub
-
-    <Fact> Public Sub Wftq_and_forms_open()
-        Open("WFTQ")
-        Open("FORMS")
+        Assert.Equal(pPart, Open(_ti.MyArgs).GetType().Name)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

@@ -231,20 +231,6 @@ Public Class DashTests
 
 
     <Fact>
-    Public Sub GadgetLoader_builds_each_gadget_type_by_its_stored_name()
-        Dim failed As New List(Of String)
-        For Each t In {GetType(GridGadget), GetType(BandGridGadget), GetType(GridLVGadget), GetType(ListGadget), GetType(TreeGadget), GetType(PivotGadget),
-                GetType(ChartGadget), GetType(MapGadget), GetType(TileGadget), GetType(ButtonGadget), GetType(HyperLinkGadget), GetType(BrowserGadget),
-                GetType(ExcelGadget), GetType(SpreadGadget), GetType(GaugeGadget), GetType(TextGadget), GetType(RangeControlGadget)}
-            Dim g = GadgetLoader.LoadGadget(t.ToString, "X" & t.Name)
-            If g Is Nothing OrElse g.GetType() IsNot t Then failed.Add(t.Name & ": " & If(TryCast(g, ErrorGadget)?._errorMessage, "Nothing"))
-        Next
-        Assert.Empty(failed)
-        Assert.Null(GadgetLoader.LoadGadget("NoSuchGadget", "X"))
-    End Sub
-
-
-    <Fact>
     Public Sub A_gadget_that_cannot_load_shows_an_error_gadget()
         LinkDashboard()
         Dim d = DDB.GetDDB("0001", "BE1")

@@ -222,7 +222,7 @@ Namespace ImportParts
 
         <Fact>
         Public Sub ADHIUC_ImportsShowsMarkedAndPostsWithALinkAlert()
-            Dim _uc = Shown(New UI.HR.ADHIUC(New velvatixCmdArgs))
+            Dim _uc = Shown(CType(UCPartFactory.GetPart(New velvatixCmdArgs("ADHI")), UI.HR.ADHIUC))
             Dim _file = AdvanceBook()
             PickFileNextDialog(_file)
             _uc.LaunchAction("Import")
@@ -271,7 +271,7 @@ Namespace ImportParts
             _set._detail = New DataTable
             _set._detail.Columns.Add("WoNum") : _set._detail.Columns.Add("Task")
             _set._detail.Rows.Add("3", "Check")
-            Dim _uc = Shown(New UI.EAM.WOIUC(New velvatixCmdArgs("WOI?mode=U") With {._bo = _set}))
+            Dim _uc = Shown(CType(UCPartFactory.GetPart(New velvatixCmdArgs("WOI?mode=U") With {._bo = _set}), UI.EAM.WOIUC))
             _uc.RefreshUCPart()
             Assert.Equal("Work order 3 is not stored", _uc._WOList.Single().BrokenRules)
             Dim _seen As New List(Of String)

@@ -108,12 +108,6 @@ Namespace Shell
             Assert.Equal({"Language", "Image"}, shown.Select(Function(c) c.Split("?"c)(0)).ToArray())
         End Sub
 
-        <Fact>
-        Public Sub ImportCommandsOpenTheirImportParts()
-            Assert.IsType(Of HR.ADHIUC)(UCPartFactory.GetPart(New velvatixCmdArgs("ADHI")))
-            Assert.IsType(Of EAM.WOIUC)(UCPartFactory.GetPart(New velvatixCmdArgs("WOI")))
-        End Sub
-
         Public Sub Dispose() Implements IDisposable.Dispose
             For Each f In Application.OpenForms.Cast(Of Form).ToList()
                 f.Close()
