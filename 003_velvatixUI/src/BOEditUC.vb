@@ -83,7 +83,7 @@ Partial Public Class BOEditUC
         Return _forminfo
     End Function
     Public Overrides Function GetIdValue() As Object
-        ' For example, form code "ABC" gives "REFORM:ABC".
+        ' For example, form code "ABC" and record "1" give "REFORM:ABC:1" (another record opens its own window).
         Return String.Format("REFORM:{0}:{1}", _pbfCode, _currentId)
     End Function
     Public Overrides ReadOnly Property PartTitle() As String
