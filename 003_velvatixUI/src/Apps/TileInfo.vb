@@ -263,7 +263,7 @@ Namespace Apps
                 .Text = DNz(pTileXml.@Text, String.Empty)
                 .Command = DNz(pTileXml.<Command>.Value, String.Empty)
 
-                .SecurityKey = DNz(pTileXml.@SecurityKey, String.Empty)
+                .SecurityKey = DNz(If(pTileXml.@SecurityKey, pTileXml.<SecurityKey>.Value), String.Empty)
                 .DataAccessGroup = DNz(pTileXml.@DataAccessGroup, String.Empty)
 
                 ' Without an Image attribute the image is looked up by Code.

@@ -87,6 +87,17 @@ Namespace App001
         End Sub
 
         <Fact>
+        Public Sub TileRefusedByAPermissionRuleIsHidden()
+            IO.Directory.CreateDirectory(StoreSettings.DataFolder)
+            IO.File.WriteAllText(IO.Path.Combine(StoreSettings.DataFolder, "USRPERM.xml"),
+                "<USRPERMs><USRPERM><UserCode>*</UserCode><SecurityKey>velvatix.BO.Gadget.DDB</SecurityKey><Granted>N</Granted></USRPERM></USRPERMs>")
+            UsrMan.Permission.InvalidateCache()
+            Apps.APPS_Model.ApplySecurity(_shell.HomeTiles)
+            Assert.False(_shell.HomeTiles.Items.Single(Function(t) t.Name = "SYS:Dashboards").Visible)
+            Assert.True(_shell.HomeTiles.Items.Single(Function(t) t.Name = "SYS:Forms").Visible)
+        End Sub
+
+        <Fact>
         Public Sub CloseClosesThePartWindowAndRunsItsClosingHandler()
             Dim closed As Boolean
             _shell.LaunchCmd(New velvatixCmdArgs("LanguageUC"), Sub(s, e) closed = True)
