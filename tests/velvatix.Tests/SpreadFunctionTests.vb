@@ -34,6 +34,7 @@ Public Class SpreadFunctionTests
                     "=SDate(45658)", "2025-01-01",
                     "=SDate(Z2,""dd/MM/yyyy"")", "15/01/2025",
                     "=SDate(""never"")", "#VALUE!",
+                    "=STime(""2026-12-15"",""M"")", "2026-12",
                     "=Week(""2024-12-30"")", "1",
                     "=Week(""2025-01-05"",1,0)", "2",
                     "=WeekStart(""2025-01-01"")", "2024-12-30",

@@ -73,6 +73,7 @@ Namespace Spread
 
 
             Reg(New SDate(), book)
+            Reg(New STime(), book)
             Reg(New DateOffset(), book)
             Reg(New DayDiff(), book)
             Reg(New DayIntersect(), book)
