@@ -138,6 +138,13 @@ Public Class SpreadFunctionTests
     End Sub
 
     <Fact>
+    Public Sub ArgumentsGivenButUnreadable_ShowVALUE_InsteadOfTheirDefaults()
+        Cells(New Date(2026, 3, 2))
+        AssertShown("=WDayCount(""hello"",Z1)", "#VALUE!", "=IsWorkingDay(""31/02/2026"")", "#VALUE!",
+                    "=FP(""hello"")", "#VALUE!", "=DateOffset(Z1,""abc"")", "#VALUE!", "=MONTH2PERIOD(13)", "#VALUE!")
+    End Sub
+
+    <Fact>
     Public Sub Results_YesNoStaysTrueFalse_AndNumericTextStaysText()
         Calendar()
         Table("SEQ", "Code,LastNo,Length", "ORD|41|5")

@@ -96,7 +96,9 @@ Namespace BO
             Dim _d = ArgDate(args, 0, Date.Today)
             Dim _off = Arg(args, 1)
             If TypeOf _off Is Double Then Return DateText(_d.AddDays(CDbl(_off)))
-            For Each _m As Match In Regex.Matches(Convert.ToString(_off), "([+-]?\s*\d+)\s*([DWMQY]?)", RegexOptions.IgnoreCase)
+            Dim _terms = Regex.Matches(Convert.ToString(_off), "([+-]?\s*\d+)\s*([DWMQY]?)", RegexOptions.IgnoreCase)
+            If _off IsNot Nothing AndAlso _terms.Count = 0 Then Return "#VALUE!"
+            For Each _m As Match In _terms
                 Dim _n = CInt(_m.Groups(1).Value.Replace(" ", ""))
                 Select Case _m.Groups(2).Value.ToUpperInvariant()
                     Case "W" : _d = _d.AddDays(7 * _n)

@@ -28,7 +28,9 @@ Namespace BO
         Public Overrides Function Evaluate(args As Object()) As Object
             Dim _v = Arg(args, 0)
             Dim _date As Date
-            If TypeOf _v Is Double AndAlso CDbl(_v) >= 1 AndAlso CDbl(_v) <= 12 Then
+            ' a number under 32 is a month (no one means a day of January 1900), one beyond 1..12 none
+            If TypeOf _v Is Double AndAlso CDbl(_v) < 32 Then
+                If CDbl(_v) < 1 OrElse CDbl(_v) > 12 Then Return "#VALUE!"
                 _date = New Date(CInt(ArgNum(args, 1, Date.Today.Year)), CInt(_v), 1)
             Else
                 Dim _d = SpreadArgs.ToDate(_v)
@@ -72,6 +74,7 @@ Namespace BO
         Inherits SpreadImpBase
         Friend Shared Function PeriodOf(args As Object()) As FiscalPeriod
             Dim _p = FiscalPeriod.Parse(Arg(args, 0))
+            If Not _p.HasValue AndAlso Arg(args, 0) IsNot Nothing Then Throw New FormatException("Not a period: " & CStr(Arg(args, 0)))
             Return If(_p.HasValue, _p.Value, FiscalPeriod.OfDate(Date.Today))
         End Function
     End Class

@@ -34,8 +34,11 @@ Namespace BO
             Return pDefault
         End Function
 
+        ''' <summary>Argument pIndex as a date; pDefault only when it is missing. One given that is no date stops the
+        ''' function, so its cell shows #VALUE!.</summary>
         Protected Shared Function ArgDate(args As Object(), pIndex As Integer, pDefault As Date) As Date
-            Dim _d = SpreadArgs.ToDate(Arg(args, pIndex))
+            Dim _v = Arg(args, pIndex), _d = SpreadArgs.ToDate(_v)
+            If _v IsNot Nothing AndAlso Not _d.HasValue Then Throw New FormatException("Not a date: " & CStr(_v))
             Return If(_d.HasValue, _d.Value, pDefault)
         End Function
 
