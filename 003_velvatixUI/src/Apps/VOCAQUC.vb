@@ -78,6 +78,15 @@ Public Class VOCAQUC
         GridControl1.DataSource = _List
         Me.Cursor = Cursors.Arrow
     End Sub
+    Public Overrides Function MyActions() As List(Of DevExpress.XtraBars.Docking2010.Views.WindowsUI.DocumentAction)
+        Dim acts = MyBase.MyActions
+        ' The vocabulary's own commands (RouteCommand), before the base actions: Amend, Delete, TransferIn, TransferOut.
+        acts.Insert(0, NewDocumentAction("TransferOut", "-", "", 32))
+        acts.Insert(0, NewDocumentAction("TransferIn", "-", "", 32))
+        acts.Insert(0, NewDocumentAction("Delete", "-", "", 32))
+        acts.Insert(0, NewDocumentAction("Amend", "-", "", 32))
+        Return acts
+    End Function
     Protected Overrides Sub UCAmend()
         MyBase.UCAmend()
         Extensions.GridExtentions.UCSheet_InsertDelete(GridView1)

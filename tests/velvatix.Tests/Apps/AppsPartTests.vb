@@ -119,6 +119,15 @@ Public Class AppsPartTests
         Assert.Same(PS.VOCAs.GetVOCAs(), _grid.DataSource)
     End Sub
 
+    <Fact> Public Sub Voca_offers_its_commands_as_actions_and_Amend_opens_the_rows_to_editing()
+        Dim _part = Open("VOCA")
+        Dim _offered = _part.MyActions().Select(Function(a) a.Description).ToList()
+        Assert.Subset(New HashSet(Of String)(_offered), New HashSet(Of String)({"Amend", "Delete", "TransferIn", "TransferOut"}.Select(Function(c) SatResourceProxy.ResStr(c))))
+        _part.MyActions().Single(Function(a) a.Description = SatResourceProxy.ResStr("Amend")).Command.Execute(Nothing)
+        Dim _view = CType(_part.Controls.Find("GridControl1", True).OfType(Of DevExpress.XtraGrid.GridControl)().Single().MainView, DevExpress.XtraGrid.Views.Grid.GridView)
+        Assert.Equal(DevExpress.Utils.DefaultBoolean.True, _view.OptionsBehavior.AllowAddRows)
+    End Sub
+
     <Fact> Public Sub Voca_transfers_in_an_xml_file_and_out_to_a_file()
         Directory.CreateDirectory(_folder)
         Dim _in = Path.Combine(_folder, "in.xml"), _out = Path.Combine(_folder, "out.xml")
