@@ -1,6 +1,7 @@
 ''' <summary>
 ''' Asks the user for the parameters of a user-defined command: one text box per parameter of the given dictionary
-''' (keys as captions, values as defaults). On OK, dic holds the entered values.
+''' (keys as captions, values as defaults), or when none is given per placeholder P0..P10 of the command's CmdText.
+''' On OK, dic holds the entered values.
 ''' </summary>
 Public Class CmdParameterDlg
     Inherits Form
@@ -10,6 +11,12 @@ Public Class CmdParameterDlg
 
     Public Sub New(info As Object, params As Dictionary(Of String, String))
         dic = If(params Is Nothing, New Dictionary(Of String, String), New Dictionary(Of String, String)(params))
+        ' None given: the command's own parameters, the placeholders P0..P10 of its CmdText.
+        If dic.Count = 0 AndAlso info IsNot Nothing Then
+            For Each m As System.Text.RegularExpressions.Match In System.Text.RegularExpressions.Regex.Matches(Convert.ToString(CallByName(info, "CmdText", CallType.Get)), "P10|P[0-9]")
+                dic(m.Value) = String.Empty
+            Next
+        End If
         Text = Convert.ToString(If(info Is Nothing, "", CallByName(info, "Descriptn", CallType.Get)))
         StartPosition = FormStartPosition.CenterParent
         FormBorderStyle = FormBorderStyle.FixedDialog

@@ -42,21 +42,51 @@ Namespace Editors
             Assert.Contains(part.MyContentContainerActions(), Function(a) a.Caption = "Command")
             Dim view = CType(part.Controls.Find("GridControl1", True).OfType(Of DevExpress.XtraGrid.GridControl)().Single().MainView, DevExpress.XtraGrid.Views.Grid.GridView)
             view.SelectRow(1)
+            RunPickedCommand(part, 1)
+            Dim sent = _host.Commands.Single()
+            Assert.Equal("EMPQ", sent.ShortCut)
+            Assert.Equal("E2", sent.GetValueByKey("emp"))
+        End Sub
+
+        ''' <summary>Launches Command and picks the command at pIndex of the picker; pDialog answers the dialog it opens.</summary>
+        Private Shared Sub RunPickedCommand(part As TestSheet, pIndex As Integer, Optional pDialog As Action(Of Form) = Nothing)
             Dim timer As New Timer With {.Interval = 50}
             AddHandler timer.Tick, Sub()
+                                       Dim d = Application.OpenForms.OfType(Of CmdParameterDlg)().FirstOrDefault(Function(f) f.Visible)
+                                       If d IsNot Nothing Then timer.Stop() : pDialog(d) : Return
                                        Dim s = Application.OpenForms.OfType(Of ValueSelector)().FirstOrDefault(Function(f) f.Visible)
                                        If s Is Nothing Then Return
-                                       timer.Stop()
+                                       If pDialog Is Nothing Then timer.Stop()
                                        Dim g = s.Controls.Find("GridEX1", True).OfType(Of DevExpress.XtraGrid.GridControl)().First()
                                        Dim v = CType(g.MainView, DevExpress.XtraGrid.Views.Grid.GridView)
-                                       v.FocusedRowHandle = 1
+                                       v.FocusedRowHandle = pIndex
                                        s.GetType().GetMethod("RouteCommand", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(s, {"Select"})
                                    End Sub
             timer.Start()
             part.LaunchAction("Command")
-            Dim sent = _host.Commands.Single()
-            Assert.Equal("EMPQ", sent.ShortCut)
-            Assert.Equal("E2", sent.GetValueByKey("emp"))
+            timer.Dispose()
+        End Sub
+
+        <Fact>
+        Public Sub CommandThatAsksTheUser_OffersItsOwnParameters_AndAmendsTheRowWithTheAnswer()
+            Dim c = DataStore.Load("CMD")
+            c.Columns.Add("NeedToAskUser")
+            c.Rows.Add("C5", GetType(BO.HR.EMPInfo).FullName, "", "Amend?Nationality=P1", "5", "0", "Nationality", "True")
+            DataStore.Save(c)
+            Dim list = BO.HR.EMPInfoList.GetEMPInfoList()
+            Dim part = Open(list)
+            CType(part.Controls.Find("GridControl1", True).OfType(Of DevExpress.XtraGrid.GridControl)().Single().MainView, DevExpress.XtraGrid.Views.Grid.GridView).SelectRow(1)
+            Dim captions As List(Of String) = Nothing
+            RunPickedCommand(part, 2, Sub(d)
+                                          Dim table = d.Controls.OfType(Of TableLayoutPanel)().Single()
+                                          captions = table.Controls.OfType(Of Label)().Select(Function(l) l.Text).ToList()
+                                          For Each box In table.Controls.OfType(Of TextBox)()
+                                              box.Text = "VN"
+                                          Next
+                                          d.DialogResult = DialogResult.OK
+                                      End Sub)
+            Assert.Equal({"P1"}, captions)
+            Assert.Equal({"", "VN"}, list.Select(Function(e) e.Nationality).ToArray())
         End Sub
 
         <Fact>
