@@ -92,6 +92,7 @@ Partial Class NewAuditFileDialog
         Me.SimpleButton2.StyleController = Me.DataLayoutControl1
         Me.SimpleButton2.TabIndex = 11
         Me.SimpleButton2.Text = "Cancel"
+        Me.SimpleButton2.DialogResult = System.Windows.Forms.DialogResult.Cancel
         '
         'PasswordTextBox2
         '
@@ -298,6 +299,7 @@ Partial Class NewAuditFileDialog
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(631, 318)
+        Me.CancelButton = Me.SimpleButton2
         Me.Controls.Add(Me.DataLayoutControl1)
         Me.Name = "NewAuditFileDialog"
         Me.Text = "New Audit File"

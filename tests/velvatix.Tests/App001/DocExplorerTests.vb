@@ -65,7 +65,7 @@ Namespace App001
         End Sub
 
         <Fact>
-        Public Sub NewAuditFile_EqualPasswordsCloseWithOkOtherwiseAnErrorAndItStaysOpen()
+        Public Sub NewAuditFile_EqualPasswordsCloseWithOkOtherwiseAnErrorAndItStaysOpen_CancelClosesWithCancel()
             Using dlg As New NewAuditFileDialog
                 dlg.Show()
                 dlg.PasswordTextBox1.Text = "a1" : dlg.PasswordTextBox2.Text = "b2"
@@ -80,6 +80,9 @@ Namespace App001
                 dlg.PasswordTextBox2.Text = "a1"
                 dlg.btnOK.PerformClick()
                 Assert.Equal(DialogResult.OK, dlg.DialogResult)
+                dlg.SimpleButton2.PerformClick()
+                Assert.Equal(DialogResult.Cancel, dlg.DialogResult)
+                Assert.Same(dlg.SimpleButton2, dlg.CancelButton)
             End Using
         End Sub
 
