@@ -5,7 +5,7 @@ Imports System.Text
 ''' <summary>Saves a workbook's sheet (or a named range of it) as a PDF file of its cell texts, one table row per line.</summary>
 Public Module XlsPdfExtension
 
-    ''' <summary>Writes the PDF into the temporary folder as "&lt;name&gt;_&lt;timestamp&gt;.pdf" and returns its path.</summary>
+    ''' <summary>Writes the PDF into the user folder's Reports as "&lt;name&gt;_&lt;timestamp&gt;.pdf" and returns its path.</summary>
     <Extension()>
     Public Function SaveAsPdf(xls As FlexCel.XlsAdapter.XlsFile, name As String, Optional range As String = "") As String
         Dim lines As New List(Of String)
@@ -27,7 +27,7 @@ Public Module XlsPdfExtension
             Next
             lines.Add(String.Join("  ", cells).TrimEnd())
         Next
-        Dim file = Path.Combine(Path.GetTempPath(), String.Format("{0}_{1:yyyyMMddHHmmss}.pdf", If(String.IsNullOrEmpty(name), "report", Path.GetFileNameWithoutExtension(name)), Date.Now))
+        Dim file = Path.Combine(velvatix.BO.FlexcelRepository.GetReportFolder(), String.Format("{0}_{1:yyyyMMddHHmmss}.pdf", If(String.IsNullOrEmpty(name), "report", Path.GetFileNameWithoutExtension(name)), Date.Now))
         WriteTextPdf(file, lines)
         Return file
     End Function

@@ -155,6 +155,7 @@ Public Class DashOutputTests
         Assert.EndsWith(".xlsx", files(0))
         Assert.Equal("EAST", Convert.ToString(New XlsFile(files(0)).GetCellValue(1, 4, 1)))
         Assert.StartsWith("%PDF", File.ReadAllText(files(1)))
+        Assert.Equal(FlexcelRepository.GetReportFolder(), Path.GetDirectoryName(files(1)))
         Assert.Equal(FlexcelRepository.GetTemplateName("SALESREP"), files(2))
     End Sub
 
