@@ -193,7 +193,7 @@ Namespace BO.Gadget
         End Function
 
         Public Function GetBackupLayoutCode() As String
-            Return String.Format("DDB_{0}_{1}_{2:yyyyMMddHHmmss}.bak", _DTB, DdbPage, Date.Now)
+            Return String.Format("DDB_{0}_{1}_{2:yyyyMMddHHmmss}.dlo", _DTB, DdbPage, Date.Now)
         End Function
 
         ''' <summary>The description with {Key} / [Key] placeholders filled from the arguments.</summary>

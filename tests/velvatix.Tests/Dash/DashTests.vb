@@ -313,7 +313,7 @@ Public Class DashTests
         Dim ui = CType(Open("phoebus://DDB?id=0001"), DDBUC)
         ui.LaunchAction("cmnResetLayout")
         Assert.Equal(2, ui.MyGadgets().Count)
-        Assert.NotEmpty(Directory.GetFiles(Path.GetDirectoryName(FileRepository.FullLayoutFileName("x")), "DDB_BE1_0001_*"))
+        Assert.NotEmpty(Directory.GetFiles(Path.GetDirectoryName(FileRepository.FullLayoutFileName("x")), "DDB_BE1_0001_*.dlo"))
     End Sub
 
 
