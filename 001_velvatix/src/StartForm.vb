@@ -23,6 +23,8 @@ Public Class StartForm
 #Region "Form"
     Private Sub StartForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Me.Icon = SatResourceProxy.ResIco("Phoebus")
+        ' The vocabulary, seeded at first start, writes the user's texts of each language (alerts, captions).
+        velvatix.BO.PS.VOCAs.GetVOCAs()
         LoadHomeTiles()
     End Sub
 

@@ -18,6 +18,7 @@ Namespace App001
             StoreSettings.DataFolder = Path.Combine(_folder, "data")
             FileRepository.UserDataFolder = Path.Combine(_folder, "user")
             UsrMan.Permission.InvalidateCache()
+            PS.VOCAs.InvalidateCache()
             _shell = New StartForm
             _shell.Show()
             Application.DoEvents()
@@ -50,6 +51,8 @@ Namespace App001
             Assert.True(_shell.HomeTiles.Items.Single(Function(t) t.Name = "SYS:Language").Visible)
             ' No serial file ships, so licensed modules stay hidden.
             Assert.False(_shell.HomeTiles.Items.Single(Function(t) t.Name = "Module:LA").Visible)
+            ' The vocabulary is seeded at the first start: the user's texts of each language are written.
+            Assert.True(File.Exists(SatResourceProxy.VocabularyFileName("RU")))
         End Sub
 
         <Fact>

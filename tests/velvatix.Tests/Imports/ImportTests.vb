@@ -164,6 +164,10 @@ Namespace ImportParts
         <Fact>
         Public Sub TransferInUC_ImportsAnExcelFileNumbersTheKeysAndPostsToTheStore()
             Dim _file = Workbook("emp.xlsx", New Object() {"EmplCode", Nothing, Nothing}, New Object() {"FirstName", "Cleo", "Dan"})
+            ' the vocabulary seeded as at the program's first start, in English
+            SatResourceProxy.CurrentLanguage = "EN"
+            PS.VOCAs.InvalidateCache()
+            PS.VOCAs.GetVOCAs()
             Dim _uc = Shown(New TransferInUC(New velvatixCmdArgs With {._ID = "velvatix.BO.HR.EMPInfo", ._RelatedData = Nothing}) With {._autoIndexColumn = "EmplCode", ._mode = "i", ._start = 100, ._seed = 5})
             PickFileNextDialog(_file)
             _uc.LaunchAction("Import")
@@ -172,7 +176,7 @@ Namespace ImportParts
             OkNextMessageBox()
             _uc.LaunchAction("Post")
             Assert.Equal({"E1", "E2", "100", "105"}, Rows("EMP").Select(Function(r) CStr(r("EmplCode"))).ToArray())
-            Assert.Contains(_host.Alerts, Function(a) a._AlertText = "Result_Transfer_In")
+            Assert.Contains(_host.Alerts, Function(a) a._AlertText = "2 record(s) transferred in velvatix.BO.HR.EMPInfo")
         End Sub
 
         <Fact>
