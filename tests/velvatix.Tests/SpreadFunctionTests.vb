@@ -34,6 +34,7 @@ Public Class SpreadFunctionTests
                     "=SDate(45658)", "2025-01-01",
                     "=SDate(Z2,""dd/MM/yyyy"")", "15/01/2025",
                     "=SDate(""never"")", "#VALUE!",
+                    "=STime(""2026-12-15"",""M"")", "2026-12",
                     "=Week(""2024-12-30"")", "1",
                     "=Week(""2025-01-05"",1,0)", "2",
                     "=WeekStart(""2025-01-01"")", "2024-12-30",
@@ -134,6 +135,13 @@ Public Class SpreadFunctionTests
                     "=SPeriod(""2024/5"")", "005/2024",
                     "=SDate(""EOM"")", Iso(New Date(_today.Year, _today.Month, 1).AddMonths(1).AddDays(-1)),
                     "=PadLeft(""ab"",4)", "  ab", "=SValue(1234.5,""N1"",,""-"")", "1,234.5")
+    End Sub
+
+    <Fact>
+    Public Sub ArgumentsGivenButUnreadable_ShowVALUE_InsteadOfTheirDefaults()
+        Cells(New Date(2026, 3, 2))
+        AssertShown("=WDayCount(""hello"",Z1)", "#VALUE!", "=IsWorkingDay(""31/02/2026"")", "#VALUE!",
+                    "=FP(""hello"")", "#VALUE!", "=DateOffset(Z1,""abc"")", "#VALUE!", "=MONTH2PERIOD(13)", "#VALUE!")
     End Sub
 
     <Fact>

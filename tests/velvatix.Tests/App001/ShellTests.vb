@@ -18,6 +18,7 @@ Namespace App001
             StoreSettings.DataFolder = Path.Combine(_folder, "data")
             FileRepository.UserDataFolder = Path.Combine(_folder, "user")
             UsrMan.Permission.InvalidateCache()
+            PS.VOCAs.InvalidateCache()
             _shell = New StartForm
             _shell.Show()
             Application.DoEvents()
@@ -50,6 +51,8 @@ Namespace App001
             Assert.True(_shell.HomeTiles.Items.Single(Function(t) t.Name = "SYS:Language").Visible)
             ' No serial file ships, so licensed modules stay hidden.
             Assert.False(_shell.HomeTiles.Items.Single(Function(t) t.Name = "Module:LA").Visible)
+            ' The vocabulary is seeded at the first start: the user's texts of each language are written.
+            Assert.True(File.Exists(SatResourceProxy.VocabularyFileName("RU")))
         End Sub
 
         <Fact>
@@ -84,6 +87,17 @@ Namespace App001
             _shell.RunCommandText("ImageViewUC")
             Assert.Empty(PartWindows())
             Assert.Contains(AlertTexts(), Function(a) a.StartsWith("Function : ") AndAlso a.EndsWith(" is not accessible."))
+        End Sub
+
+        <Fact>
+        Public Sub TileRefusedByAPermissionRuleIsHidden()
+            IO.Directory.CreateDirectory(StoreSettings.DataFolder)
+            IO.File.WriteAllText(IO.Path.Combine(StoreSettings.DataFolder, "USRPERM.xml"),
+                "<USRPERMs><USRPERM><UserCode>*</UserCode><SecurityKey>velvatix.BO.Gadget.DDB</SecurityKey><Granted>N</Granted></USRPERM></USRPERMs>")
+            UsrMan.Permission.InvalidateCache()
+            Apps.APPS_Model.ApplySecurity(_shell.HomeTiles)
+            Assert.False(_shell.HomeTiles.Items.Single(Function(t) t.Name = "SYS:Dashboards").Visible)
+            Assert.True(_shell.HomeTiles.Items.Single(Function(t) t.Name = "SYS:Forms").Visible)
         End Sub
 
         <Fact>
