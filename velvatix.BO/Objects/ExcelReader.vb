@@ -7,7 +7,7 @@ Namespace BO
 
     ''' <summary>
     ''' Reads a workbook (a file name or an open XlsFile) through its defined names. A mapping range is a column named
-    ''' "MAP.&lt;Field&gt;" or "MAP.&lt;DataGroup&gt;.&lt;Field&gt;": its cells are the field's values, one per row.
+    ''' "MAP.&lt;Field&gt;" or "MAP.&lt;DataGroup&gt;.&lt;Field&gt;": its first cell is the caption, the cells below are the field's values, one per row.
     ''' </summary>
     Partial Public Class ExcelReader
         Private _xls As XlsFile
@@ -67,7 +67,7 @@ Namespace BO
             Return If(_g.Count = 0 AndAlso String.IsNullOrEmpty(pDataGroup), _all, _g)
         End Function
 
-        ''' <summary>One column per mapped field of the data group, one row per cell of the ranges; rows with no value are left out.</summary>
+        ''' <summary>One column per mapped field of the data group, one row per cell of the ranges below their caption; rows with no value are left out.</summary>
         Public Function ReadMappingRanges(pDataGroup As String) As DataTable
             Dim _dt As New DataTable(If(String.IsNullOrEmpty(pDataGroup), "MAP", pDataGroup))
             Dim _maps = GroupRanges(pDataGroup)
@@ -75,7 +75,7 @@ Namespace BO
                 If Not _dt.Columns.Contains(_m.Item2) Then _dt.Columns.Add(_m.Item2, GetType(Object))
             Next
             Dim _rows = If(_maps.Count = 0, 0, _maps.Max(Function(m) m.Item3.RowCount))
-            For _r = 0 To _rows - 1
+            For _r = 1 To _rows - 1
                 Dim _row = _dt.NewRow()
                 Dim _any = False
                 For Each _m In _maps

@@ -65,7 +65,7 @@ Namespace ImportParts
             Return DataStore.Load(pTable).Rows.Cast(Of DataRow).ToList()
         End Function
 
-        ''' <summary>A workbook whose mapping ranges are columns: "group.Field" =&gt; values from row 2 down.</summary>
+        ''' <summary>A workbook whose mapping ranges are columns drawn with their caption: "group.Field" in row 1, values from row 2 down.</summary>
         Private Function Workbook(pName As String, ParamArray pColumns As Object()()) As String
             Dim _xls As New XlsFile(True)
             For _c = 0 To pColumns.Length - 1
@@ -74,7 +74,7 @@ Namespace ImportParts
                 For _r = 1 To _col.Length - 1
                     If _col(_r) IsNot Nothing Then _xls.SetCellValue(_r + 1, _c + 1, _col(_r))
                 Next
-                _xls.SetNamedRange(New TXlsNamedRange("MAP." & CStr(_col(0)), 1, 2, _c + 1, _col.Length, _c + 1))
+                _xls.SetNamedRange(New TXlsNamedRange("MAP." & CStr(_col(0)), 1, 1, _c + 1, _col.Length, _c + 1))
             Next
             Dim _file = Path.Combine(_folder, pName)
             _xls.Save(_file)
@@ -132,8 +132,8 @@ Namespace ImportParts
             Assert.Equal({"A", "B"}, _rd.GetMapDataGroup.Select(Function(g) CStr(g.Code)).ToArray())
             Assert.Equal({"Code", "Qty"}, _rd.GetMapFields("A").ToArray())
             Dim _dt = _rd.ReadMappingRanges("a")
-            Assert.Equal(2, _dt.Rows.Count)
-            Assert.Equal("z", _dt.Rows(1)("Code"))
+            ' the caption row is no data row
+            Assert.Equal({"x", "z"}, _dt.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("Code"))).ToArray())
             Assert.Equal(3.0, CDbl(_dt.Rows(1)("Qty")))
         End Sub
 
