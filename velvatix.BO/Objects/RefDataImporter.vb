@@ -1,4 +1,5 @@
 ' velvatix.BO core: RefDataImporter as its callers in velvatix.UI use it.
+Imports System.ComponentModel
 
 Namespace BO
 
@@ -58,6 +59,9 @@ Namespace BO
             If BOFactory.FindType(_dataName) Is Nothing Then Return pTable.DefaultView.Cast(Of Object)().ToList()
             For Each _row As DataRow In pTable.Rows
                 Dim _obj = BOFactory.NewBO(_dataName, Nothing)
+                ' a stored row is updated: the object starts from it, so the columns the source lacks keep their values
+                Dim _stored = Find(StoredTable(_dataName), BOFactory.GetKeys(_dataName), BOFactory.Obj2Dictionary_Obj(_row))
+                If _stored IsNot Nothing Then BOFactory.ApplyPreset(_obj, BOFactory.Obj2Dictionary(_stored))
                 BOFactory.ApplyPreset(_obj, BOFactory.Obj2Dictionary(_row).Where(Function(kv) kv.Value <> "").ToDictionary(Function(kv) kv.Key, Function(kv) kv.Value))
                 _lst.Add(_obj)
             Next
@@ -80,10 +84,12 @@ Namespace BO
             Dim _done As New List(Of Object)
             For Each _item In pItems
                 Dim _values = BOFactory.Obj2Dictionary_Obj(_item)
+                ' an object's read-only properties (Code, Description, ...) are no columns of its table
+                If Not TypeOf _item Is DataRow Then _values = _values.Where(Function(kv) Not TypeDescriptor.GetProperties(_item)(kv.Key).IsReadOnly).ToDictionary(Function(kv) kv.Key, Function(kv) kv.Value, StringComparer.OrdinalIgnoreCase)
                 If pKeys.Any(Function(k) Not _values.ContainsKey(k) OrElse String.IsNullOrEmpty(Convert.ToString(_values(k)))) Then
                     Errors.Add(String.Format("{0} is empty", String.Join(",", pKeys))) : Continue For
                 End If
-                Dim _found = If(pKeys.Count = 0, Nothing, _table.Rows.Cast(Of DataRow)().FirstOrDefault(Function(r) pKeys.All(Function(k) _table.Columns.Contains(k) AndAlso String.Equals(Convert.ToString(r(k)), Convert.ToString(_values(k)), StringComparison.OrdinalIgnoreCase))))
+                Dim _found = Find(_table, pKeys, _values)
                 If _found Is Nothing AndAlso Not _insert Then Errors.Add(String.Format("{0} is not stored yet", Key(_values, pKeys))) : Continue For
                 If _found IsNot Nothing AndAlso Not _update Then Errors.Add(String.Format("{0} is stored already", Key(_values, pKeys))) : Continue For
                 Dim _row = If(_found, _table.NewRow())
@@ -99,6 +105,12 @@ Namespace BO
             DataStore.Save(_table)
             InvalidateCache(_dataName)
             Return _done
+        End Function
+
+        ''' <summary>The row of the table with the key values given, or Nothing (always without keys).</summary>
+        Private Shared Function Find(pTable As DataTable, pKeys As List(Of String), pValues As Dictionary(Of String, Object)) As DataRow
+            If pKeys.Count = 0 Then Return Nothing
+            Return pTable.Rows.Cast(Of DataRow)().FirstOrDefault(Function(r) pKeys.All(Function(k) pTable.Columns.Contains(k) AndAlso pValues.ContainsKey(k) AndAlso String.Equals(Convert.ToString(r(k)), Convert.ToString(pValues(k)), StringComparison.OrdinalIgnoreCase)))
         End Function
 
         Private Shared Function Key(pValues As Dictionary(Of String, Object), pKeys As List(Of String)) As String

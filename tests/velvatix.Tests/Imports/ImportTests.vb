@@ -162,6 +162,17 @@ Namespace ImportParts
         End Sub
 
         <Fact>
+        Public Sub RefDataImporter_UpdateKeepsTheColumnsTheSourceLacksAndWritesNoReadOnlyProperty()
+            Table("EMP", "EmplCode,FirstName,UserCode", "E1|Anna|ANNA")
+            Dim _dt As New DataTable
+            _dt.Columns.Add("EmplCode") : _dt.Columns.Add("FirstName")
+            _dt.Rows.Add("E1", "Annie")
+            Assert.Equal(1, RefDataImporter.Import("velvatix.BO.HR.EMPInfo", _dt, Nothing))
+            Assert.Equal({"Annie:ANNA"}, Rows("EMP").Select(Function(r) r("FirstName") & ":" & r("UserCode")).ToArray())
+            Assert.False(DataStore.Load("EMP").Columns.Contains("Code") OrElse DataStore.Load("EMP").Columns.Contains("Description"))
+        End Sub
+
+        <Fact>
         Public Sub TransferInUC_ImportsAnExcelFileNumbersTheKeysAndPostsToTheStore()
             Dim _file = Workbook("emp.xlsx", New Object() {"EmplCode", Nothing, Nothing}, New Object() {"FirstName", "Cleo", "Dan"})
             Dim _uc = Shown(New TransferInUC(New velvatixCmdArgs With {._ID = "velvatix.BO.HR.EMPInfo", ._RelatedData = Nothing}) With {._autoIndexColumn = "EmplCode", ._mode = "i", ._start = 100, ._seed = 5})
