@@ -38,12 +38,19 @@ Namespace BO
             Return New MasterDetailSet With {._master = _rd.ReadMappingRanges(CStr(_groups(0).Code)), ._detail = If(_groups.Count > 1, _rd.ReadMappingRanges(CStr(_groups(1).Code)), Nothing)}
         End Function
 
-        ''' <summary>One document per header row; detail rows join the document with the same key value.</summary>
+        ''' <summary>
+        ''' One document per header row; detail rows join the document with the same key value. A document stored already
+        ''' (in the table named by its type) starts from its stored values, so the row sets only the columns it maps.
+        ''' </summary>
         Protected Shared Function Read(Of T As {ImportDoc, New})(pMaster As DataTable, pDetail As DataTable, pKey As String, pList As IList) As IList
             If pMaster Is Nothing Then Return pList
+            Dim _stored = DataStore.Load(GetType(T).Name)
             For Each _row As DataRow In pMaster.Rows
                 Dim _doc As New T
-                BOFactory.ApplyPreset(_doc, BOFactory.Obj2Dictionary(_row).Where(Function(kv) kv.Value <> "").ToDictionary(Function(kv) kv.Key, Function(kv) kv.Value))
+                Dim _values = BOFactory.Obj2Dictionary(_row).Where(Function(kv) kv.Value <> "").ToDictionary(Function(kv) kv.Key, Function(kv) kv.Value, StringComparer.OrdinalIgnoreCase)
+                Dim _old = If(_stored.Columns.Contains(pKey) AndAlso _values.ContainsKey(pKey), _stored.Rows.Cast(Of DataRow)().FirstOrDefault(Function(r) Convert.ToString(r(pKey)) = _values(pKey)), Nothing)
+                If _old IsNot Nothing Then BOFactory.ApplyPreset(_doc, BOFactory.Obj2Dictionary(_old))
+                BOFactory.ApplyPreset(_doc, _values)
                 If pDetail IsNot Nothing Then
                     Dim _key = Convert.ToString(CallByName(_doc, pKey, CallType.Get))
                     For Each _line As DataRow In pDetail.Rows
@@ -63,18 +70,23 @@ Namespace BO
         End Function
 
         ''' <summary>
-        ''' Posts the valid documents: a document without number (0) takes the next one after the highest stored;
-        ''' one with a stored number replaces it (its lines too). Header rows go to pTable, lines to pTable &amp; "Line".
-        ''' Returns the numbers posted.
+        ''' Posts the valid documents: a document without number (0) takes the next one after the highest stored that no
+        ''' document of the batch gives itself; one with a stored number replaces it (its lines too, when it brings lines).
+        ''' Header rows go to pTable, lines to pTable &amp; "Line". Returns the numbers posted.
         ''' </summary>
         Protected Shared Function Post(pDocs As IEnumerable(Of ImportDoc), pTable As String, pKey As String) As List(Of String)
             Dim _head = DataStore.Load(pTable), _lines = DataStore.Load(pTable & "Line")
             Dim _nos As New List(Of String)
             Dim _last = If(_head.Columns.Contains(pKey), _head.Rows.Cast(Of DataRow)().Select(Function(r) CInt(Val(Convert.ToString(r(pKey))))).DefaultIfEmpty(0).Max(), 0)
-            For Each _doc In pDocs.Where(Function(d) d.IsValid).ToList()
-                If CInt(CallByName(_doc, pKey, CallType.Get)) = 0 Then _last += 1 : CallByName(_doc, pKey, CallType.Let, _last)
+            Dim _docs = pDocs.Where(Function(d) d.IsValid).ToList()
+            Dim _given = _docs.Select(Function(d) CInt(CallByName(d, pKey, CallType.Get))).ToList()
+            For Each _doc In _docs
+                If CInt(CallByName(_doc, pKey, CallType.Get)) = 0 Then
+                    Do : _last += 1 : Loop While _given.Contains(_last)
+                    CallByName(_doc, pKey, CallType.Let, _last)
+                End If
                 Dim _no = Convert.ToString(CallByName(_doc, pKey, CallType.Get))
-                For Each _t In {_head, _lines}
+                For Each _t In If(_doc.Lines.Count = 0, {_head}, {_head, _lines})
                     If _t.Columns.Contains(pKey) Then
                         For Each _r In _t.Rows.Cast(Of DataRow)().Where(Function(r) Convert.ToString(r(pKey)) = _no).ToList()
                             _t.Rows.Remove(_r)

@@ -277,6 +277,21 @@ Namespace ImportParts
         End Sub
 
         <Fact>
+        Public Sub WO_AutomaticNumbersSkipTheBatchsExplicitNumbers()
+            Assert.Equal({"2", "1"}, BO.EAM.WO.ImportFromDataTable(WorkOrders("0|Pump", "1|Fan"), "I").PostRevision(False).ToArray())
+            Assert.Equal({"2:Pump", "1:Fan"}, Rows("WO").Select(Function(r) r("WoNum") & ":" & r("Descriptn")).ToArray())
+        End Sub
+
+        <Fact>
+        Public Sub WO_ModeUStartsFromTheStoredOrderAndKeepsItsLinesWhenTheFileBringsNone()
+            Table("WO", "WoNum,Descriptn,Location", "4|Pump|Hall")
+            Table("WOLine", "WoNum,Task", "4|Check", "4|Oil")
+            BO.EAM.WO.ImportFromDataTable(WorkOrders("4|Pump 2"), "U").PostRevision(False)
+            Assert.Equal({"Pump 2:Hall"}, Rows("WO").Select(Function(r) r("Descriptn") & ":" & r("Location")).ToArray())
+            Assert.Equal(2, Rows("WOLine").Count)
+        End Sub
+
+        <Fact>
         Public Sub WOIUC_TakesTheCommandsModeAndZViewPreviewsMasterThenDetail()
             Dim _set = WorkOrders("3|Pump")
             _set._detail = New DataTable
