@@ -308,9 +308,9 @@ Public Class TransferInUC : Inherits UCBase
     Private _list As List(Of Object)
     Private Sub ReadDataTable()
         Try
-            ' User table data skips importer conversion and auto-numbering. That table stays bound
-            ' as it is.
-            If _isUserTableData Then Return
+            ' User table data skips importer conversion and auto-numbering: its rows are listed as
+            ' they are read.
+            If _isUserTableData Then _list = New velvatix.BO.RefDataImporter(_dataName).ReadDataTable(_importDataTable) : Return
             Me.Cursor = Cursors.WaitCursor
             Dim importer As New velvatix.BO.RefDataImporter(_dataName)
             ' Keys must be filled before ReadDataTable so the importer sees the numbered rows.

@@ -199,12 +199,16 @@ Namespace ImportParts
         End Sub
 
         <Fact>
-        Public Sub TransferInUC_UserTableFromTheClipboardPostsByItsKeyColumn()
+        Public Sub TransferInUC_UserTableFromExcelOrTheClipboardPostsByItsKeyColumn()
             Table("UT3", "K,V", "a|1")
             Dim _clip As New DataTable
             _clip.Columns.Add("K") : _clip.Columns.Add("V")
             _clip.Rows.Add("a", "7") : _clip.Rows.Add("b", "8")
             Dim _uc = Shown(New TransferInUC(New velvatixCmdArgs("TIUC?key=K") With {._ID = "UT3"}))
+            ' an Excel file's rows show as the clipboard's do
+            PickFileNextDialog(Workbook("ut3.xlsx", New Object() {"K", "c"}, New Object() {"V", "9"}))
+            _uc.LaunchAction("Import")
+            Assert.Equal(1, CType(GridData(_uc), List(Of Object)).Count)
             WhenShown(Of AskDataSource)(Sub(d)
                                             d._dt = _clip
                                             d.DialogResult = DialogResult.OK
