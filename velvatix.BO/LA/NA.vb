@@ -73,7 +73,7 @@ Namespace BO.LA
             If pDelete Then
                 If r IsNot Nothing Then t.Rows.Remove(r)
             Else
-                r.ItemArray = {AccntCode, Descriptn, AccntType, Currency, If(Suspended, "Y", "N")}
+                r("AccntCode") = AccntCode : r("Descriptn") = Descriptn : r("AccntType") = AccntType : r("Currency") = Currency : r("Suspended") = If(Suspended, "Y", "N")
             End If
             DataStore.Save(t)
             _stored = Values()

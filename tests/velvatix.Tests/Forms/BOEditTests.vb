@@ -117,6 +117,15 @@ Public Class BOEditTests
     End Sub
 
     <Fact>
+    Public Sub Save_FillsTheStoredColumnsByName()
+        Dim t As New DataTable("NA")
+        t.Columns.Add("Descriptn") : t.Columns.Add("AccntCode")
+        DataStore.Save(t)
+        Call New BO.LA.NA With {.AccntCode = "4000", .Descriptn = "Sales"}.Save()
+        Assert.Equal("Sales", BO.LA.NA.GetNA("4000").Descriptn)
+    End Sub
+
+    <Fact>
     Public Sub Save_WithBrokenRules_ShowsThem_AndStoresNothing()
         Dim part = OpenNA("4000")
         part.LaunchAction("Save")
