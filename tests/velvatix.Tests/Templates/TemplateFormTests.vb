@@ -120,6 +120,9 @@ Public Class TemplateFormTests
         Assert.Equal("Acme", _host.Cmds.Last().GetValueByKey("customer"))
         Assert.True(PFD.GetPFD(1).IsLocked)
         Assert.Equal("Post", PFD.GetPFD(1).Status)
+        ' the open window holds the lock too: no second action, no save of an unlocked copy
+        Assert.False(again.MyActions().Where(Function(a) a.Caption = "Save" OrElse a.Caption = "Post").Any(Function(a) a.Command.CanExecute(Nothing)))
+        Assert.False(Find(Of UI.Forms.XlsUserForm)(again).Single().GetMyEditors()("Customer").Editable)
         _host.Controls.Clear()
         Dim locked = Open("FORMUC?pfdataid=1")
         Assert.False(Find(Of UI.Forms.XlsUserForm)(locked).Single().GetMyEditors()("Customer").Editable)

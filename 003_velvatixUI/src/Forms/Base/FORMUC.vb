@@ -120,9 +120,9 @@ Public Class FORMUC
                     Dim code = cmd.Substring(4)
                     Dim pfa = PFAInfoList.GetPFAInfoList(_pbfInfo.PbfCode).FirstOrDefault(Function(p) p.ActionCode = code)
                     If pfa Is Nothing Then Exit Select
-                    ' an action runs on saved form data (it gets its id)
+                    ' an action runs on saved form data (it gets its id); the form then shows the form data as the action left it (locked)
                     If _pfd.IsNew OrElse _form.IsDirty Then SaveForm()
-                    If Not _pfd.IsNew Then _form.PreparedAndRunAction(pfa, _pfd.Id)
+                    If Not _pfd.IsNew Then _form.PreparedAndRunAction(pfa, _pfd.Id) : _pfd = If(PFD.GetPFD(_pfd.Id), _pfd) : LoadForm()
                 Case Else
                     MyBase.RouteCommand(cmd)
             End Select
