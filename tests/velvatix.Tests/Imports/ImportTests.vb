@@ -65,7 +65,7 @@ Namespace ImportParts
             Return DataStore.Load(pTable).Rows.Cast(Of DataRow).ToList()
         End Function
 
-        ''' <summary>A workbook whose mapping ranges are columns: "group.Field" =&gt; values from row 2 down.</summary>
+        ''' <summary>A workbook whose mapping ranges are columns drawn with their caption: "group.Field" in row 1, values from row 2 down.</summary>
         Private Function Workbook(pName As String, ParamArray pColumns As Object()()) As String
             Dim _xls As New XlsFile(True)
             For _c = 0 To pColumns.Length - 1
@@ -74,7 +74,7 @@ Namespace ImportParts
                 For _r = 1 To _col.Length - 1
                     If _col(_r) IsNot Nothing Then _xls.SetCellValue(_r + 1, _c + 1, _col(_r))
                 Next
-                _xls.SetNamedRange(New TXlsNamedRange("MAP." & CStr(_col(0)), 1, 2, _c + 1, _col.Length, _c + 1))
+                _xls.SetNamedRange(New TXlsNamedRange("MAP." & CStr(_col(0)), 1, 1, _c + 1, _col.Length, _c + 1))
             Next
             Dim _file = Path.Combine(_folder, pName)
             _xls.Save(_file)
@@ -132,8 +132,8 @@ Namespace ImportParts
             Assert.Equal({"A", "B"}, _rd.GetMapDataGroup.Select(Function(g) CStr(g.Code)).ToArray())
             Assert.Equal({"Code", "Qty"}, _rd.GetMapFields("A").ToArray())
             Dim _dt = _rd.ReadMappingRanges("a")
-            Assert.Equal(2, _dt.Rows.Count)
-            Assert.Equal("z", _dt.Rows(1)("Code"))
+            ' the caption row is no data row
+            Assert.Equal({"x", "z"}, _dt.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("Code"))).ToArray())
             Assert.Equal(3.0, CDbl(_dt.Rows(1)("Qty")))
         End Sub
 
@@ -159,6 +159,17 @@ Namespace ImportParts
             _ut.Rows(0)("V") = "9"
             Assert.Equal(2, RefDataImporter.Import("UT1", _ut, New Dictionary(Of String, String) From {{"key", "K"}}))
             Assert.Equal({"a9", "b2"}, Rows("UT1").Select(Function(r) r("K") & r("V")).ToArray())
+        End Sub
+
+        <Fact>
+        Public Sub RefDataImporter_UpdateKeepsTheColumnsTheSourceLacksAndWritesNoReadOnlyProperty()
+            Table("EMP", "EmplCode,FirstName,UserCode", "E1|Anna|ANNA")
+            Dim _dt As New DataTable
+            _dt.Columns.Add("EmplCode") : _dt.Columns.Add("FirstName")
+            _dt.Rows.Add("E1", "Annie")
+            Assert.Equal(1, RefDataImporter.Import("velvatix.BO.HR.EMPInfo", _dt, Nothing))
+            Assert.Equal({"Annie:ANNA"}, Rows("EMP").Select(Function(r) r("FirstName") & ":" & r("UserCode")).ToArray())
+            Assert.False(DataStore.Load("EMP").Columns.Contains("Code") OrElse DataStore.Load("EMP").Columns.Contains("Description"))
         End Sub
 
         <Fact>
@@ -192,12 +203,16 @@ Namespace ImportParts
         End Sub
 
         <Fact>
-        Public Sub TransferInUC_UserTableFromTheClipboardPostsByItsKeyColumn()
+        Public Sub TransferInUC_UserTableFromExcelOrTheClipboardPostsByItsKeyColumn()
             Table("UT3", "K,V", "a|1")
             Dim _clip As New DataTable
             _clip.Columns.Add("K") : _clip.Columns.Add("V")
             _clip.Rows.Add("a", "7") : _clip.Rows.Add("b", "8")
             Dim _uc = Shown(New TransferInUC(New velvatixCmdArgs("TIUC?key=K") With {._ID = "UT3"}))
+            ' an Excel file's rows show as the clipboard's do
+            PickFileNextDialog(Workbook("ut3.xlsx", New Object() {"K", "c"}, New Object() {"V", "9"}))
+            _uc.LaunchAction("Import")
+            Assert.Equal(1, CType(GridData(_uc), List(Of Object)).Count)
             WhenShown(Of AskDataSource)(Sub(d)
                                             d._dt = _clip
                                             d.DialogResult = DialogResult.OK
@@ -267,6 +282,21 @@ Namespace ImportParts
             Assert.Equal({True, False}, _upd.Select(Function(w) w.IsValid).ToArray())
             _upd.PostRevision(False)
             Assert.Equal({"1:Pump 2"}, Rows("WO").Select(Function(r) r("WoNum") & ":" & r("Descriptn")).ToArray())
+        End Sub
+
+        <Fact>
+        Public Sub WO_AutomaticNumbersSkipTheBatchsExplicitNumbers()
+            Assert.Equal({"2", "1"}, BO.EAM.WO.ImportFromDataTable(WorkOrders("0|Pump", "1|Fan"), "I").PostRevision(False).ToArray())
+            Assert.Equal({"2:Pump", "1:Fan"}, Rows("WO").Select(Function(r) r("WoNum") & ":" & r("Descriptn")).ToArray())
+        End Sub
+
+        <Fact>
+        Public Sub WO_ModeUStartsFromTheStoredOrderAndKeepsItsLinesWhenTheFileBringsNone()
+            Table("WO", "WoNum,Descriptn,Location", "4|Pump|Hall")
+            Table("WOLine", "WoNum,Task", "4|Check", "4|Oil")
+            BO.EAM.WO.ImportFromDataTable(WorkOrders("4|Pump 2"), "U").PostRevision(False)
+            Assert.Equal({"Pump 2:Hall"}, Rows("WO").Select(Function(r) r("Descriptn") & ":" & r("Location")).ToArray())
+            Assert.Equal(2, Rows("WOLine").Count)
         End Sub
 
         <Fact>
