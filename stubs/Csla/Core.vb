@@ -101,9 +101,6 @@ Namespace Csla.Core
         Protected Overridable Sub CheckRules()
         End Sub
 
-        Protected Sub MarkNew()
-            _isNew = True : _isDirty = True
-        End Sub
         Protected Sub MarkOld()
             _isNew = False : _isDirty = False
         End Sub

@@ -40,14 +40,6 @@ Namespace Csla
             End Get
         End Property
 
-        ''' <summary>The value to store: the date, or DBNull for an empty date.</summary>
-        Public ReadOnly Property DBValue As Object
-            Get
-                If _initialized Then Return _date
-                Return DBNull.Value
-            End Get
-        End Property
-
         ''' <summary>Empty text gives an empty date; "t"/"today" today; otherwise the text is read as a date.</summary>
         Public Shared Function Parse(value As String) As SmartDate
             If String.IsNullOrWhiteSpace(value) Then Return New SmartDate()

@@ -112,7 +112,6 @@ Namespace DevExpress.XtraBars
         [Default] = 0
         Check = 1
         DropDown = 2
-        CheckDropDown = 3
     End Enum
 
     Partial Public Class BarButtonItem
@@ -230,11 +229,7 @@ Namespace DevExpress.XtraBars.Ribbon
 
     Public Enum RibbonControlStyle
         [Default] = 0
-        Office2007 = 1
-        Office2010 = 2
         Office2013 = 3
-        TabletOffice = 4
-        OfficeUniversal = 5
     End Enum
 
     <Flags>
@@ -242,13 +237,11 @@ Namespace DevExpress.XtraBars.Ribbon
         [Default] = 0
         Large = 1
         SmallWithText = 2
-        SmallWithoutText = 4
         All = 7
     End Enum
 
     Public Enum RibbonQuickAccessToolbarLocation
         [Default] = 0
-        Above = 1
         Below = 2
         Hidden = 3
     End Enum

@@ -12,7 +12,6 @@ Namespace DevExpress.XtraBars
         Top = 2
         Right = 3
         Bottom = 4
-        Standalone = 5
     End Enum
 
     Partial Public Class LinkPersistInfo
@@ -35,11 +34,7 @@ Namespace DevExpress.XtraBars
     End Class
 
     Partial Public Class BarOptions
-        Public Property AllowQuickCustomization As Boolean = True
-        Public Property DrawDragBorder As Boolean = True
-        Public Property UseWholeRow As Boolean
         Public Property MultiLine As Boolean
-        Public Property DrawSizeGrip As Boolean
     End Class
 
     ''' <summary>A tool bar: its links show as buttons in a ToolStrip docked on the manager's form.</summary>
@@ -53,7 +48,6 @@ Namespace DevExpress.XtraBars
         Public Property DockStyle As BarDockStyle = BarDockStyle.Top
         Public Property Visible As Boolean = True
         Public Property Manager As BarManager
-        Public ReadOnly Property OptionsBar As New BarOptions
         Public ReadOnly Property LinksPersistInfo As New LinksInfo
         Public ReadOnly Property ItemLinks As New BarItemLinkCollection
 
@@ -63,12 +57,6 @@ Namespace DevExpress.XtraBars
             Strip.Items.Add(BarItemViews.CreateView(link, Sub(l) l.Item.RaiseItemClick(New ItemClickEventArgs(l.Item, l))))
             Return link
         End Function
-
-        Public Sub AddItems(items As BarItem())
-            For Each i In items
-                AddItem(i)
-            Next
-        End Sub
 
         Friend Sub ShowPersistedLinks()
             For Each p In LinksPersistInfo
@@ -109,10 +97,7 @@ Namespace DevExpress.XtraBars
         Public ReadOnly Property Items As New BarItems
         Public ReadOnly Property DockControls As New BarDockControls
         Public Property MaxItemId As Integer
-        Public Property MainMenu As Bar
         Public Property StatusBar As Bar
-        Public Property AllowCustomization As Boolean = True
-        Public Property AllowQuickCustomization As Boolean = True
         Public Property Images As Object
         Public Property LargeImages As Object
         Public Event ItemClick As ItemClickEventHandler
@@ -171,8 +156,6 @@ Namespace DevExpress.XtraBars.Ribbon.Gallery
         SingleCheck = 1
         Multiple = 2
         SingleRadio = 3
-        SingleCheckInGroup = 4
-        SingleRadioInGroup = 5
     End Enum
 
     ''' <summary>The items of a gallery in groups, with its view options (the gallery control's Gallery is one).</summary>
@@ -193,7 +176,6 @@ Namespace DevExpress.XtraBars.Ribbon
     Partial Public Class GalleryAppearances
         Public ReadOnly Property ItemCaptionAppearance As New GalleryStateAppearances
         Public ReadOnly Property ItemDescriptionAppearance As New GalleryStateAppearances
-        Public ReadOnly Property GroupCaption As New AppearanceObject
     End Class
 
     Partial Public Class GalleryItem
@@ -204,7 +186,6 @@ Namespace DevExpress.XtraBars.Ribbon
         End Sub
         Public Property Caption As String
         Public Property Description As String
-        Public Property Hint As String
         Public Property Image As Image
         Public Property HoverImage As Image
         Public Property Tag As Object
@@ -283,8 +264,6 @@ Namespace DevExpress.XtraBars.Ribbon
         Public Property ItemImageLocation As Locations
         Public Property Orientation As Orientation
         Public Property ColumnCount As Integer
-        Public Property AutoFitColumns As Boolean = True
-        Public Property FixedImageSize As Boolean
         Public Event ItemClick As GalleryItemClickEventHandler
         Public Event ItemDoubleClick As GalleryItemClickEventHandler
         Public Event ItemCheckedChanged As GalleryItemClickEventHandler

@@ -7,8 +7,5 @@ Namespace DevExpress.XtraDataLayout
         Inherits XtraLayout.LayoutControl
         Public Property DataSource As Object
         Public Property DataMember As String
-        Public Property AutoRetrieveFields As Boolean
-        Public Property AllowGeneratingNestedGroups As Utils.DefaultBoolean
-        Public Property AllowGeneratingCollectionProperties As Utils.DefaultBoolean
     End Class
 End Namespace

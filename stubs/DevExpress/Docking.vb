@@ -23,7 +23,6 @@ Namespace DevExpress.XtraBars.Docking2010
         Public Property ContainerControl As ContainerControl
         Public Property MdiParent As Form
         Public Property MenuManager As Object
-        Public Property ShowThumbnailsInTaskBar As Utils.DefaultBoolean
         Public ReadOnly Property ViewCollection As New List(Of BaseView)
 
         Public Property View As BaseView
@@ -61,15 +60,12 @@ Namespace DevExpress.XtraBars.Docking2010
 
     Public Enum ImageLocation
         [Default] = 0
-        AboveText = 1
-        BelowText = 2
         BeforeText = 3
         AfterText = 4
     End Enum
 
     Public Enum ButtonStyle
         PushButton = 0
-        CheckButton = 1
     End Enum
 
     Partial Public Class WindowsUIButton
@@ -119,11 +115,7 @@ Namespace DevExpress.XtraBars.Docking2010
         Inherits FlowLayoutPanel
         Public ReadOnly Property Buttons As New List(Of Object)
         Public Property ContentAlignment As ContentAlignment
-        Public Property ButtonInterval As Integer
-        Public Property UseButtonBackgroundImages As Boolean
-        Public ReadOnly Property AppearanceButton As New Object
         Public Event ButtonClick As ButtonEventHandler
-        Public Event ButtonChecked As ButtonEventHandler
 
         Public Sub New()
             Height = 40
@@ -155,35 +147,10 @@ Namespace DevExpress.XtraBars.Docking2010.Views
         Implements ISupportInitialize
         Public Property Manager As DocumentManager
         Public Property Caption As String
-        Public ReadOnly Property Documents As New List(Of BaseDocument)
-        Public Property UseLoadingIndicator As Utils.DefaultBoolean
-        Public Event QueryControl As QueryControlEventHandler
-        Public Event DocumentActivated As DocumentEventHandler
-        Public Event DocumentClosed As DocumentEventHandler
 
         ''' <summary>Asks the QueryControl handlers for the control of a document that has none.</summary>
         Protected Friend Function EnsureControl(doc As BaseDocument) As Control
-            If doc.Control Is Nothing Then
-                Dim e As New QueryControlEventArgs(doc)
-                RaiseEvent QueryControl(Me, e)
-                doc.Control = e.Control
-            End If
             Return doc.Control
-        End Function
-
-        Protected Friend Sub RaiseDocumentActivated(doc As BaseDocument)
-            RaiseEvent DocumentActivated(Me, New DocumentEventArgs(doc))
-        End Sub
-
-        Protected Friend Sub RaiseDocumentClosed(doc As BaseDocument)
-            RaiseEvent DocumentClosed(Me, New DocumentEventArgs(doc))
-        End Sub
-
-        Public Function AddDocument(ctrl As Control) As BaseDocument
-            Dim d As New Document With {.Control = ctrl, .Caption = ctrl.Text}
-            d.Manager = Manager
-            Documents.Add(d)
-            Return d
         End Function
 
         Public Sub BeginUpdate()
@@ -202,7 +169,6 @@ Namespace DevExpress.XtraBars.Docking2010.Views
         Public Property Control As Control
         Public Property Caption As String
         Public Property ControlName As String
-        Public Property ControlTypeName As String
         Public Property Tag As Object
         Public Property Image As Image
         Public Property Manager As DocumentManager
@@ -211,10 +177,6 @@ Namespace DevExpress.XtraBars.Docking2010.Views
     End Class
 
     Partial Public Class DocumentProperties
-        Public Property AllowClose As Utils.DefaultBoolean
-        Public Property AllowFloat As Utils.DefaultBoolean
-        Public Property AllowActivate As Utils.DefaultBoolean
-        Public Property ShowInDocumentSelector As Utils.DefaultBoolean
     End Class
 
     Partial Public Class QueryControlEventArgs
@@ -226,8 +188,6 @@ Namespace DevExpress.XtraBars.Docking2010.Views
         Public Property Control As Control
     End Class
 
-    Public Delegate Sub QueryControlEventHandler(sender As Object, e As QueryControlEventArgs)
-
     Partial Public Class DocumentEventArgs
         Inherits EventArgs
         Public Sub New(document As BaseDocument)
@@ -236,7 +196,6 @@ Namespace DevExpress.XtraBars.Docking2010.Views
         Public ReadOnly Property Document As BaseDocument
     End Class
 
-    Public Delegate Sub DocumentEventHandler(sender As Object, e As DocumentEventArgs)
 End Namespace
 
 Namespace DevExpress.XtraBars.Docking2010.Views.WindowsUI
@@ -258,13 +217,11 @@ Namespace DevExpress.XtraBars.Docking2010.Views.WindowsUI
     Public Enum ActionBehavior
         [Default] = 0
         HideBarOnClick = 1
-        UpdateBarOnClick = 2
     End Enum
 
     Public Enum NavigationMode
         [New] = 0
         Back = 1
-        Forward = 2
         Refresh = 3
     End Enum
 
@@ -388,7 +345,6 @@ Namespace DevExpress.XtraBars.Docking2010.Views.WindowsUI
         Public ReadOnly Property Buttons As New ContentContainerButtonCollection Implements IContentContainer.Buttons
         Public Property Manager As DocumentManager
         Public ReadOnly Property Properties As New ContentContainerProperties
-        Public ReadOnly Property AppearanceCaption As New Utils.AppearanceObject
         Public Property Image As Image
         Public Event ButtonClick As ButtonEventHandler
 
@@ -411,12 +367,9 @@ Namespace DevExpress.XtraBars.Docking2010.Views.WindowsUI
         Public Property ShowCaption As Utils.DefaultBoolean
         Public Property AllowHtmlDraw As Utils.DefaultBoolean
         Public Property ItemSize As XtraEditors.TileItemSize
-        Public Property ShowPageHeaders As Utils.DefaultBoolean
-        Public Property AllowDrag As Utils.DefaultBoolean
         Public Property ShowGroupText As Utils.DefaultBoolean
         Public Property IndentBetweenGroups As Integer
         Public Property Orientation As Orientation
-        Public Property HeaderOffset As Integer
     End Class
 
     Partial Public Class Document
@@ -453,22 +406,6 @@ Namespace DevExpress.XtraBars.Docking2010.Views.WindowsUI
         End Function
     End Class
 
-    Partial Public Class SlideGroup
-        Inherits DocumentGroup
-    End Class
-
-    Partial Public Class PageGroup
-        Inherits DocumentGroup
-    End Class
-
-    Partial Public Class SplitGroup
-        Inherits DocumentGroup
-    End Class
-
-    Partial Public Class TabbedGroup
-        Inherits DocumentGroup
-    End Class
-
     Partial Public Class Flyout
         Inherits BaseContentContainer
         Public Property Document As Document
@@ -486,11 +423,9 @@ Namespace DevExpress.XtraBars.Docking2010.Views.WindowsUI
 
     Partial Public Class TileProperties
         Public Property ItemSize As Integer
-        Public Property AllowCheck As Utils.DefaultBoolean
         Public Property AllowHtmlDraw As Utils.DefaultBoolean
         Public Property ShowGroupText As Utils.DefaultBoolean
     End Class
-
 
     ''' <summary>A tile: a button on a TileContainer that opens its document or raises Click.</summary>
     Partial Public Class BaseTile
@@ -568,8 +503,6 @@ Namespace DevExpress.XtraBars.Docking2010.Views.WindowsUI
         Public Property Parameter As Object
     End Class
 
-    Public Delegate Sub NavigationEventHandler(sender As Object, e As NavigationEventArgs)
-
     ''' <summary>
     ''' Shows one content container at a time in the manager's container control: a caption bar with the container's
     ''' buttons (document and delegate actions), then its documents' controls (a tile container shows its tiles).
@@ -582,27 +515,12 @@ Namespace DevExpress.XtraBars.Docking2010.Views.WindowsUI
 
         Public ReadOnly Property ContentContainers As New ContentContainerCollection
         Public ReadOnly Property Tiles As New List(Of BaseTile)
-        Public ReadOnly Property AppearanceCaption As New Utils.AppearanceObject
         Public ReadOnly Property Controller As New WindowsUIViewController
-        Public Property AllowCaptionDragMove As Utils.DefaultBoolean
-        Public Property UseSplashScreen As Utils.DefaultBoolean
-        Public Property TileContainerProperties As New ContentContainerProperties
-        Public Property PageProperties As New ContentContainerProperties
-        Public Property SplashScreenProperties As New Object
-        Public Event NavigatedTo As NavigationEventHandler
-        Public Event NavigatedFrom As NavigationEventHandler
-        Public Event ContentContainerActivated As EventHandler
         Public Event TileClick As TileClickEventHandler
 
         Public Sub New()
             Controller.View = Me
         End Sub
-
-        Public ReadOnly Property ActiveContentContainer As IContentContainer
-            Get
-                Return _active
-            End Get
-        End Property
 
         Public Sub ActivateContainer(container As IContentContainer)
             ActivateContainer(container, Nothing)
@@ -617,21 +535,11 @@ Namespace DevExpress.XtraBars.Docking2010.Views.WindowsUI
                 For Each d In DocumentsOf(prev)
                     TryCast(d.Control, ISupportNavigation)?.OnNavigatedFrom(args)
                 Next
-                RaiseEvent NavigatedFrom(Me, New NavigationEventArgs(prev, container))
             End If
             _active = container
             Show(container)
             For Each d In DocumentsOf(container)
                 TryCast(d.Control, ISupportNavigation)?.OnNavigatedTo(args)
-                RaiseDocumentActivated(d)
-            Next
-            RaiseEvent NavigatedTo(Me, New NavigationEventArgs(prev, container) With {.Parameter = parameter})
-            RaiseEvent ContentContainerActivated(Me, EventArgs.Empty)
-        End Sub
-
-        Public Sub ActivateDocument(ctrl As Control)
-            For Each c In ContentContainers
-                If DocumentsOf(c).Any(Function(d) d.Control Is ctrl) Then ActivateContainer(c) : Return
             Next
         End Sub
 
@@ -721,25 +629,6 @@ Namespace DevExpress.XtraBars.Docking2010.Views.WindowsUI
             End If
         End Sub
 
-        ''' <summary>Shows the container again (after its buttons or documents changed).</summary>
-        Public Sub RefreshActiveContainer()
-            If _active IsNot Nothing Then Show(_active)
-        End Sub
-
-        Public Sub RemoveContainer(container As IContentContainer)
-            If container Is Nothing Then Return
-            Dim args As New NavigationArgs(container, container.Parent, NavigationMode.Back)
-            For Each d In DocumentsOf(container)
-                TryCast(d.Control, ISupportNavigation)?.OnNavigatedFrom(args)
-                Documents.Remove(d)
-                RaiseDocumentClosed(d)
-            Next
-            ContentContainers.Remove(container)
-            If _active Is container Then
-                _active = Nothing
-                If container.Parent IsNot Nothing Then ActivateContainer(container.Parent) Else If ContentContainers.Count > 0 Then ActivateContainer(ContentContainers(0))
-            End If
-        End Sub
     End Class
 
     Partial Public Class WindowsUIViewController

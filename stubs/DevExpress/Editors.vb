@@ -17,23 +17,16 @@ Namespace DevExpress.XtraEditors
         MiddleLeft = 5
         MiddleRight = 6
         BottomLeft = 7
-        BottomCenter = 8
         BottomRight = 9
     End Enum
 
     Public Enum ImageAlignToText
         None = 0
-        LeftTop = 1
         LeftCenter = 2
-        LeftBottom = 3
-        RightTop = 4
-        RightCenter = 5
-        RightBottom = 6
         TopLeft = 7
         TopCenter = 8
         TopRight = 9
         BottomLeft = 10
-        BottomCenter = 11
         BottomRight = 12
     End Enum
 
@@ -69,7 +62,6 @@ Namespace DevExpress.XtraEditors
     Public Enum FindMode
         [Default] = 0
         Always = 1
-        FindClick = 2
     End Enum
 
     Public Enum PopupCloseMode
@@ -77,7 +69,6 @@ Namespace DevExpress.XtraEditors
         Cancel = 1
         Immediate = 2
         ButtonClick = 3
-        CloseUpKey = 4
     End Enum
 
     ''' <summary>Base of the stand-in editors: a control holding an EditValue with its repository item as Properties.</summary>
@@ -87,9 +78,6 @@ Namespace DevExpress.XtraEditors
         Private _properties As RepositoryItem
 
         Public Event EditValueChanged As EventHandler
-        Public Event EditValueChanging As ChangingEventHandler
-        Public Event InvalidValue As InvalidValueExceptionEventHandler
-        Public Event Modified As EventHandler
 
         Public Sub New()
             Size = New Size(100, 20)
@@ -126,7 +114,6 @@ Namespace DevExpress.XtraEditors
         Public Property MenuManager As Object
         Public Property StyleController As Object
         Public Property BorderStyle As BorderStyles
-        Public Property AutoSizeInLayoutControl As Boolean
         Public ReadOnly Property LookAndFeel As New LookAndFeel.UserLookAndFeel(Me)
 
         <Bindable(True)>
@@ -136,15 +123,10 @@ Namespace DevExpress.XtraEditors
             End Get
             Set(value As Object)
                 If Object.Equals(_editValue, value) Then Return
-                Dim e As New ChangingEventArgs(_editValue, value)
-                RaiseEvent EditValueChanging(Me, e)
-                If e.Cancel Then Return
-                _editValue = e.NewValue
+                _editValue = value
                 OnEditValueChanged()
             End Set
         End Property
-
-        Public Property OldEditValue As Object
 
         Protected Overridable Sub OnEditValueChanged()
             IsModified = True
@@ -165,13 +147,6 @@ Namespace DevExpress.XtraEditors
             End Set
         End Property
 
-        Public Function DoValidate() As Boolean
-            Dim e As New CancelEventArgs
-            OnValidating(e)
-            If Not e.Cancel Then OnValidated(EventArgs.Empty)
-            Return Not e.Cancel
-        End Function
-
         Public Overridable Sub SelectAll()
         End Sub
         Public Sub BeginUpdate()
@@ -187,20 +162,9 @@ Namespace DevExpress.XtraEditors
                 Return False
             End Get
         End Property
-        Public Overridable Sub Reset()
-            EditValue = Nothing
-        End Sub
-        Public Sub SendKey(e As KeyEventArgs)
-            OnKeyDown(e)
-        End Sub
         Public Overridable Sub ShowPopup()
         End Sub
         Public Overridable Sub ClosePopup()
-        End Sub
-        Public Overridable Sub CancelPopup()
-        End Sub
-        Public Sub RefreshEditValue()
-            ShowValue()
         End Sub
         Public Sub BeginInit()
         End Sub
@@ -208,16 +172,7 @@ Namespace DevExpress.XtraEditors
         End Sub
 
         Protected Sub RaiseModified()
-            RaiseEvent Modified(Me, EventArgs.Empty)
         End Sub
-
-        Protected Sub RaiseInvalidValue(e As InvalidValueExceptionEventArgs)
-            RaiseEvent InvalidValue(Me, e)
-        End Sub
-
-        Public Overridable Function GetViewInfo() As ViewInfo.BaseEditViewInfo
-            Return New ViewInfo.BaseEditViewInfo(Properties) With {.Bounds = ClientRectangle, .ErrorIconText = ErrorText}
-        End Function
 
         ''' <summary>Called when the editor gets the focus.</summary>
         Protected Overridable Sub OnEditorEnter(e As EventArgs)
@@ -293,37 +248,10 @@ Namespace DevExpress.XtraEditors
             End Set
         End Property
 
-        Public Property SelectionLength As Integer
-            Get
-                Return Box.SelectionLength
-            End Get
-            Set(value As Integer)
-                Box.SelectionLength = value
-            End Set
-        End Property
-
-        Public Property SelectedText As String
-            Get
-                Return Box.SelectedText
-            End Get
-            Set(value As String)
-                Box.SelectedText = value
-            End Set
-        End Property
-
         Public Overrides Sub SelectAll()
             Box.SelectAll()
         End Sub
 
-        Public Sub DeselectAll()
-            Box.DeselectAll()
-        End Sub
-
-        Public ReadOnly Property MaskBox As TextBox
-            Get
-                Return Box
-            End Get
-        End Property
     End Class
 
     ''' <summary>A text box with buttons; a click raises ButtonClick / ButtonPressed.</summary>
@@ -332,7 +260,6 @@ Namespace DevExpress.XtraEditors
         Private ReadOnly _buttonPanel As New FlowLayoutPanel With {.Dock = DockStyle.Right, .AutoSize = True, .WrapContents = False, .Margin = Padding.Empty}
 
         Public Event ButtonClick As ButtonPressedEventHandler
-        Public Event ButtonPressed As ButtonPressedEventHandler
 
         Public Sub New()
             Controls.Add(_buttonPanel)
@@ -378,7 +305,6 @@ Namespace DevExpress.XtraEditors
         Public Sub PerformClick(button As EditorButton)
             Dim e As New ButtonPressedEventArgs(button)
             OnClickButton(New Drawing.EditorButtonObjectInfoArgs(button, Properties.Appearance))
-            RaiseEvent ButtonPressed(Me, e)
             RaiseEvent ButtonClick(Me, e)
             Properties.RaiseButtonClick(Me, e)
         End Sub
@@ -510,10 +436,6 @@ Namespace DevExpress.XtraEditors
         End Sub
     End Class
 
-    Partial Public Class ImageComboBoxEdit
-        Inherits ComboBoxEdit
-    End Class
-
     Partial Public Class ColorEdit
         Inherits ButtonEdit
         Public Property Color As Color
@@ -559,8 +481,6 @@ Namespace DevExpress.XtraEditors
             _popupWindow?.Close()
         End Sub
         Public Event Popup As EventHandler
-        Public Event CloseUp As CloseUpEventHandler
-        Public Event QueryPopUp As CancelEventHandler
 
         Public Sub New()
             Properties.Buttons.Add(New EditorButton(ButtonPredefines.Combo))
@@ -595,25 +515,12 @@ Namespace DevExpress.XtraEditors
         Protected Overridable Sub OnPopupClosed(closeMode As PopupCloseMode)
         End Sub
 
-        Protected ReadOnly Property PopupForm As Form
-            Get
-                Return _popupWindow
-            End Get
-        End Property
-
-        Public Function GetSelectedDataRow() As Object
-            Return CType(MyBase.Properties, RepositoryItemLookUpEditBase).GetRowByKeyValue(EditValue)
-        End Function
-
         Protected Overrides Sub OnClickButton(buttonInfo As Drawing.EditorButtonObjectInfoArgs)
             If buttonInfo.Button.Kind = ButtonPredefines.Combo Then ShowPopup()
         End Sub
 
         ''' <summary>Shows the rows in a small picker window; the chosen row's value member becomes EditValue.</summary>
         Public Overrides Sub ShowPopup()
-            Dim qe As New CancelEventArgs
-            RaiseEvent QueryPopUp(Me, qe)
-            If qe.Cancel Then Return
             Dim p = CType(MyBase.Properties, RepositoryItemLookUpEditBase)
             Using f As New Popup.PopupSearchLookUpEditForm With {.FormBorderStyle = FormBorderStyle.SizableToolWindow, .StartPosition = FormStartPosition.Manual,
                 .Location = PointToScreen(New Point(0, Height)), .Size = If(p.PopupFormSize.IsEmpty, New Size(Math.Max(Width, 300), 250), p.PopupFormSize),
@@ -631,9 +538,7 @@ Namespace DevExpress.XtraEditors
                 f.ShowDialog(Me)
                 _popupWindow = Nothing
                 OnPopupClosed(If(accepted, PopupCloseMode.Normal, PopupCloseMode.Cancel))
-                Dim ce As New CloseUpEventArgs(If(chosen Is Nothing, EditValue, p.GetMemberValue(If(TypeOf chosen Is DataRowView, CType(chosen, DataRowView).Row, chosen), p.ValueMember)), accepted)
-                RaiseEvent CloseUp(Me, ce)
-                If ce.AcceptValue AndAlso accepted Then EditValue = ce.Value
+                If accepted AndAlso chosen IsNot Nothing Then EditValue = p.GetMemberValue(If(TypeOf chosen Is DataRowView, CType(chosen, DataRowView).Row, chosen), p.ValueMember)
             End Using
         End Sub
     End Class
@@ -744,14 +649,6 @@ Namespace DevExpress.XtraEditors
 
     Partial Public Class ToggleSwitch
         Inherits CheckEdit
-        Public Property IsOn As Boolean
-            Get
-                Return Checked
-            End Get
-            Set(value As Boolean)
-                Checked = value
-            End Set
-        End Property
     End Class
 
     Partial Public Class RadioGroup
@@ -821,10 +718,6 @@ Namespace DevExpress.XtraEditors
         End Property
     End Class
 
-    Partial Public Class MarqueeProgressBarControl
-        Inherits ProgressBarControl
-    End Class
-
     ''' <summary>An image editor: shows EditValue (Image or image bytes) in a picture box.</summary>
     Partial Public Class PictureEdit
         Inherits BaseEdit
@@ -866,9 +759,6 @@ Namespace DevExpress.XtraEditors
             AutoSize = True
         End Sub
         Public ReadOnly Property Appearance As New LabelControlAppearanceObject
-        Public ReadOnly Property AppearanceHovered As New AppearanceObject
-        Public ReadOnly Property AppearancePressed As New AppearanceObject
-        Public ReadOnly Property AppearanceDisabled As New AppearanceObject
         Public Property AllowHtmlString As Boolean
         Public Property AutoSizeMode As LabelAutoSizeMode
         Public Property LineVisible As Boolean
@@ -877,15 +767,12 @@ Namespace DevExpress.XtraEditors
         Public Property LineColor As Color
         Public Property LineStyle As Drawing2D.DashStyle
         Public Property ShowLineShadow As Boolean
-        Public Property IndentBetweenImageAndText As Integer
         Public Property ImageAlignToText As ImageAlignToText
         Public Property SuperTip As SuperToolTip
         Public Property ToolTip As String
         Public Property ToolTipTitle As String
         Public Property ToolTipController As ToolTipController
-        Public Property ToolTipIconType As ToolTipIconType
         Public Property StyleController As Object
-        Public Property HtmlImages As Object
         Public ReadOnly Property LookAndFeel As New LookAndFeel.UserLookAndFeel(Me)
         Public Event HyperlinkClick As HyperlinkClickEventHandler
 
@@ -934,15 +821,10 @@ Namespace DevExpress.XtraEditors
     Partial Public Class SimpleButton
         Inherits Button
         Public ReadOnly Property Appearance As New AppearanceObject
-        Public ReadOnly Property AppearanceHovered As New AppearanceObject
-        Public ReadOnly Property AppearancePressed As New AppearanceObject
         Public ReadOnly Property ImageOptions As New SimpleButtonImageOptions(Me)
         Public ReadOnly Property LookAndFeel As New LookAndFeel.UserLookAndFeel(Me)
         Public Property ButtonStyle As BorderStyles
-        Public Property AllowFocus As Boolean = True
         Public Property ImageLocation As ImageLocation
-        Public Property ImageToTextAlignment As ImageAlignToText
-        Public Property PaintStyle As Controls.PaintStyles
         Public Property SuperTip As SuperToolTip
         Public Property ToolTip As String
         Public Property ToolTipTitle As String
@@ -972,9 +854,6 @@ Namespace DevExpress.XtraEditors
             End Set
         End Property
         Public Property Location As ImageLocation
-        Public Property ImageToTextAlignment As ImageAlignToText
-        Public Property SvgImage As Object
-        Public Property SvgImageSize As Size
     End Class
 
     Partial Public Class CheckButton
@@ -994,7 +873,6 @@ Namespace DevExpress.XtraEditors
         Public ReadOnly Property LookAndFeel As New LookAndFeel.UserLookAndFeel(Me)
         Public Shadows Property BorderStyle As BorderStyles
         Public Property ContentImage As Image
-        Public Property ContentImageAlignment As ContentAlignment
         Public Property AllowTouchScroll As Boolean
         Protected Overrides Sub OnPaint(e As PaintEventArgs)
             If Not Appearance.BackColor.IsEmpty AndAlso Appearance.Options.UseBackColor Then BackColor = Appearance.BackColor
@@ -1006,9 +884,7 @@ Namespace DevExpress.XtraEditors
 
     Partial Public Class GroupControl
         Inherits PanelControl
-        Public ReadOnly Property AppearanceCaption As New AppearanceObject
         Public Property ShowCaption As Boolean = True
-        Public Property CaptionLocation As Locations
         Public Property CaptionImage As Image
         Public Sub New()
             Padding = New Padding(2, 20, 2, 2)
@@ -1039,7 +915,6 @@ Namespace DevExpress.XtraEditors
     End Enum
 
     Public Enum SplitPanelVisibility
-        Both = 0
         Panel1 = 1
         Panel2 = 2
     End Enum
@@ -1060,10 +935,8 @@ Namespace DevExpress.XtraEditors
         Private ReadOnly _split As New SplitContainer With {.Dock = DockStyle.Fill}
         Public ReadOnly Property Panel1 As New SplitGroupPanel
         Public ReadOnly Property Panel2 As New SplitGroupPanel
-        Public Property FixedPanel As SplitFixedPanel
         Public Property CollapsePanel As SplitCollapsePanel
         Public Property ShowCaption As Boolean
-        Public Property AlwaysScrollActiveControlIntoView As Boolean
         Public ReadOnly Property LookAndFeel As New LookAndFeel.UserLookAndFeel(Me)
 
         Public Sub New()
@@ -1090,16 +963,6 @@ Namespace DevExpress.XtraEditors
                     _split.SplitterDistance = Math.Max(0, value)
                 Catch ex As Exception
                 End Try
-            End Set
-        End Property
-
-        Public Property PanelVisibility As SplitPanelVisibility
-            Get
-                Return If(_split.Panel1Collapsed, SplitPanelVisibility.Panel2, If(_split.Panel2Collapsed, SplitPanelVisibility.Panel1, SplitPanelVisibility.Both))
-            End Get
-            Set(value As SplitPanelVisibility)
-                _split.Panel1Collapsed = value = SplitPanelVisibility.Panel2
-                _split.Panel2Collapsed = value = SplitPanelVisibility.Panel1
             End Set
         End Property
 
@@ -1137,7 +1000,6 @@ Namespace DevExpress.XtraEditors
     Public Enum FormBorderEffect
         [Default] = 0
         None = 1
-        Shadow = 2
         Glow = 3
     End Enum
 
@@ -1146,9 +1008,6 @@ Namespace DevExpress.XtraEditors
         Public ReadOnly Property Appearance As New AppearanceObject
         Public ReadOnly Property LookAndFeel As New LookAndFeel.UserLookAndFeel(Me)
         Public Property FormBorderEffect As FormBorderEffect
-        Public Property IconOptions As New FormIconOptions(Me)
-        Public Property AllowFormSkin As Boolean
-        Public Property ShowMdiChildCaptionInParentTitle As Boolean
     End Class
 
     Partial Public Class FormIconOptions
@@ -1165,14 +1024,12 @@ Namespace DevExpress.XtraEditors
             End Set
         End Property
         Public Property Image As Image
-        Public Property ShowIcon As Boolean = True
     End Class
 
     Partial Public Class XtraDialogArgs
         Public Property Caption As String
         Public Property Content As Control
         Public Property Buttons As DialogResult()
-        Public Property DefaultButtonIndex As Integer
         Public Property Owner As IWin32Window
     End Class
 
@@ -1253,7 +1110,6 @@ Namespace DevExpress.XtraEditors
         Public Property NewValue As Object
     End Class
 
-    Public Delegate Sub ChangingEventHandler(sender As Object, e As ChangingEventArgs)
     ''' <summary>A list of items to pick one from.</summary>
     Partial Public Class ListBoxControl
         Inherits ListBox
@@ -1274,8 +1130,6 @@ Namespace DevExpress.XtraEditors.Controls
         OK = 2
         Plus = 3
         Minus = 4
-        Redo = 5
-        Undo = 6
         Down = 7
         Up = 8
         Left = 9
@@ -1290,31 +1144,11 @@ Namespace DevExpress.XtraEditors.Controls
     End Enum
 
     Public Enum TextEditStyles
-        Standard = 0
         DisableTextEditor = 1
-        HideTextEditor = 2
     End Enum
 
     Public Enum CheckStyles
-        Standard = 0
         Radio = 1
-        UserDefined = 2
-        Style1 = 3
-        Style2 = 4
-        Style3 = 5
-        Style4 = 6
-        Style5 = 7
-        Style6 = 8
-        Style7 = 9
-        Style8 = 10
-        Style9 = 11
-        Style10 = 12
-        Style11 = 13
-        Style12 = 14
-        Style13 = 15
-        Style14 = 16
-        Style15 = 17
-        Style16 = 18
     End Enum
 
     Public Enum ProgressKind
@@ -1324,7 +1158,6 @@ Namespace DevExpress.XtraEditors.Controls
 
     Public Enum ProgressViewStyle
         [Default] = 0
-        Broken = 1
         Solid = 2
     End Enum
 
@@ -1332,7 +1165,6 @@ Namespace DevExpress.XtraEditors.Controls
         DisplayError = 0
         ThrowException = 1
         NoAction = 2
-        Ignore = 3
     End Enum
 
     Public Enum PaintStyles
@@ -1341,12 +1173,7 @@ Namespace DevExpress.XtraEditors.Controls
     End Enum
 
     Public Enum PictureSizeMode
-        Clip = 0
-        Stretch = 1
         Zoom = 2
-        StretchHorizontal = 3
-        StretchVertical = 4
-        Squeeze = 5
     End Enum
 
     Public Enum ShowDropDown
@@ -1358,7 +1185,6 @@ Namespace DevExpress.XtraEditors.Controls
     Public Enum BestFitMode
         None = 0
         BestFit = 1
-        BestFitResizePopup = 2
     End Enum
 
     Public Enum EditorButtonsStyle
@@ -1394,7 +1220,6 @@ Namespace DevExpress.XtraEditors.Controls
         Public Property Enabled As Boolean = True
         Public Property Visible As Boolean = True
         Public Property IsLeft As Boolean
-        Public Property IsDefaultButton As Boolean
         Public Property ImageLocation As XtraEditors.ImageLocation
         Public Property Image As Image
         Public Property Shortcut As KeyShortcut
@@ -1480,8 +1305,6 @@ Namespace DevExpress.XtraEditors.Controls
         Public Property AcceptValue As Boolean
         Public Property CloseMode As XtraEditors.PopupCloseMode
     End Class
-
-    Public Delegate Sub CloseUpEventHandler(sender As Object, e As CloseUpEventArgs)
 
     Partial Public Class ConvertEditValueEventArgs
         Inherits EventArgs
@@ -1649,22 +1472,17 @@ Namespace DevExpress.XtraEditors.Mask
     Public Enum MaskType
         None = 0
         DateTime = 1
-        DateTimeAdvancingCaret = 2
         Numeric = 3
         RegEx = 4
         Regular = 5
         Simple = 6
         Custom = 7
         TimeSpan = 8
-        DateOnly = 9
-        TimeOnly = 10
     End Enum
 
     Public Enum AutoCompleteType
         [Default] = 0
         None = 1
-        Strong = 2
-        Optimistic = 3
     End Enum
 
     ''' <summary>Edit mask settings of a text editor (kept; text is not masked while typing).</summary>
@@ -1704,25 +1522,17 @@ Namespace DevExpress.XtraEditors.Repository
         Public Property Tag As Object
         Public Property NullText As String = String.Empty
         Public Property AutoHeight As Boolean = True
-        Public Property AllowFocused As Boolean = True
         Public Property AllowHtmlDraw As DefaultBoolean
         Public Property BorderStyle As BorderStyles
-        Public Property ExportMode As Integer
-        Public Property AllowMouseWheel As Boolean = True
         Public ReadOnly Property Appearance As New AppearanceObject
         Public ReadOnly Property AppearanceFocused As New AppearanceObject
-        Public ReadOnly Property AppearanceReadOnly As New AppearanceObject
-        Public ReadOnly Property AppearanceDisabled As New AppearanceObject
         Public ReadOnly Property DisplayFormat As New FormatInfo
         Public ReadOnly Property EditFormat As New FormatInfo
         Public ReadOnly Property LookAndFeel As New LookAndFeel.UserLookAndFeel(Nothing)
         Public Event EditValueChanged As EventHandler
-        Public Event CustomDisplayText As CustomDisplayTextEventHandler
         Public Event Click As EventHandler
         Public Event DoubleClick As EventHandler
         Public Event Validating As CancelEventHandler
-        Public Event ParseEditValue As ConvertEditValueEventHandler
-        Public Event FormatEditValue As ConvertEditValueEventHandler
 
         Public Property [ReadOnly] As Boolean
             Get
@@ -1738,12 +1548,6 @@ Namespace DevExpress.XtraEditors.Repository
             Get
                 Dim n = Me.GetType().Name
                 Return If(n.StartsWith("RepositoryItem"), n.Substring("RepositoryItem".Length), n)
-            End Get
-        End Property
-
-        Public ReadOnly Property OwnerEditor As BaseEdit
-            Get
-                Return OwnerEdit
             End Get
         End Property
 
@@ -1776,9 +1580,7 @@ Namespace DevExpress.XtraEditors.Repository
 
         Public Overridable Function FormatValue(value As Object) As String
             If value Is Nothing OrElse value Is DBNull.Value Then Return NullText
-            Dim e As New CustomDisplayTextEventArgs With {.Value = value, .DisplayText = DisplayFormat.GetDisplayText(value)}
-            RaiseEvent CustomDisplayText(Me, e)
-            Return e.DisplayText
+            Return DisplayFormat.GetDisplayText(value)
         End Function
 
         Public Sub BeginUpdate()
@@ -1797,21 +1599,15 @@ Namespace DevExpress.XtraEditors.Repository
         End Sub
     End Class
 
-    Public Delegate Sub CustomDisplayTextEventHandler(sender As Object, e As CustomDisplayTextEventArgs)
-    Public Delegate Sub ConvertEditValueEventHandler(sender As Object, e As ConvertEditValueEventArgs)
-
     Partial Public Class RepositoryItemTextEdit
         Inherits RepositoryItem
         Public Property MaxLength As Integer
         Public Property CharacterCasing As CharacterCasing
         Public Property UseSystemPasswordChar As Boolean
         Public Property PasswordChar As Char
-        Public Property HideSelection As Boolean = True
-        Public Property ValidateOnEnterKey As Boolean
         Public Property AutoComplete As Boolean
         Public Property NullValuePrompt As String
         Public ReadOnly Property Mask As New Mask.MaskProperties
-        Public ReadOnly Property MaskSettings As New Mask.MaskProperties
         Public Overrides Sub Assign(item As RepositoryItem)
             MyBase.Assign(item)
             Dim t = TryCast(item, RepositoryItemTextEdit)
@@ -1834,9 +1630,7 @@ Namespace DevExpress.XtraEditors.Repository
         Public Property TextEditStyle As TextEditStyles
         Public Property ButtonsStyle As BorderStyles
         Public Event ButtonClick As ButtonPressedEventHandler
-        Public Event ButtonPressed As ButtonPressedEventHandler
         Friend Sub RaiseButtonClick(sender As Object, e As ButtonPressedEventArgs)
-            RaiseEvent ButtonPressed(sender, e)
             RaiseEvent ButtonClick(sender, e)
         End Sub
         Public Overrides Sub Assign(item As RepositoryItem)
@@ -1861,16 +1655,11 @@ Namespace DevExpress.XtraEditors.Repository
         Public Property WordWrap As Boolean = True
         Public Property ScrollBars As ScrollBars
         Public Property AcceptsReturn As Boolean = True
-        Public Property LinesCount As Integer
         Public Overrides Function CreateEditor() As BaseEdit
             Dim e As New MemoEdit
             e.Properties.Assign(Me)
             Return e
         End Function
-    End Class
-
-    Partial Public Class RepositoryItemMemoExEdit
-        Inherits RepositoryItemButtonEdit
     End Class
 
     Partial Public Class RepositoryItemHyperLinkEdit
@@ -1882,8 +1671,6 @@ Namespace DevExpress.XtraEditors.Repository
         Public Property Image As Image
         Public Property ImageAlignment As HorzAlignment
         Public Property Caption As String
-        Public Property LinkColor As Color
-        Public Property BrowserWindowStyle As ProcessWindowStyle
         Public Event OpenLink As OpenLinkEventHandler
         Friend Sub RaiseOpenLink(sender As Object, e As OpenLinkEventArgs)
             RaiseEvent OpenLink(sender, e)
@@ -1900,23 +1687,12 @@ Namespace DevExpress.XtraEditors.Repository
         Inherits RepositoryItemButtonEdit
         Public Property MinValue As Decimal
         Public Property MaxValue As Decimal
-        Public Property Increment As Decimal = 1
-        Public Property IsFloatValue As Boolean = True
     End Class
 
     Partial Public Class RepositoryItemDateEdit
         Inherits RepositoryItemButtonEdit
         Public Property MinValue As Date
         Public Property MaxValue As Date
-        Public Property VistaDisplayMode As DefaultBoolean
-        Public Property VistaEditTime As DefaultBoolean
-        Public Property CalendarView As Integer
-        Public Property VistaCalendarViewStyle As Integer
-    End Class
-
-    Partial Public Class RepositoryItemTimeEdit
-        Inherits RepositoryItemButtonEdit
-        Public Property TimeEditStyle As Integer
     End Class
 
     Partial Public Class RepositoryItemComboBox
@@ -1926,8 +1702,6 @@ Namespace DevExpress.XtraEditors.Repository
             Buttons.Add(New EditorButton(ButtonPredefines.Combo))
         End Sub
         Public ReadOnly Property Items As New ComboBoxItemCollection
-        Public Property DropDownRows As Integer = 7
-        Public Property Sorted As Boolean
         Public Overrides Function CreateEditor() As BaseEdit
             Dim e As New ComboBoxEdit
             e.Properties.Assign(Me)
@@ -1942,7 +1716,6 @@ Namespace DevExpress.XtraEditors.Repository
         Public Property SmallImages As Object
         Public Property LargeImages As Object
         Public Property GlyphAlignment As HorzAlignment
-        Public Property HighlightedItemStyle As Integer
         Public Overrides Function FormatValue(value As Object) As String
             Dim it = Items.GetItem(value)
             If it IsNot Nothing Then Return it.Description
@@ -1972,7 +1745,6 @@ Namespace DevExpress.XtraEditors.Repository
         Public Property PictureUnchecked As Image
         Public Property PictureGrayed As Image
         Public Property GlyphAlignment As HorzAlignment
-        Public Property NullStyle As Integer
         Public Property ImageOptions As New CheckEditImageOptions
         Public Overrides Sub Assign(item As RepositoryItem)
             MyBase.Assign(item)
@@ -1995,9 +1767,6 @@ Namespace DevExpress.XtraEditors.Repository
     End Class
 
     Partial Public Class CheckEditImageOptions
-        Public Property ImageChecked As Image
-        Public Property ImageUnchecked As Image
-        Public Property ImageGrayed As Image
     End Class
 
     Partial Public Class RepositoryItemToggleSwitch
@@ -2016,7 +1785,6 @@ Namespace DevExpress.XtraEditors.Repository
         Inherits RepositoryItem
         Public ReadOnly Property Items As New RadioGroupItemCollection
         Public Property Columns As Integer
-        Public Property ItemsLayout As Integer
         Public Property GlyphAlignment As HorzAlignment
         Public Overrides Sub Assign(item As RepositoryItem)
             MyBase.Assign(item)
@@ -2048,10 +1816,8 @@ Namespace DevExpress.XtraEditors.Repository
         Public Property PercentView As Boolean = True
         Public Property ProgressKind As ProgressKind
         Public Property ProgressViewStyle As ProgressViewStyle
-        Public Property FlowAnimationEnabled As Boolean
         Public Property StartColor As Color
         Public Property EndColor As Color
-        Public Property ProgressPadding As Padding
         Public Property LookAndFeelStyle As Integer
         Public Overrides Sub Assign(item As RepositoryItem)
             MyBase.Assign(item)
@@ -2070,12 +1836,8 @@ Namespace DevExpress.XtraEditors.Repository
     Partial Public Class RepositoryItemPictureEdit
         Inherits RepositoryItem
         Public Property SizeMode As PictureSizeMode
-        Public Property PictureAlignment As ContentAlignment
         Public Property ShowMenu As Boolean = True
-        Public Property ShowZoomSubMenu As DefaultBoolean
-        Public Property PictureStoreMode As Integer
         Public ReadOnly Property Buttons As New EditorButtonCollection
-        Public Property CustomHeight As Integer
         ''' <summary>An image from an Image value or image bytes.</summary>
         Public Shared Function ToImage(value As Object) As Image
             If TypeOf value Is Image Then Return CType(value, Image)
@@ -2102,14 +1864,7 @@ Namespace DevExpress.XtraEditors.Repository
     Partial Public Class RepositoryItemImageEdit
         Inherits RepositoryItemPictureEdit
         Public Property PopupFormSize As Size
-        Public Property ShowIcon As Boolean
         Public Property Buttons As New EditorButtonCollection
-    End Class
-
-    Partial Public Class RepositoryItemColorEdit
-        Inherits RepositoryItemButtonEdit
-        Public Property StoreColorAsInteger As Boolean
-        Public Property ShowSystemColors As Boolean = True
     End Class
 
     ''' <summary>Lookup settings: the rows (DataSource), which member is shown and which is the value.</summary>
@@ -2123,15 +1878,8 @@ Namespace DevExpress.XtraEditors.Repository
         Public Property DisplayMember As String = String.Empty
         Public Property ValueMember As String = String.Empty
         Public Property PopupFormSize As Size
-        Public Property PopupFormMinSize As Size
         Public Property ShowFooter As Boolean = True
-        Public Property ImmediatePopup As Boolean
-        Public Property PopupSizeable As Boolean = True
-        Public Property ShowDropDown As ShowDropDown
-        Public Property BestFitMode As BestFitMode
         Public Property AutoComplete As Boolean = True
-        Public Property CaseSensitiveSearch As Boolean
-        Public Property ThrowExceptionOnInvalidLookUpEditValueType As Boolean
 
         Public Function GetRows() As IEnumerable
             Dim ds = DataSource
@@ -2169,15 +1917,6 @@ Namespace DevExpress.XtraEditors.Repository
             Return If(r Is Nothing, keyValue, GetMemberValue(r, DisplayMember))
         End Function
 
-        Public Function GetKeyValueByDisplayValue(displayValue As Object) As Object
-            Dim rows = GetRows()
-            If rows Is Nothing Then Return Nothing
-            For Each r In rows
-                If Convert.ToString(GetMemberValue(r, DisplayMember)) = Convert.ToString(displayValue) Then Return GetMemberValue(r, ValueMember)
-            Next
-            Return Nothing
-        End Function
-
         Public Overrides Function FormatValue(value As Object) As String
             If value Is Nothing OrElse value Is DBNull.Value Then Return NullText
             Return Convert.ToString(GetDisplayValueByKeyValue(value))
@@ -2194,8 +1933,6 @@ Namespace DevExpress.XtraEditors.Repository
     Partial Public Class RepositoryItemLookUpEdit
         Inherits RepositoryItemLookUpEditBase
         Public ReadOnly Property Columns As New LookUpColumnInfoCollection
-        Public Property ShowHeader As Boolean = True
-        Public Property SearchMode As Integer
         Public Overrides Function CreateEditor() As BaseEdit
             Dim e As New LookUpEdit
             e.Properties.Assign(Me)
@@ -2210,10 +1947,6 @@ Namespace DevExpress.XtraEditors.Repository
     Partial Public Class RepositoryItemSearchLookUpEdit
         Inherits RepositoryItemGridLookUpEditBase
         Public Property View As XtraGrid.Views.Grid.GridView = New XtraGrid.Views.Grid.GridView
-        Public Property PopupFilterMode As Integer
-        Public Property ShowClearButton As Boolean = True
-        Public Property ShowAddNewButton As Boolean
-        Public Event AddNewValue As EventHandler
         Public Overrides Function CreateEditor() As BaseEdit
             Dim e As New SearchLookUpEdit
             e.Properties.Assign(Me)
@@ -2279,9 +2012,6 @@ Namespace DevExpress.Utils
             Return Convert.ToString(value)
         End Function
 
-        Public Sub Reset()
-            FormatType = FormatType.None : FormatString = String.Empty
-        End Sub
     End Class
 End Namespace
 
@@ -2404,7 +2134,6 @@ Namespace DevExpress.XtraEditors.DXErrorProvider
         Information = 2
         Warning = 3
         Critical = 4
-        User1 = 5
     End Enum
 
     ''' <summary>Shows error icons beside controls; with a DataSource, the bound object's IDataErrorInfo supplies them.</summary>
@@ -2445,35 +2174,10 @@ Namespace DevExpress.XtraEditors.DXErrorProvider
             Return _provider.GetError(ctrl)
         End Function
 
-        Public Function GetErrorType(ctrl As Control) As ErrorType
-            Return If(String.IsNullOrEmpty(GetError(ctrl)), ErrorType.None, ErrorType.Default)
-        End Function
-
-        Public ReadOnly Property HasErrors As Boolean
-            Get
-                Return _errors.Values.Any(Function(v) Not String.IsNullOrEmpty(v))
-            End Get
-        End Property
-
-        Public Sub ClearErrors()
-            For Each c In _errors.Keys.ToList()
-                _provider.SetError(c, "")
-            Next
-            _errors.Clear()
-        End Sub
-
-        Public Sub UpdateBinding()
-            _provider.UpdateBinding()
-        End Sub
-
         Public Shared Function GetErrorIconInternal(type As ErrorType) As Image
             Return SystemIcons.Error.ToBitmap()
         End Function
 
-        Public Sub BindToDataAndErrors(dataSource As Object, dataMember As String)
-            Me.DataSource = dataSource
-            Me.DataMember = dataMember
-        End Sub
     End Class
 End Namespace
 

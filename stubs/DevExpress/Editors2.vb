@@ -23,45 +23,31 @@ Namespace DevExpress.XtraEditors
         MiddleCenter = 5
         MiddleRight = 6
         BottomLeft = 7
-        BottomCenter = 8
         BottomRight = 9
         Manual = 10
     End Enum
 
     Public Enum TileItemImageScaleMode
         [Default] = 0
-        NoScale = 1
-        Stretch = 2
-        StretchHorizontal = 3
-        StretchVertical = 4
         ZoomInside = 5
         ZoomOutside = 6
-        Squeeze = 7
     End Enum
 
     Public Enum TileItemContentAnimationType
         [Default] = 0
         Fade = 1
-        SegmentedFade = 2
-        RandomSegmentedFade = 3
-        ScrollTop = 4
-        ScrollLeft = 5
-        ScrollDown = 6
-        ScrollRight = 7
         None = 8
     End Enum
 
     Public Enum TileControlScrollMode
         [Default] = 0
         None = 1
-        ScrollButtons = 2
         ScrollBar = 3
     End Enum
 
     Public Enum TileItemContentShowMode
         [Default] = 0
         Always = 1
-        Hover = 2
         Never = 3
     End Enum
 
@@ -84,16 +70,12 @@ Namespace DevExpress.XtraEditors
         Public Property Image As Image
         Public Property TextAlignment As TileItemContentAlignment
         Public Property ImageAlignment As TileItemContentAlignment
-        Public Property ImageScaleMode As TileItemImageScaleMode
         Public Property ImageSize As Size
         Public Property TextLocation As Point
         Public Property ImageLocation As Point
-        Public Property ImageToTextAlignment As Integer
-        Public Property ImageToTextIndent As Integer
         Public Property MaxWidth As Integer
         Public Property Width As Integer
         Public Property Height As Integer
-        Public Property AnimateTransition As DefaultBoolean
         Public ReadOnly Property Appearance As New TileItemAppearances
     End Class
 
@@ -156,15 +138,8 @@ Namespace DevExpress.XtraEditors
         Public Property BackgroundImage As Image
         Public Property BackgroundImageAlignment As TileItemContentAlignment
         Public Property BackgroundImageScaleMode As TileItemImageScaleMode
-        Public Property ImageScaleMode As TileItemImageScaleMode
         Public Property ImageAlignment As TileItemContentAlignment
         Public Property TextAlignment As TileItemContentAlignment
-        Public Property ContentAnimation As TileItemContentAnimationType
-        Public Property FrameAnimationInterval As Integer = 3000
-        Public Property CurrentFrameIndex As Integer
-        Public Property TextShowMode As TileItemContentShowMode
-        Public Property AllowAnimation As Boolean = True
-        Public Property IsLarge As Boolean
         Public Property SuperTip As SuperToolTip
         Public Property RowCount As Integer = 1
         Public Property Group As TileGroup
@@ -190,10 +165,6 @@ Namespace DevExpress.XtraEditors
             Control?.RaiseItemDoubleClick(Me)
         End Sub
 
-        Public Sub StartAnimation()
-        End Sub
-        Public Sub StopAnimation()
-        End Sub
     End Class
 
     Partial Public Class TileItemCollection
@@ -276,23 +247,18 @@ Namespace DevExpress.XtraEditors
 
         Public ReadOnly Property Groups As TileGroupCollection
         Public ReadOnly Property AppearanceItem As New TileItemAppearances
-        Public ReadOnly Property AppearanceText As New AppearanceObject
-        Public ReadOnly Property AppearanceGroupText As New AppearanceObject
         Public ReadOnly Property LookAndFeel As New LookAndFeel.UserLookAndFeel(Me)
         Public Property ItemSize As Integer = 120
         Public Property MaxId As Integer
         Public Property Orientation As Orientation
         Public Property DragSize As Size
-        Public Property AllowDrag As Boolean
         Public Property AllowSelectedItem As Boolean
-        Public Property AllowItemHover As Boolean
         Public Property ShowText As Boolean
         Public Property ShowGroupText As Boolean
         Public Property ColumnCount As Integer
         Public Property RowCount As Integer
         Public Property IndentBetweenGroups As Integer
         Public Property IndentBetweenItems As Integer
-        Public Property ItemPadding As Padding
         Public Property ScrollMode As TileControlScrollMode
         Public Property ItemTextShowMode As TileItemContentShowMode
         Public Property ItemCheckMode As TileItemCheckMode
@@ -300,7 +266,6 @@ Namespace DevExpress.XtraEditors
         Public Property VerticalContentAlignment As VertAlignment
         Public Property BorderStyle As XtraEditors.Controls.BorderStyles
         Public Property Position As Integer
-        Public Property AllowDisabledStateIndication As Boolean
         Public Event ItemClick As TileItemClickEventHandler
         Public Event ItemDoubleClick As TileItemClickEventHandler
         Public Event ItemCheckedChanged As TileItemClickEventHandler
@@ -363,7 +328,6 @@ Namespace DevExpress.XtraEditors
 
     ' ---- range control ----
     Public Enum RangeControlSelectionType
-        Thumb = 0
         Flag = 1
     End Enum
 
@@ -389,14 +353,12 @@ Namespace DevExpress.XtraEditors
     Partial Public Class RangeControlClientRangeEventArgs
         Inherits EventArgs
         Public Property Range As RangeControlRange
-        Public Property InvalidateContent As Boolean
     End Class
 
     Public Delegate Sub ClientRangeChangedEventHandler(sender As Object, e As RangeControlClientRangeEventArgs)
 
     Partial Public Class RangeControlHitInfo
         Public Property HitPoint As Point
-        Public Property HitObject As Object
     End Class
 
     Partial Public Class NormalizedRangeInfo
@@ -470,15 +432,10 @@ Namespace DevExpress.XtraEditors
         Private _client As IRangeControlClient
         Private _dragStart As Integer = -1
 
-        Public Property ShowLabels As Boolean = True
         Public Property BorderStyle As Controls.BorderStyles
         Public Property VisibleRangeScaleFactor As Double = 1
-        Public Property ShowZoomScrollBar As Boolean
-        Public Property SelectionType As RangeControlSelectionType
-        Public Property AllowRangeSelection As Boolean = True
         Public Property RulerDelta As Object
         Public ReadOnly Property SelectedRange As New RangeControlRange(0.0, 1.0) Implements IRangeControl.SelectedRange
-        Public ReadOnly Property VisibleRange As New RangeControlRange(0.0, 1.0)
         Public Event RangeChanged As RangeChangedEventHandler
 
         Public Sub New()
@@ -603,8 +560,6 @@ Namespace DevExpress.XtraEditors.Controls
         End Sub
         Public Property LayoutMode As Utils.Drawing.ImageLayoutMode
         Public Property AllowLooping As Boolean
-        Public Property AnimationTime As Integer
-        Public Property UseDisabledStatePainter As Boolean
         Public Event CurrentImageIndexChanged As ImageSliderCurrentImageIndexChangedEventHandler
 
         Public Sub New()
@@ -629,12 +584,6 @@ Namespace DevExpress.XtraEditors.Controls
             End Set
         End Property
 
-        Public ReadOnly Property CurrentImage As Image
-            Get
-                Return _picture.Image
-            End Get
-        End Property
-
         Public Sub SlideNext()
             If Images.Count = 0 Then Return
             CurrentImageIndex = If(_index + 1 >= Images.Count, If(AllowLooping, 0, _index), _index + 1)
@@ -643,10 +592,6 @@ Namespace DevExpress.XtraEditors.Controls
         Public Sub SlidePrev()
             If Images.Count = 0 Then Return
             CurrentImageIndex = If(_index <= 0, If(AllowLooping, Images.Count - 1, 0), _index - 1)
-        End Sub
-
-        Public Sub SlideFirst()
-            CurrentImageIndex = 0
         End Sub
 
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit

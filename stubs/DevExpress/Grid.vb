@@ -20,7 +20,6 @@ Namespace DevExpress.XtraGrid
 
     Partial Public Class GridLevelNode
         Public Property RelationName As String
-        Public Property LevelTemplate As BaseView
         Public ReadOnly Property Nodes As New List(Of GridLevelNode)
     End Class
 
@@ -67,11 +66,9 @@ Namespace DevExpress.XtraGrid
 
         Public Property MenuManager As Object
         Public Property UseEmbeddedNavigator As Boolean
-        Public Property ShowOnlyPredefinedDetails As Boolean
         Public Property ToolTipController As ToolTipController
         Public ReadOnly Property ViewCollection As New ViewCollection
         Public ReadOnly Property RepositoryItems As New RepositoryItemCollection
-        Public Property ExternalRepository As PersistentRepository
         Public ReadOnly Property LevelTree As New GridLevelNode
         Public ReadOnly Property EmbeddedNavigator As New GridEmbeddedNavigator
         Public ReadOnly Property LookAndFeel As New LookAndFeel.UserLookAndFeel(Me)
@@ -92,12 +89,6 @@ Namespace DevExpress.XtraGrid
         End Property
 
         Public ReadOnly Property DefaultView As BaseView
-            Get
-                Return MainView
-            End Get
-        End Property
-
-        Public ReadOnly Property FocusedView As BaseView
             Get
                 Return MainView
             End Get
@@ -159,10 +150,6 @@ Namespace DevExpress.XtraGrid
             End Try
         End Sub
 
-        Public Sub ForceInitialize()
-            MainView.RefreshData()
-        End Sub
-
         Public Sub BeginUpdate()
         End Sub
         Public Sub EndUpdate()
@@ -191,37 +178,12 @@ Namespace DevExpress.XtraGrid
             Return sc
         End Function
 
-        Public Function IsPrintingAvailable() As Boolean
-            Return True
-        End Function
-
         Public Sub ShowPrintPreview()
-            MainView.ShowPrintPreview()
-        End Sub
-
-        Public Sub ShowRibbonPrintPreview()
             MainView.ShowPrintPreview()
         End Sub
 
         Public Sub Print()
             MainView.Print()
-        End Sub
-
-        ''' <summary>Writes the shown rows as a CSV-like text file (the xls/xlsx exports write the same rows).</summary>
-        Public Sub ExportToXlsx(path As String)
-            MainView.ExportToText(path, vbTab)
-        End Sub
-        Public Sub ExportToXls(path As String)
-            MainView.ExportToText(path, vbTab)
-        End Sub
-        Public Sub ExportToCsv(path As String)
-            MainView.ExportToText(path, ",")
-        End Sub
-        Public Sub ExportToHtml(path As String)
-            MainView.ExportToHtml(path)
-        End Sub
-        Public Sub ExportToPdf(path As String)
-            MainView.ExportToText(path, vbTab)
         End Sub
 
         ''' <summary>Draws the rows as text lines for printing.</summary>
@@ -233,7 +195,6 @@ Namespace DevExpress.XtraGrid
     ''' <summary>Splits a grid into two panes sharing one view (here the second pane stays hidden).</summary>
     Partial Public Class GridEmbeddedNavigator
         Public Property TextLocation As XtraEditors.NavigatorButtonsTextLocation
-        Public Property TextStringFormat As String = "{0} / {1}"
         Public Property Visible As Boolean
     End Class
 
@@ -241,11 +202,6 @@ Namespace DevExpress.XtraGrid
         Inherits Control
         Public Property Grid As GridControl
         Public Property Horizontal As Boolean
-        Public ReadOnly Property IsSplitViewVisible As Boolean
-            Get
-                Return _split
-            End Get
-        End Property
         Private _split As Boolean
         Public Sub Initialize()
             If Grid IsNot Nothing AndAlso Not Controls.Contains(Grid) Then Grid.Dock = DockStyle.Fill : Controls.Add(Grid)
@@ -253,11 +209,6 @@ Namespace DevExpress.XtraGrid
         Public Sub ShowSplitView()
             _split = True
         End Sub
-        Public Sub HideSplitView()
-            _split = False
-        End Sub
-        Public Property SynchronizeFocusedRow As DefaultBoolean
-        Public Property SynchronizeScrolling As DefaultBoolean
     End Class
 
     Public Enum ColumnFilterMode
@@ -272,15 +223,8 @@ Namespace DevExpress.XtraGrid
 
     Partial Public Class GridFormatRule
         Public Property Column As GridColumn
-        Public Property ColumnApplyTo As GridColumn
-        Public Property ApplyToRow As Boolean
         Public Property Name As String
-        Public Property Rule As Object
         Public Property Enabled As Boolean = True
-    End Class
-
-    Partial Public Class GridFormatRuleCollection
-        Inherits List(Of GridFormatRule)
     End Class
 
     Partial Public Class StyleFormatCondition
@@ -288,13 +232,7 @@ Namespace DevExpress.XtraGrid
         Public Property Condition As Integer
         Public Property Value1 As Object
         Public Property Value2 As Object
-        Public Property Expression As String
-        Public Property ApplyToRow As Boolean
         Public ReadOnly Property Appearance As New AppearanceObject
-    End Class
-
-    Partial Public Class StyleFormatConditionCollection
-        Inherits List(Of StyleFormatCondition)
     End Class
 
     Partial Public Class GridSummaryItem
@@ -375,7 +313,6 @@ Namespace DevExpress.Data
     End Enum
 
     Public Enum UnboundColumnType
-        Bound = 0
         [Integer] = 1
         [Decimal] = 2
         DateTime = 3
@@ -409,9 +346,7 @@ Namespace DevExpress.Data
     Partial Public Class CustomSummaryEventArgs
         Inherits EventArgs
         Public Property Item As Object
-        Public Property TotalValue As Object
         Public Property FieldValue As Object
-        Public Property SummaryProcess As Integer
         Public Property RowHandle As Integer
     End Class
 End Namespace
@@ -427,27 +362,16 @@ Namespace DevExpress.XtraGrid.Columns
     Partial Public Class OptionsColumn
         Public Property AllowEdit As Boolean = True
         Public Property [ReadOnly] As Boolean
-        Public Property AllowFocus As Boolean = True
         Public Property AllowMerge As DefaultBoolean = DefaultBoolean.Default
         Public Property AllowSort As DefaultBoolean = DefaultBoolean.Default
-        Public Property AllowGroup As DefaultBoolean = DefaultBoolean.Default
-        Public Property AllowMove As Boolean = True
-        Public Property AllowSize As Boolean = True
-        Public Property AllowShowHide As Boolean = True
         Public Property ShowCaption As Boolean = True
         Public Property ShowInCustomizationForm As Boolean = True
-        Public Property FixedWidth As Boolean
         Public Property TabStop As Boolean = True
-        Public Property ShowInExpressionEditor As Boolean = True
-        Public Property Printable As DefaultBoolean = DefaultBoolean.Default
         Public Property AllowCellMerge As DefaultBoolean = DefaultBoolean.Default
     End Class
 
     Partial Public Class OptionsColumnFilter
         Public Property AllowFilter As Boolean = True
-        Public Property AllowAutoFilter As Boolean = True
-        Public Property FilterPopupMode As Integer
-        Public Property AutoFilterCondition As Integer
     End Class
 
     ''' <summary>A column of a grid view: the field it shows, caption, visibility, order, width and cell editor.</summary>
@@ -475,16 +399,11 @@ Namespace DevExpress.XtraGrid.Columns
         Public Property SortIndex As Integer = -1
         Public Property SortOrder As Data.ColumnSortOrder
         Public Property SortMode As Integer
-        Public Property GroupInterval As Integer
         Public Property FilterMode As ColumnFilterMode
-        Public Property UnboundType As Data.UnboundColumnType
-        Public Property UnboundExpression As String
-        Public Property ShowUnboundExpressionMenu As Boolean
         Public Property ImageIndex As Integer = -1
         Public Property Image As Image
         Public Property ImageAlignment As StringAlignment
         Public Property FilterInfo As Object
-        Public Property ColVIndex As Integer
         Public ReadOnly Property OptionsColumn As New OptionsColumn
         Public ReadOnly Property OptionsFilter As New OptionsColumnFilter
         Public ReadOnly Property AppearanceCell As New AppearanceObject
@@ -558,19 +477,7 @@ Namespace DevExpress.XtraGrid.Columns
             End Set
         End Property
 
-        Public ReadOnly Property RealColumnEdit As RepositoryItem
-            Get
-                Return If(_columnEdit, New RepositoryItemTextEdit)
-            End Get
-        End Property
-
         Public Property ColumnType As Type = GetType(Object)
-
-        Public ReadOnly Property AbsoluteIndex As Integer
-            Get
-                Return If(View Is Nothing, -1, View.Columns.IndexOf(Me))
-            End Get
-        End Property
 
         Public ReadOnly Property IsVisible As Boolean
             Get
@@ -605,10 +512,6 @@ Namespace DevExpress.XtraGrid.Columns
 
         Public Sub BestFit()
             Width = GetBestWidth()
-        End Sub
-
-        Public Sub ClearFilter()
-            FilterInfo = Nothing
         End Sub
 
         Public Overrides Function ToString() As String
@@ -658,17 +561,6 @@ Namespace DevExpress.XtraGrid.Columns
             Return c
         End Function
 
-        Public Function AddVisible(fieldName As String) As GridColumn
-            Return AddVisible(fieldName, "")
-        End Function
-
-        Public Function AddVisible(fieldName As String, caption As String) As GridColumn
-            Dim c = AddField(fieldName)
-            c.Caption = caption
-            c.VisibleIndex = Me.Where(Function(x) x.Visible).Count() - 1
-            Return c
-        End Function
-
         Public Sub AddRange(columns As GridColumn())
             For Each c In columns
                 Add(c)
@@ -695,18 +587,12 @@ Namespace DevExpress.XtraGrid.Columns
 
     Partial Public Class LayoutViewColumn
         Inherits GridColumn
-        Public ReadOnly Property LayoutViewField As New Object
-        Public ReadOnly Property OptionsField As New LayoutViewFieldOptions
     End Class
 
     Partial Public Class LayoutViewFieldOptions
-        Public Property SortFilterButtonShowMode As Integer
         Public Property ShowCaption As Boolean = True
     End Class
 
-    Partial Public Class TileViewColumn
-        Inherits GridColumn
-    End Class
 End Namespace
 
 Namespace DevExpress.XtraGrid.Views.Base
@@ -719,16 +605,11 @@ Namespace DevExpress.XtraGrid.Views.Base
 
     Public Enum ShowFilterPanelMode
         [Default] = 0
-        ShowAlways = 1
         Never = 2
     End Enum
 
     Public Enum ShowButtonModeEnum
         [Default] = 0
-        ShowAlways = 1
-        ShowForFocusedCell = 2
-        ShowForFocusedRow = 3
-        ShowOnlyInEditor = 4
     End Enum
 
     Partial Public Class ColumnViewOptionsBehavior
@@ -737,46 +618,19 @@ Namespace DevExpress.XtraGrid.Views.Base
         Public Property AutoPopulateColumns As Boolean = True
         Public Property AllowAddRows As DefaultBoolean = DefaultBoolean.Default
         Public Property AllowDeleteRows As DefaultBoolean = DefaultBoolean.Default
-        Public Property AutoSelectAllInEditor As Boolean = True
-        Public Property EditorShowMode As Integer
-        Public Property FocusLeaveOnTab As Boolean
-        Public Property AllowIncrementalSearch As Boolean
-        Public Property CopyToClipboardWithColumnHeaders As Boolean = True
         Public Property ScrollVisibility As ScrollVisibility = ScrollVisibility.Auto
-        Public Property AutoFocusNewCard As Boolean
-        Public Property AllowPixelScrolling As DefaultBoolean
         Public Property AllowFixedGroups As DefaultBoolean
         Public Property AutoExpandAllGroups As Boolean
-        Public Property AllowPartialGroups As DefaultBoolean
-        Public Property AllowValidationErrors As Boolean
-        Public Property AlignGroupSummaryInGroupRow As DefaultBoolean
         Public Property EditingMode As Grid.GridEditingMode
-        Public Property KeepFocusedRowOnUpdate As Boolean = True
-        Public Property AllowSortAnimation As DefaultBoolean
-        Public Property AllowRuntimeCustomization As Boolean = True
-        Public Property AllowSwitchViewModes As Boolean = True
-        Public Property AllowExpandCollapse As Boolean = True
-        Public Property Sizeable As Boolean = True
-        Public Property AutoHorzWidth As Boolean
-        Public Property AutoCalcPreviewLineCount As Boolean
-        Public Property ImmediateUpdateRowPosition As Boolean = True
-        Public Property SmartVertScrollBar As Boolean = True
     End Class
 
     Partial Public Class ColumnViewOptionsSelection
         Public Property MultiSelect As Boolean
         Public Property MultiSelectMode As Grid.GridMultiSelectMode
         Public Property EnableAppearanceFocusedRow As Boolean = True
-        Public Property EnableAppearanceFocusedCell As Boolean = True
-        Public Property EnableAppearanceHideSelection As Boolean = True
         Public Property ShowCheckBoxSelectorInColumnHeader As DefaultBoolean
         Public Property ShowCheckBoxSelectorInGroupRow As DefaultBoolean
-        Public Property ShowCheckBoxSelectorInPrintExport As DefaultBoolean
         Public Property CheckBoxSelectorColumnWidth As Integer
-        Public Property CheckBoxSelectorField As String
-        Public Property UseIndicatorForSelection As Boolean = True
-        Public Property InvertSelection As Boolean
-        Public Property ResetSelectionClickOutsideCheckboxSelector As Boolean
         Public Property ShowCheckBoxSelectorChangesSelectionNavigation As Boolean
     End Class
 
@@ -785,63 +639,29 @@ Namespace DevExpress.XtraGrid.Views.Base
         Public Property AllowFindPanel As Boolean = True
         Public Property ClearFindOnClose As Boolean = True
         Public Property FindMode As XtraEditors.FindMode
-        Public Property FindFilterColumns As String = "*"
-        Public Property HighlightFindResults As Boolean = True
-        Public Property ShowCloseButton As Boolean = True
-        Public Property ShowFindButton As Boolean = True
-        Public Property ShowClearButton As Boolean = True
-        Public Property FindDelay As Integer = 1000
-        Public Property FindNullPrompt As String
-        Public Property SearchInPreview As Boolean
         Public Property Behavior As Integer
         Public Property Condition As Integer
     End Class
 
     Partial Public Class ColumnViewOptionsView
         Public Property ShowFilterPanelMode As ShowFilterPanelMode
-        Public Property ShowButtonMode As ShowButtonModeEnum
-        Public Property ShowViewCaption As Boolean
         Public Property AnimationType As Integer
     End Class
 
     Partial Public Class ColumnViewOptionsFilter
         Public Property AllowFilterEditor As Boolean = True
-        Public Property AllowMRUFilterList As Boolean = True
-        Public Property AllowColumnMRUFilterList As Boolean = True
-        Public Property ShowAllTableValuesInFilterPopup As Boolean
-        Public Property DefaultFilterEditorView As Integer
     End Class
 
     Partial Public Class ColumnViewOptionsMenu
         Public Property EnableColumnMenu As Boolean = True
         Public Property EnableFooterMenu As Boolean = True
-        Public Property EnableGroupPanelMenu As Boolean = True
-        Public Property ShowAutoFilterRowItem As Boolean = True
         Public Property ShowGroupSortSummaryItems As Boolean = True
         Public Property ShowGroupSummaryEditorItem As Boolean
-        Public Property ShowDateTimeGroupIntervalItems As Boolean = True
-        Public Property ShowAddNewSummaryItem As DefaultBoolean
-        Public Property ShowSplitItem As Boolean = True
-        Public Property ShowConditionalFormattingItem As Boolean
     End Class
 
     Partial Public Class ViewPrintOptionsBase
         Public Property UsePrintStyles As Boolean = True
-        Public Property AutoWidth As Boolean = True
-        Public Property PrintHeader As Boolean = True
-        Public Property PrintFooter As Boolean = True
-        Public Property PrintGroupFooter As Boolean = True
-        Public Property PrintHorzLines As Boolean = True
-        Public Property PrintVertLines As Boolean = True
-        Public Property PrintSelectedRowsOnly As Boolean
-        Public Property PrintDetails As Boolean
-        Public Property ExpandAllDetails As Boolean
-        Public Property EnableAppearanceEvenRow As Boolean
-        Public Property EnableAppearanceOddRow As Boolean
         Public Property PrintCardCaption As Boolean = True
-        Public Property PrintBandHeader As Boolean = True
-        Public Property PrintPreview As Boolean
-        Public Property AllowMultilineHeaders As Boolean
     End Class
 
     Partial Public Class ViewAppearances
@@ -861,74 +681,14 @@ Namespace DevExpress.XtraGrid.Views.Base
                 Return Get_("HeaderPanel")
             End Get
         End Property
-        Public ReadOnly Property BandPanel As AppearanceObject
-            Get
-                Return Get_("BandPanel")
-            End Get
-        End Property
-        Public ReadOnly Property GroupRow As AppearanceObject
-            Get
-                Return Get_("GroupRow")
-            End Get
-        End Property
-        Public ReadOnly Property GroupPanel As AppearanceObject
-            Get
-                Return Get_("GroupPanel")
-            End Get
-        End Property
         Public ReadOnly Property FocusedRow As AppearanceObject
             Get
                 Return Get_("FocusedRow")
             End Get
         End Property
-        Public ReadOnly Property FocusedCell As AppearanceObject
-            Get
-                Return Get_("FocusedCell")
-            End Get
-        End Property
-        Public ReadOnly Property SelectedRow As AppearanceObject
-            Get
-                Return Get_("SelectedRow")
-            End Get
-        End Property
-        Public ReadOnly Property HideSelectionRow As AppearanceObject
-            Get
-                Return Get_("HideSelectionRow")
-            End Get
-        End Property
-        Public ReadOnly Property EvenRow As AppearanceObject
-            Get
-                Return Get_("EvenRow")
-            End Get
-        End Property
-        Public ReadOnly Property OddRow As AppearanceObject
-            Get
-                Return Get_("OddRow")
-            End Get
-        End Property
-        Public ReadOnly Property FooterPanel As AppearanceObject
-            Get
-                Return Get_("FooterPanel")
-            End Get
-        End Property
-        Public ReadOnly Property GroupFooter As AppearanceObject
-            Get
-                Return Get_("GroupFooter")
-            End Get
-        End Property
         Public ReadOnly Property Empty As AppearanceObject
             Get
                 Return Get_("Empty")
-            End Get
-        End Property
-        Public ReadOnly Property ViewCaption As AppearanceObject
-            Get
-                Return Get_("ViewCaption")
-            End Get
-        End Property
-        Public ReadOnly Property Preview As AppearanceObject
-            Get
-                Return Get_("Preview")
             End Get
         End Property
         Public ReadOnly Property FieldValue As AppearanceObject
@@ -946,26 +706,6 @@ Namespace DevExpress.XtraGrid.Views.Base
                 Return Get_("Card")
             End Get
         End Property
-        Public ReadOnly Property CardCaption As AppearanceObject
-            Get
-                Return Get_("CardCaption")
-            End Get
-        End Property
-        Public ReadOnly Property FocusedCardCaption As AppearanceObject
-            Get
-                Return Get_("FocusedCardCaption")
-            End Get
-        End Property
-        Public ReadOnly Property ItemNormal As AppearanceObject
-            Get
-                Return Get_("ItemNormal")
-            End Get
-        End Property
-        Public ReadOnly Property ItemDescriptionNormal As AppearanceObject
-            Get
-                Return Get_("ItemDescriptionNormal")
-            End Get
-        End Property
     End Class
 
     ''' <summary>Base of all views: layout save/restore, update batching, print, events shared by views.</summary>
@@ -977,40 +717,16 @@ Namespace DevExpress.XtraGrid.Views.Base
         Public Property Name As String = String.Empty
         Public Property GridControl As GridControl
         Public Property BorderStyle As XtraEditors.Controls.BorderStyles
-        Public Property ViewCaption As String
         Public Property Tag As Object
-        Public Property DetailHeight As Integer
-        Public Property LevelName As String
-        Public Property ParentView As BaseView
-        Public Property SourceRow As Object
         Public ReadOnly Property OptionsLayout As New OptionsLayoutGrid
         Public ReadOnly Property Appearance As New ViewAppearances
-        Public ReadOnly Property AppearancePrint As New ViewAppearances
-        Public ReadOnly Property PaintAppearance As New ViewAppearances
 
         Public Event Click As EventHandler
         Public Event DoubleClick As EventHandler
         Public Event KeyDown As KeyEventHandler
-        Public Event KeyUp As KeyEventHandler
         Public Event MouseDown As MouseEventHandler
         Public Event MouseUp As MouseEventHandler
-        Public Event MouseMove As MouseEventHandler
-        Public Event DataSourceChanged As EventHandler
         Public Event Layout As EventHandler
-        Public Event GotFocus As EventHandler
-        Public Event LostFocus As EventHandler
-
-        Public ReadOnly Property IsDetailView As Boolean
-            Get
-                Return ParentView IsNot Nothing
-            End Get
-        End Property
-
-        Public ReadOnly Property IsLoading As Boolean
-            Get
-                Return False
-            End Get
-        End Property
 
         Public ReadOnly Property IsUpdating As Boolean
             Get
@@ -1044,7 +760,6 @@ Namespace DevExpress.XtraGrid.Views.Base
 
         Friend Overridable Sub OnDataSourceChanged()
             RefreshData()
-            RaiseEvent DataSourceChanged(Me, EventArgs.Empty)
         End Sub
 
         Public Sub BeginUpdate()
@@ -1068,14 +783,6 @@ Namespace DevExpress.XtraGrid.Views.Base
             EndUpdate()
         End Sub
 
-        Public Sub BeginSort()
-            BeginUpdate()
-        End Sub
-
-        Public Sub EndSort()
-            EndUpdate()
-        End Sub
-
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit
             _updateLevel += 1
         End Sub
@@ -1086,10 +793,6 @@ Namespace DevExpress.XtraGrid.Views.Base
 
         Public Sub Invalidate()
             GridControl?.Table.Invalidate()
-        End Sub
-
-        Public Sub InvalidateRows()
-            Invalidate()
         End Sub
 
         Public Sub Focus()
@@ -1164,35 +867,9 @@ Namespace DevExpress.XtraGrid.Views.Base
             File.WriteAllLines(path, GetTextLines(separator))
         End Sub
 
-        Public Sub ExportToXlsx(path As String)
-            ExportToText(path, vbTab)
-        End Sub
-        Public Sub ExportToXls(path As String)
-            ExportToText(path, vbTab)
-        End Sub
-        Public Sub ExportToCsv(path As String)
-            ExportToText(path, ",")
-        End Sub
-        Public Sub ExportToPdf(path As String)
-            ExportToText(path, vbTab)
-        End Sub
-
-        Public Sub ExportToHtml(path As String)
-            Dim sb As New System.Text.StringBuilder("<html><body><table border=""1"">")
-            For Each l In GetTextLines(vbTab)
-                sb.Append("<tr><td>").Append(String.Join("</td><td>", l.Split(CChar(vbTab)).Select(Function(s) Net.WebUtility.HtmlEncode(s)))).Append("</td></tr>")
-            Next
-            sb.Append("</table></body></html>")
-            File.WriteAllText(path, sb.ToString())
-        End Sub
-
         Public Sub ShowPrintPreview()
             Dim link As New XtraPrinting.PrintableComponentLink With {.Component = GridControl}
             link.ShowPreviewDialog()
-        End Sub
-
-        Public Sub ShowRibbonPrintPreview()
-            ShowPrintPreview()
         End Sub
 
         Public Sub Print()
@@ -1316,12 +993,7 @@ Namespace DevExpress.XtraGrid.Views.Base
         Public Property Column As GridColumn
         Public Property Value As Object
         Public Property DisplayText As String
-        Public Property ListSourceRowIndex As Integer
-        Public Property GroupRowHandle As Integer
-        Public Property IsForGroupRow As Boolean
     End Class
-
-    Public Delegate Sub CustomColumnDisplayTextEventHandler(sender As Object, e As CustomColumnDisplayTextEventArgs)
 
     ''' <summary>Arguments of custom-draw events: the row, its appearance and the drawing surface.</summary>
     Partial Public Class RowObjectCustomDrawEventArgs
@@ -1340,8 +1012,6 @@ Namespace DevExpress.XtraGrid.Views.Base
         Public ReadOnly Property Info As Object
         Public Property Handled As Boolean
         Public Property Bounds As Rectangle
-        Public Sub DefaultDraw()
-        End Sub
     End Class
 
     Public Delegate Sub RowObjectCustomDrawEventHandler(sender As Object, e As RowObjectCustomDrawEventArgs)
@@ -1362,8 +1032,6 @@ Namespace DevExpress.XtraGrid.Views.Base
             End Get
         End Property
     End Class
-
-    Public Delegate Sub RowCellCustomDrawEventHandler(sender As Object, e As RowCellCustomDrawEventArgs)
 
     Partial Public Class CustomRowCellEditEventArgs
         Inherits EventArgs
@@ -1414,34 +1082,17 @@ Namespace DevExpress.XtraGrid.Views.Base
         Public ReadOnly Property OptionsFilter As New ColumnViewOptionsFilter
         Public ReadOnly Property OptionsMenu As New ColumnViewOptionsMenu
         Public ReadOnly Property OptionsPrint As New ViewPrintOptionsBase
-        Public ReadOnly Property FormatRules As New GridFormatRuleCollection
-        Public ReadOnly Property FormatConditions As New StyleFormatConditionCollection
-        Public ReadOnly Property SortInfo As New List(Of GridColumn)
         Public Property ActiveFilterString As String = String.Empty
-        Public Property ActiveFilterEnabled As Boolean = True
         Public Property Images As Object
-        Public Property NewItemRowText As String
 
         Public Event FocusedRowChanged As FocusedRowChangedEventHandler
-        Public Event FocusedRowObjectChanged As EventHandler(Of FocusedRowObjectChangedEventArgs)
         Public Event FocusedColumnChanged As FocusedColumnChangedEventHandler
         Public Event SelectionChanged As Data.SelectionChangedEventHandler
         Public Event CellValueChanged As CellValueChangedEventHandler
         Public Event CellValueChanging As CellValueChangedEventHandler
-        Public Event ValidateRow As EventHandler(Of ValidateRowEventArgs)
-        Public Event ValidatingEditor As EventHandler(Of BaseContainerValidateEditorEventArgs)
         Public Event ShowingEditor As CancelEventHandler
-        Public Event ShownEditor As EventHandler
-        Public Event HiddenEditor As EventHandler
-        Public Event CustomColumnDisplayText As CustomColumnDisplayTextEventHandler
-        Public Event CustomRowCellEdit As CustomRowCellEditEventHandler
         Public Event CustomRowCellEditForEditing As CustomRowCellEditEventHandler
-        Public Event InitNewRow As EventHandler(Of RowEventArgs)
-        Public Event RowUpdated As EventHandler(Of RowEventArgs)
-        Public Event ColumnFilterChanged As EventHandler
-        Public Event ColumnPositionChanged As EventHandler
         Public Event ColumnWidthChanged As EventHandler
-        Public Event DataSourceRowsChanged As EventHandler
 
         Public Overridable ReadOnly Property Editable As Boolean
             Get
@@ -1549,8 +1200,6 @@ Namespace DevExpress.XtraGrid.Views.Base
             End Get
         End Property
 
-        Public ReadOnly Property DataController As New DataControllerStandIn(Me)
-
         Public Overrides Function GetRow(rowHandle As Integer) As Object
             If rowHandle < 0 OrElse rowHandle >= _rows.Count Then Return Nothing
             Return _rows(rowHandle)
@@ -1566,34 +1215,8 @@ Namespace DevExpress.XtraGrid.Views.Base
             Return GetRow(_focusedRowHandle)
         End Function
 
-        Public Function GetFocusedDataRow() As DataRow
-            Return GetDataRow(_focusedRowHandle)
-        End Function
-
-        Public Function GetRowHandle(dataSourceIndex As Integer) As Integer
-            Return dataSourceIndex
-        End Function
-
-        Public Function GetDataSourceRowIndex(rowHandle As Integer) As Integer
-            Dim r = GetRow(rowHandle)
-            If r Is Nothing Then Return -1
-            Return ListOf(DataSource, GridControl?.DataMember).IndexOf(r)
-        End Function
-
         Public Function IsValidRowHandle(rowHandle As Integer) As Boolean
             Return rowHandle >= 0 AndAlso rowHandle < _rows.Count
-        End Function
-
-        Public Function IsDataRow(rowHandle As Integer) As Boolean
-            Return IsValidRowHandle(rowHandle)
-        End Function
-
-        Public Function IsGroupRow(rowHandle As Integer) As Boolean
-            Return rowHandle < 0 AndAlso rowHandle <> Global.DevExpress.XtraGrid.GridControl.InvalidRowHandle AndAlso rowHandle <> Global.DevExpress.XtraGrid.GridControl.NewItemRowHandle
-        End Function
-
-        Public Function IsNewItemRow(rowHandle As Integer) As Boolean
-            Return rowHandle = Global.DevExpress.XtraGrid.GridControl.NewItemRowHandle
         End Function
 
         Friend Shared Function GetCellValue(row As Object, fieldName As String) As Object
@@ -1616,16 +1239,9 @@ Namespace DevExpress.XtraGrid.Views.Base
             Return GetCellValue(GetRow(rowHandle), fieldName)
         End Function
 
-        Public Function GetListSourceRowCellValue(listSourceRowIndex As Integer, fieldName As String) As Object
-            Return GetCellValue(ListOf(DataSource, GridControl?.DataMember)(listSourceRowIndex), fieldName)
-        End Function
-
         Public Function GetRowCellDisplayText(rowHandle As Integer, column As GridColumn) As String
             Dim v = GetRowCellValue(rowHandle, column)
-            Dim e As New CustomColumnDisplayTextEventArgs With {.Column = column, .Value = v, .ListSourceRowIndex = rowHandle,
-                .DisplayText = If(column.ColumnEdit IsNot Nothing, column.ColumnEdit.FormatValue(v), column.DisplayFormat.GetDisplayText(v))}
-            RaiseEvent CustomColumnDisplayText(Me, e)
-            Return e.DisplayText
+            Return If(column.ColumnEdit IsNot Nothing, column.ColumnEdit.FormatValue(v), column.DisplayFormat.GetDisplayText(v))
         End Function
 
         Public Function GetRowCellDisplayText(rowHandle As Integer, fieldName As String) As String
@@ -1651,45 +1267,12 @@ Namespace DevExpress.XtraGrid.Views.Base
             GridControl?.Table.Invalidate()
         End Sub
 
-        Public Sub SetFocusedRowCellValue(fieldName As String, value As Object)
-            SetRowCellValue(_focusedRowHandle, fieldName, value)
-        End Sub
-
-        Public Sub SetFocusedRowCellValue(column As GridColumn, value As Object)
-            SetRowCellValue(_focusedRowHandle, column, value)
-        End Sub
-
-        Public Function GetFocusedRowCellValue(fieldName As String) As Object
-            Return GetRowCellValue(_focusedRowHandle, fieldName)
-        End Function
-
-        Public Function GetFocusedRowCellValue(column As GridColumn) As Object
-            Return GetRowCellValue(_focusedRowHandle, column)
-        End Function
-
-        Public Function GetFocusedRowCellDisplayText(column As GridColumn) As String
-            Return GetRowCellDisplayText(_focusedRowHandle, column)
-        End Function
-
-        Public Function GetFocusedDisplayText() As String
-            Return If(_focusedColumn Is Nothing, String.Empty, GetRowCellDisplayText(_focusedRowHandle, _focusedColumn))
-        End Function
-
         Public Property FocusedValue As Object
             Get
                 Return GetRowCellValue(_focusedRowHandle, _focusedColumn)
             End Get
             Set(value As Object)
                 SetRowCellValue(_focusedRowHandle, _focusedColumn, value)
-            End Set
-        End Property
-
-        Public Property EditingValue As Object
-            Get
-                Return FocusedValue
-            End Get
-            Set(value As Object)
-                FocusedValue = value
             End Set
         End Property
 
@@ -1703,7 +1286,6 @@ Namespace DevExpress.XtraGrid.Views.Base
                 _focusedRowHandle = value
                 SyncTableToFocus()
                 RaiseEvent FocusedRowChanged(Me, New FocusedRowChangedEventArgs(prev, value))
-                RaiseEvent FocusedRowObjectChanged(Me, New FocusedRowObjectChangedEventArgs(prev, value, GetRow(value)))
             End Set
         End Property
 
@@ -1716,12 +1298,6 @@ Namespace DevExpress.XtraGrid.Views.Base
                 _focusedColumn = value
                 If prev IsNot value Then RaiseEvent FocusedColumnChanged(Me, New FocusedColumnChangedEventArgs(prev, value))
             End Set
-        End Property
-
-        Public ReadOnly Property SelectedRowsCount As Integer
-            Get
-                Return GetSelectedRows().Length
-            End Get
         End Property
 
         ''' <summary>Handles of the selected rows; with single selection, the focused row.</summary>
@@ -1742,13 +1318,6 @@ Namespace DevExpress.XtraGrid.Views.Base
             If Not _selected.Contains(rowHandle) Then _selected.Add(rowHandle)
             SyncTableSelection()
             RaiseEvent SelectionChanged(Me, New Data.SelectionChangedEventArgs(CollectionChangeAction.Add, rowHandle))
-        End Sub
-
-        Public Sub UnselectRow(rowHandle As Integer)
-            If _selected.Remove(rowHandle) Then
-                SyncTableSelection()
-                RaiseEvent SelectionChanged(Me, New Data.SelectionChangedEventArgs(CollectionChangeAction.Remove, rowHandle))
-            End If
         End Sub
 
         Public Sub SelectRange(startRowHandle As Integer, endRowHandle As Integer)
@@ -1772,26 +1341,9 @@ Namespace DevExpress.XtraGrid.Views.Base
         Public Sub MoveFirst()
             If RowCount > 0 Then FocusedRowHandle = 0
         End Sub
-        Public Sub MoveLast()
-            If RowCount > 0 Then FocusedRowHandle = RowCount - 1
-        End Sub
         Public Sub MoveNext()
             If _focusedRowHandle < RowCount - 1 Then FocusedRowHandle = _focusedRowHandle + 1
         End Sub
-        Public Sub MovePrev()
-            If _focusedRowHandle > 0 Then FocusedRowHandle = _focusedRowHandle - 1
-        End Sub
-
-        Public Sub MakeRowVisible(rowHandle As Integer)
-            SyncTableToFocus()
-        End Sub
-
-        Public Function LocateByValue(fieldName As String, value As Object) As Integer
-            For h = 0 To RowCount - 1
-                If Object.Equals(GetRowCellValue(h, fieldName), value) Then Return h
-            Next
-            Return Global.DevExpress.XtraGrid.GridControl.InvalidRowHandle
-        End Function
 
         Public Function FindRow(row As Object) As Integer
             Return _rows.IndexOf(row)
@@ -1809,81 +1361,21 @@ Namespace DevExpress.XtraGrid.Views.Base
             RefreshData()
         End Sub
 
-        Public Sub DeleteSelectedRows()
-            For Each h In GetSelectedRows().OrderByDescending(Function(x) x)
-                DeleteRow(h)
-            Next
-        End Sub
-
         Public Sub AddNewRow()
             Dim l = ListOf(DataSource, GridControl?.DataMember)
             If TypeOf l Is IBindingList AndAlso CType(l, IBindingList).AllowNew Then
                 CType(l, IBindingList).AddNew()
                 RefreshData()
                 FocusedRowHandle = RowCount - 1
-                RaiseEvent InitNewRow(Me, New RowEventArgs(FocusedRowHandle))
             End If
         End Sub
-
-        Public Sub RefreshRow(rowHandle As Integer)
-            GridControl?.Table.InvalidateRow(Math.Max(0, rowHandle))
-        End Sub
-
-        Public Function PostEditor() As Boolean
-            GridControl?.Table.EndEdit()
-            Return True
-        End Function
-
-        Public Function UpdateCurrentRow() As Boolean
-            PostEditor()
-            RaiseEvent RowUpdated(Me, New RowEventArgs(_focusedRowHandle))
-            Return True
-        End Function
-
-        Public Sub CloseEditor()
-            PostEditor()
-        End Sub
-
-        Public Sub ShowEditor()
-            Dim e As New CancelEventArgs
-            RaiseEvent ShowingEditor(Me, e)
-            If Not e.Cancel Then GridControl?.Table.BeginEdit(True) : RaiseEvent ShownEditor(Me, EventArgs.Empty)
-        End Sub
-
-        Public Sub HideEditor()
-            GridControl?.Table.EndEdit()
-            RaiseEvent HiddenEditor(Me, EventArgs.Empty)
-        End Sub
-
-        Public Sub CancelUpdateCurrentRow()
-            GridControl?.Table.CancelEdit()
-        End Sub
-
-        Public ReadOnly Property ActiveEditor As XtraEditors.BaseEdit
-            Get
-                Return Nothing
-            End Get
-        End Property
-
-        Public ReadOnly Property IsEditing As Boolean
-            Get
-                Return GridControl IsNot Nothing AndAlso GridControl.Table.IsCurrentCellInEditMode
-            End Get
-        End Property
 
         Public Sub ClearColumnsFilter()
             ActiveFilterString = String.Empty
             For Each c In Columns
                 c.FilterInfo = Nothing
             Next
-            RaiseEvent ColumnFilterChanged(Me, EventArgs.Empty)
             RefreshData()
-        End Sub
-
-        Public Sub ClearSorting()
-            For Each c In Columns
-                c.SortOrder = Data.ColumnSortOrder.None
-            Next
         End Sub
 
         Public Sub BestFitColumns()
@@ -1919,10 +1411,6 @@ Namespace DevExpress.XtraGrid.Views.Base
             _findVisible = False
             If OptionsFind.ClearFindOnClose Then FindFilterText = ""
             If _findBox IsNot Nothing Then _findBox.Visible = False
-        End Sub
-
-        Public Sub ApplyFindFilter(text As String)
-            FindFilterText = text
         End Sub
 
         Private _findBox As TextBox
@@ -2024,7 +1512,6 @@ Namespace DevExpress.XtraGrid.Views.Base
                 Dim gc = TryCast(dc.Tag, GridColumn)
                 If gc IsNot Nothing Then gc.VisibleIndexSilent = dc.DisplayIndex
             Next
-            RaiseEvent ColumnPositionChanged(c, EventArgs.Empty)
         End Sub
 
         Friend Overrides Sub OnTableColumnWidth(col As DataGridViewColumn)
@@ -2033,13 +1520,6 @@ Namespace DevExpress.XtraGrid.Views.Base
             c.Width = col.Width
             RaiseEvent ColumnWidthChanged(c, EventArgs.Empty)
         End Sub
-
-        Friend Function RaiseCustomRowCellEdit(rowHandle As Integer, column As GridColumn) As RepositoryItem
-            Dim e As New CustomRowCellEditEventArgs(rowHandle, column, column.ColumnEdit)
-            RaiseEvent CustomRowCellEdit(Me, e)
-            RaiseEvent CustomRowCellEditForEditing(Me, e)
-            Return e.RepositoryItem
-        End Function
 
         ' ---- layout ----
         Public Overrides Function GetLayoutXml() As XElement
@@ -2123,16 +1603,6 @@ Namespace DevExpress.XtraGrid.Views.Base
         Public Sub New(view As ColumnView)
             _view = view
         End Sub
-        Public ReadOnly Property ListSourceRowCount As Integer
-            Get
-                Return ColumnView.ListOf(_view.DataSource, _view.GridControl?.DataMember).Count
-            End Get
-        End Property
-        Public ReadOnly Property ListSource As IList
-            Get
-                Return ColumnView.ListOf(_view.DataSource, _view.GridControl?.DataMember)
-            End Get
-        End Property
         Public Function GetRow(rowHandle As Integer) As Object
             Return _view.GetRow(rowHandle)
         End Function
@@ -2152,8 +1622,6 @@ End Namespace
 Namespace DevExpress.XtraGrid
     Partial Public Class GridControl
         Public Const InvalidRowHandle As Integer = Integer.MinValue
-        Public Const NewItemRowHandle As Integer = Integer.MinValue + 1
-        Public Const AutoFilterRowHandle As Integer = Integer.MinValue + 2
     End Class
 End Namespace
 

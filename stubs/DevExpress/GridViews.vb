@@ -16,7 +16,6 @@ Namespace DevExpress.XtraGrid.Views.Grid
         Column = 2
         Group = 3
         Row = 4
-        AutoFilter = 5
         Header = 6
     End Enum
 
@@ -28,17 +27,12 @@ Namespace DevExpress.XtraGrid.Views.Grid
 
     Public Enum GridEditingMode
         [Default] = 0
-        Inplace = 1
         EditForm = 2
-        EditFormInplace = 3
-        EditFormInplaceHideCurrentRow = 4
     End Enum
 
     Public Enum DrawFocusRectStyle
         None = 0
         CellFocus = 1
-        RowFocus = 2
-        RowFullFocus = 3
     End Enum
 
     Public Enum NewItemRowPosition
@@ -56,16 +50,10 @@ Namespace DevExpress.XtraGrid.Views.Grid
 
     Public Enum ShowButtonModeEnum
         [Default] = 0
-        ShowAlways = 1
-        ShowForFocusedCell = 2
-        ShowForFocusedRow = 3
-        ShowOnlyInEditor = 4
     End Enum
 
     Partial Public Class GridOptionsBehavior
         Inherits ColumnViewOptionsBehavior
-        Public Property AllowGroupExpandAnimation As DefaultBoolean
-        Public Property EditFormModifiedAction As EditFormModifiedAction
     End Class
 
     Partial Public Class GridOptionsView
@@ -76,96 +64,20 @@ Namespace DevExpress.XtraGrid.Views.Grid
         Public Property ShowHorizontalLines As DefaultBoolean = DefaultBoolean.Default
         Public Property ShowVerticalLines As DefaultBoolean = DefaultBoolean.Default
         Public Property ShowFooter As Boolean
-        Public Property ShowGroupedColumns As Boolean
         Public Property ShowAutoFilterRow As Boolean
-        Public Property ShowDetailButtons As Boolean = True
-        Public Property ShowPreview As Boolean
         Public Property ShowBands As Boolean = True
         Public Property ColumnAutoWidth As Boolean = True
         Public Property RowAutoHeight As Boolean
         Public Property AllowCellMerge As Boolean
         Public Property AllowHtmlDrawHeaders As Boolean
-        Public Property AllowHtmlDrawGroups As Boolean = True
-        Public Property EnableAppearanceEvenRow As Boolean
-        Public Property EnableAppearanceOddRow As Boolean
         Public Property FocusRectStyle As DrawFocusRectStyle = DrawFocusRectStyle.CellFocus
-        Public Property NewItemRowPosition As NewItemRowPosition
-        Public Property GroupDrawMode As Integer
-        Public Property ShowGroupExpandCollapseButtons As Boolean = True
         Public Property AllowGlyphSkinning As Boolean
-        Public Property HeaderFilterButtonShowMode As Integer
-        Public Property BestFitMaxRowCount As Integer = -1
-        Public Property ColumnHeaderAutoHeight As DefaultBoolean
-        Public Property ShowChildrenInGroupPanel As Boolean
-        Public Property WaitAnimationOptions As Integer
-        Public Property GroupFooterShowMode As Integer
-        Public Property ShowErrorPanel As DefaultBoolean
-    End Class
-
-    Partial Public Class GridOptionsSelection
-        Inherits ColumnViewOptionsSelection
-    End Class
-
-    Partial Public Class GridOptionsEditForm
-        Public Property ShowOnDoubleClick As DefaultBoolean
-        Public Property ShowOnEnterKey As DefaultBoolean
-        Public Property ShowOnF2Key As DefaultBoolean
-        Public Property ActionOnModifiedRowChange As EditFormModifiedAction
-        Public Property FormCaptionFormat As String
-        Public Property EditFormColumnCount As Integer = 3
-        Public Property ShowUpdateCancelPanel As DefaultBoolean
-        Public Property BindingMode As Integer
-        Public Property PopupEditFormWidth As Integer
-    End Class
-
-    Partial Public Class GridOptionsDetail
-        Public Property EnableMasterViewMode As Boolean = True
-        Public Property ShowDetailTabs As Boolean = True
-        Public Property AllowExpandEmptyDetails As Boolean
-        Public Property SmartDetailExpand As Boolean = True
-        Public Property AllowZoomDetail As Boolean = True
-        Public Property EnableDetailToolTip As Boolean
     End Class
 
     Partial Public Class GridOptionsCustomization
-        Public Property AllowColumnMoving As Boolean = True
-        Public Property AllowColumnResizing As Boolean = True
         Public Property AllowFilter As Boolean = True
-        Public Property AllowGroup As Boolean = True
         Public Property AllowSort As Boolean = True
         Public Property AllowQuickHideColumns As Boolean = True
-        Public Property AllowRowSizing As Boolean
-        Public Property AllowBandMoving As Boolean = True
-        Public Property AllowBandResizing As Boolean = True
-        Public Property AllowChangeBandParent As Boolean
-        Public Property AllowChangeColumnParent As Boolean
-        Public Property ShowBandsInCustomizationForm As Boolean = True
-        Public Property CustomizationFormSearchBoxVisible As Boolean
-    End Class
-
-    Partial Public Class GridOptionsHint
-        Public Property ShowCellHints As Boolean = True
-        Public Property ShowColumnHeaderHints As Boolean = True
-        Public Property ShowFooterHints As Boolean = True
-    End Class
-
-    Partial Public Class GridOptionsNavigation
-        Public Property AutoFocusNewRow As Boolean
-        Public Property EnterMoveNextColumn As Boolean
-        Public Property UseTabKey As Boolean = True
-        Public Property AutoMoveRowFocus As Boolean = True
-    End Class
-
-    Partial Public Class GridOptionsPrint
-        Inherits ViewPrintOptionsBase
-    End Class
-
-    Partial Public Class GridOptionsFind
-        Inherits ColumnViewOptionsFind
-    End Class
-
-    Partial Public Class GridOptionsMenu
-        Inherits ColumnViewOptionsMenu
     End Class
 
     ''' <summary>The menu a view shows for a header, row or empty area; its items go into a context menu.</summary>
@@ -235,8 +147,6 @@ Namespace DevExpress.XtraGrid.Views.Grid
         Public ReadOnly Property CellValue As Object
     End Class
 
-    Public Delegate Sub RowCellStyleEventHandler(sender As Object, e As RowCellStyleEventArgs)
-
     Partial Public Class GroupLevelStyleEventArgs
         Inherits EventArgs
         Public Sub New(level As Integer, appearance As AppearanceObject)
@@ -278,7 +188,6 @@ Namespace DevExpress.XtraGrid.Views.Grid
     Partial Public Class CalcRowHeightEventArgs
         Inherits EventArgs
         Public Property RowHandle As Integer
-        Public Property RowHeight As Integer
     End Class
 
     ''' <summary>A table view with grouping, find panel, row styles and column menus.</summary>
@@ -298,42 +207,12 @@ Namespace DevExpress.XtraGrid.Views.Grid
         End Property
         Private ReadOnly _behavior As New GridOptionsBehavior
         Public ReadOnly Property OptionsView As New GridOptionsView
-        Public ReadOnly Property OptionsEditForm As New GridOptionsEditForm
-        Public ReadOnly Property OptionsDetail As New GridOptionsDetail
         Public ReadOnly Property OptionsCustomization As New GridOptionsCustomization
-        Public ReadOnly Property OptionsHint As New GridOptionsHint
-        Public ReadOnly Property OptionsNavigation As New GridOptionsNavigation
-        Public ReadOnly Property GroupSummary As New GridGroupSummaryItemCollection
-        Public Property GroupFormat As String = "{0}: [#image]{1} {2}"
-        Public Property IndicatorWidth As Integer = -1
-        Public Property RowHeight As Integer = -1
-        Public Property ColumnPanelRowHeight As Integer = -1
-        Public Property GroupRowHeight As Integer = -1
-        Public Property PreviewFieldName As String
-        Public Property LevelIndent As Integer = -1
-        Public Property HorzScrollVisibility As ScrollVisibility = ScrollVisibility.Auto
-        Public Property VertScrollVisibility As ScrollVisibility = ScrollVisibility.Auto
-        Public Property FixedLineWidth As Integer = 2
-        Public Property ScrollStyle As Integer
-        Public Property ChildGridLevelName As String
 
         Public Event PopupMenuShowing As PopupMenuShowingEventHandler
         Public Event RowStyle As RowStyleEventHandler
-        Public Event RowCellStyle As RowCellStyleEventHandler
         Public Event GroupLevelStyle As GroupLevelStyleEventHandler
         Public Event CustomDrawGroupRow As RowObjectCustomDrawEventHandler
-        Public Event CustomDrawRowIndicator As RowObjectCustomDrawEventHandler
-        Public Event CustomDrawCell As RowCellCustomDrawEventHandler
-        Public Event CustomDrawColumnHeader As EventHandler
-        Public Event CustomDrawFooterCell As EventHandler
-        Public Event RowClick As EventHandler(Of RowClickEventArgs)
-        Public Event RowCellClick As EventHandler(Of RowCellClickEventArgs)
-        Public Event CalcRowHeight As EventHandler(Of CalcRowHeightEventArgs)
-        Public Event MasterRowExpanded As EventHandler
-        Public Event ColumnFilterChanged2 As EventHandler
-        Public Event CustomSummaryCalculate As EventHandler(Of Data.CustomSummaryEventArgs)
-        Public Event EndGrouping As EventHandler
-        Public Event EndSorting As EventHandler
 
         Friend Overrides ReadOnly Property ShowColumnHeadersCore As Boolean
             Get
@@ -353,28 +232,11 @@ Namespace DevExpress.XtraGrid.Views.Grid
             End Get
         End Property
 
-        Public ReadOnly Property GroupCount As Integer
-            Get
-                Return GroupedColumns.Count
-            End Get
-        End Property
-
-        Public ReadOnly Property SortedColumns As List(Of GridColumn)
-            Get
-                Return Columns.Where(Function(c) c.SortOrder <> Data.ColumnSortOrder.None).ToList()
-            End Get
-        End Property
-
         Public ReadOnly Property VisibleColumns As List(Of GridColumn)
             Get
                 Return Columns.Where(Function(c) c.Visible).OrderBy(Function(c) c.VisibleIndex).ToList()
             End Get
         End Property
-
-        Public Function GetVisibleColumn(visibleIndex As Integer) As GridColumn
-            Dim v = VisibleColumns
-            Return If(visibleIndex >= 0 AndAlso visibleIndex < v.Count, v(visibleIndex), Nothing)
-        End Function
 
         Public Function GetGroupRowValue(rowHandle As Integer) As Object
             Dim c = GroupedColumns.FirstOrDefault()
@@ -385,64 +247,8 @@ Namespace DevExpress.XtraGrid.Views.Grid
             Return GetRowCellValue(rowHandle, column)
         End Function
 
-        Public Function GetGroupRowDisplayText(rowHandle As Integer) As String
-            Return Convert.ToString(GetGroupRowValue(rowHandle))
-        End Function
-
-        Public Function GetRowLevel(rowHandle As Integer) As Integer
-            Return 0
-        End Function
-
-        Public Function GetChildRowCount(rowHandle As Integer) As Integer
-            Return 0
-        End Function
-
-        Public Function GetChildRowHandle(rowHandle As Integer, childIndex As Integer) As Integer
-            Return GridControl.InvalidRowHandle
-        End Function
-
-        Public Function GetParentRowHandle(rowHandle As Integer) As Integer
-            Return GridControl.InvalidRowHandle
-        End Function
-
-        Public Function GetRowExpanded(rowHandle As Integer) As Boolean
-            Return True
-        End Function
-
-        Public Sub SetRowExpanded(rowHandle As Integer, expanded As Boolean)
-        End Sub
-        Public Sub ExpandAllGroups()
-        End Sub
-        Public Sub CollapseAllGroups()
-        End Sub
-        Public Sub ExpandMasterRow(rowHandle As Integer)
-        End Sub
-        Public Sub CollapseAllDetails()
-        End Sub
-        Public Sub ClearGrouping()
-            For Each c In Columns
-                c.GroupIndex = -1
-            Next
-            LayoutChanged()
-        End Sub
-
-        Public Sub SelectCell(rowHandle As Integer, column As GridColumn)
-            SelectRow(rowHandle)
-        End Sub
-
-        Public Function GetSelectedCells() As GridCell()
-            Return GetSelectedRows().SelectMany(Function(h) VisibleColumns.Select(Function(c) New GridCell(h, c))).ToArray()
-        End Function
-
         Public Sub ShowCustomization()
             ShowColumnChooser()
-        End Sub
-
-        Public Sub ColumnsCustomization()
-            ShowColumnChooser()
-        End Sub
-
-        Public Sub HideCustomization()
         End Sub
 
         ''' <summary>A list of the columns with check boxes that show or hide them.</summary>
@@ -460,21 +266,6 @@ Namespace DevExpress.XtraGrid.Views.Grid
                 Next
                 EndUpdate()
             End Using
-        End Sub
-
-        Public Sub ShowEditForm()
-            ShowEditor()
-        End Sub
-
-        Public Sub CloseEditForm()
-            HideEditor()
-        End Sub
-
-        Public Sub ShowFilterEditor(column As GridColumn)
-        End Sub
-
-        Public Sub OptionsLayoutChanged()
-            LayoutChanged()
         End Sub
 
         Public Function CalcHitInfo(pt As Point) As ViewInfo.GridHitInfo
@@ -579,24 +370,14 @@ Namespace DevExpress.XtraGrid.Views.Grid.ViewInfo
         ColumnPanel = 3
         ColumnButton = 4
         ColumnFilterButton = 5
-        GroupPanel = 6
-        GroupPanelColumn = 7
         RowIndicator = 8
         RowCell = 9
         Row = 10
-        RowEdge = 11
         RowGroupButton = 12
         EmptyRow = 13
         Footer = 14
-        RowFooter = 15
         CustomizationForm = 16
-        FilterPanel = 17
-        VScrollBar = 18
-        HScrollBar = 19
         Band = 20
-        BandEdge = 21
-        BandPanel = 22
-        MasterTabPageHeader = 23
         Cell = 24
         Value = 25
         Caption = 26
@@ -625,26 +406,6 @@ Namespace DevExpress.XtraGrid.Views.Grid.ViewInfo
                 Return InColumn OrElse HitTest = GridHitTest.ColumnPanel OrElse HitTest = GridHitTest.ColumnFilterButton
             End Get
         End Property
-        Public ReadOnly Property InGroupRow As Boolean
-            Get
-                Return HitTest = GridHitTest.RowGroupButton
-            End Get
-        End Property
-        Public ReadOnly Property InGroupPanel As Boolean
-            Get
-                Return HitTest = GridHitTest.GroupPanel
-            End Get
-        End Property
-        Public ReadOnly Property InFooter As Boolean
-            Get
-                Return HitTest = GridHitTest.Footer
-            End Get
-        End Property
-        Public ReadOnly Property InFilterPanel As Boolean
-            Get
-                Return HitTest = GridHitTest.FilterPanel
-            End Get
-        End Property
     End Class
 
     ''' <summary>What a group row shows; setting GroupText changes its text.</summary>
@@ -654,16 +415,11 @@ Namespace DevExpress.XtraGrid.Views.Grid.ViewInfo
         Public Property Column As GridColumn
         Public Property RowHandle As Integer
         Public Property Level As Integer
-        Public Property GroupValueText As String
         Public Property Bounds As Rectangle
-        Public Property ButtonBounds As Rectangle
     End Class
 
     Partial Public Class GridViewInfo
         Public Property View As GridView
-        Public Function GetGridRowInfo(rowHandle As Integer) As Object
-            Return Nothing
-        End Function
     End Class
 End Namespace
 
@@ -673,8 +429,6 @@ Namespace DevExpress.XtraGrid.Views.BandedGrid
         Inherits GridColumn
         Public Property OwnerBand As GridBand
         Public Property RowIndex As Integer
-        Public Property ColIndex As Integer
-        Public Property AutoFillDown As Boolean
     End Class
 
     Partial Public Class GridBandColumnCollection
@@ -713,13 +467,9 @@ Namespace DevExpress.XtraGrid.Views.BandedGrid
     End Class
 
     Partial Public Class GridBandOptions
-        Public Property AllowMove As Boolean = True
-        Public Property AllowSize As Boolean = True
         Public Property AllowHotTrack As Boolean = True
-        Public Property AllowPress As Boolean = True
         Public Property ShowCaption As Boolean = True
         Public Property ShowInCustomizationForm As Boolean = True
-        Public Property FixedWidth As Boolean
     End Class
 
     ''' <summary>A band: a caption over a group of columns and child bands.</summary>
@@ -747,7 +497,6 @@ Namespace DevExpress.XtraGrid.Views.BandedGrid
         Public ReadOnly Property Columns As GridBandColumnCollection
         Public ReadOnly Property Children As GridBandCollection
         Public ReadOnly Property AppearanceHeader As New AppearanceObject
-        Public ReadOnly Property OptionsBand As New GridBandOptions
         Public ReadOnly Property ImageOptions As New EditorsImageOptions
         Public ReadOnly Property HasChildren As Boolean
             Get
@@ -757,11 +506,6 @@ Namespace DevExpress.XtraGrid.Views.BandedGrid
         Public ReadOnly Property BandLevel As Integer
             Get
                 Return If(ParentBand Is Nothing, 0, ParentBand.BandLevel + 1)
-            End Get
-        End Property
-        Public ReadOnly Property RootBand As GridBand
-            Get
-                Return If(ParentBand Is Nothing, Me, ParentBand.RootBand)
             End Get
         End Property
         Public Function GetTextCaption() As String
@@ -794,26 +538,11 @@ Namespace DevExpress.XtraGrid.Views.BandedGrid
             Add(b)
             Return b
         End Function
-        Public Overloads Function AddBand(caption As String) As GridBand
-            Dim b As New GridBand With {.Caption = caption}
-            Add(b)
-            Return b
-        End Function
         Default Public Overloads ReadOnly Property Item(name As String) As GridBand
             Get
                 Return Me.FirstOrDefault(Function(b) b.Name = name)
             End Get
         End Property
-        Public ReadOnly Property VisibleBandCount As Integer
-            Get
-                Return Me.Where(Function(b) b.Visible).Count()
-            End Get
-        End Property
-    End Class
-
-    Partial Public Class BandedGridOptionsView
-        Inherits Grid.GridOptionsView
-        Public Property ShowColumnHeaders2 As Boolean
     End Class
 
     ''' <summary>A grid view whose columns sit under bands; rows show as in a GridView.</summary>
@@ -827,7 +556,6 @@ Namespace DevExpress.XtraGrid.Views.BandedGrid
             GridControl = grid
         End Sub
         Public ReadOnly Property Bands As GridBandCollection
-        Public Property BandPanelRowHeight As Integer = -1
         Protected Overrides Function CreateColumnCollection() As GridColumnCollection
             Return New BandedGridColumnCollection(Me)
         End Function
@@ -891,9 +619,6 @@ Namespace DevExpress.XtraGrid.Views.BandedGrid
         End Sub
     End Class
 
-    Partial Public Class AdvBandedGridView
-        Inherits BandedGridView
-    End Class
 End Namespace
 
 Namespace DevExpress.XtraGrid.Views.BandedGrid.ViewInfo
@@ -907,8 +632,6 @@ Namespace DevExpress.XtraGrid.Views.BandedGrid.ViewInfo
         Row = 10
         EmptyRow = 13
         Band = 20
-        BandEdge = 21
-        BandPanel = 22
     End Enum
 
     Partial Public Class BandedGridHitInfo
@@ -922,21 +645,13 @@ Namespace DevExpress.XtraGrid.Views.BandedGrid.ViewInfo
                 MyBase.HitTest = CType(CInt(value), Grid.ViewInfo.GridHitTest)
             End Set
         End Property
-        Public ReadOnly Property InBandPanel As Boolean
-            Get
-                Return HitTest = Grid.ViewInfo.GridHitTest.Band OrElse HitTest = Grid.ViewInfo.GridHitTest.BandPanel
-            End Get
-        End Property
     End Class
 End Namespace
 
 Namespace DevExpress.XtraGrid.Views.Layout
     Public Enum LayoutViewMode
-        SingleRecord = 0
         Row = 1
         Column = 2
-        MultiRow = 3
-        MultiColumn = 4
         Carousel = 5
     End Enum
 
@@ -944,37 +659,19 @@ Namespace DevExpress.XtraGrid.Views.Layout
         Public Property ViewMode As LayoutViewMode
         Public Property ShowCardCaption As Boolean = True
         Public Property ShowHeaderPanel As Boolean = True
-        Public Property ShowCardExpandButton As Boolean = True
-        Public Property ShowCardLines As Boolean = True
-        Public Property ShowFieldHints As Boolean = True
         Public Property ShowFilterPanelMode As ShowFilterPanelMode
-        Public Property CardsAlignment As Integer
-        Public Property AllowHotTrackFields As Boolean = True
-        Public Property ShowCardFieldBorders As Boolean
         Public Property FocusRectStyle As FocusRectStyle
-        Public Property ShowFieldIcons As Boolean
         Public Property AnimationType As Integer
-        Public Property PartiallyVisibleCardsFillMode As Integer
-        Public Property DefaultColumnCount As Integer
         Public Property ContentAlignment As ContentAlignment
-        Public Property CardArrangeRule As Integer
     End Class
 
     Partial Public Class LayoutViewOptionsCarouselMode
         Public Property Radius As Integer
         Public Property StretchCardToViewHeight As Boolean
-        Public Property StretchCardToViewWidth As Boolean
-        Public Property CardCount As Integer = 10
-        Public Property PitchAngle As Single
-        Public Property RollAngle As Single
-        Public Property BottomCardAlphaLevel As Single
-        Public Property BottomCardScale As Single
-        Public Property InterpolationMode As Drawing2D.InterpolationMode
     End Class
 
     Partial Public Class LayoutViewOptionsItemText
         Public Property TextToControlDistance As Integer = 5
-        Public Property AlignMode As Integer
     End Class
 
     Public Enum FocusRectStyle
@@ -995,13 +692,11 @@ Namespace DevExpress.XtraGrid.Views.Layout
         Public Property Name As String
         Public Property Text As String
         Public Property GroupBordersVisible As Boolean = True
-        Public Property AllowDrawBackground As Boolean = True
         Public Property TextVisible As Boolean = True
         Public Property ExpandButtonLocation As Integer
         Public Property CustomizationFormText As String
         Public Property Padding As XtraLayout.Utils.Padding
         Public ReadOnly Property Items As New List(Of Object)
-        Public ReadOnly Property AppearanceGroup As New AppearanceObject
     End Class
 
     ''' <summary>A view of cards, one per row (here shown as the grid's rows).</summary>
@@ -1016,18 +711,10 @@ Namespace DevExpress.XtraGrid.Views.Layout
         Public ReadOnly Property OptionsCarouselMode As New LayoutViewOptionsCarouselMode
         Public ReadOnly Property OptionsItemText As New LayoutViewOptionsItemText
         Public ReadOnly Property OptionsCustomization As New Grid.GridOptionsCustomization
-        Public ReadOnly Property OptionsHeaderPanel As New LayoutViewOptionsHeaderPanel
-        Public ReadOnly Property OptionsSingleRecordMode As New LayoutViewOptionsSingleRecordMode
-        Public ReadOnly Property OptionsMultiRecordMode As New LayoutViewOptionsMultiRecordMode
         Public Property TemplateCard As LayoutViewCard = New LayoutViewCard
         Public Property CardMinSize As Size
-        Public Property CardHorzInterval As Integer
-        Public Property CardVertInterval As Integer
-        Public Property CardCaptionFormat As String
         Public ReadOnly Property Items As New List(Of Object)
         Public ReadOnly Property HiddenItems As New List(Of Object)
-        Public Event CustomCardCaptionImage As EventHandler
-        Public Event CustomFieldValueStyle As EventHandler
         Public Event PopupMenuShowing As EventHandler(Of LayoutViewPopupMenuShowingEventArgs)
         Public Overrides Function CreateColumn() As GridColumn
             Return New LayoutViewColumn
@@ -1039,35 +726,16 @@ Namespace DevExpress.XtraGrid.Views.Layout
         End Function
     End Class
 
-    Partial Public Class LayoutViewOptionsHeaderPanel
-        Public Property ShowCustomizeButton As Boolean = True
-        Public Property ShowSingleModeButton As Boolean = True
-        Public Property ShowRowModeButton As Boolean = True
-        Public Property ShowColumnModeButton As Boolean = True
-        Public Property ShowMultiRowModeButton As Boolean = True
-        Public Property ShowMultiColumnModeButton As Boolean = True
-        Public Property ShowCarouselModeButton As Boolean = True
-        Public Property ShowPanButton As Boolean = True
-        Public Property EnableCustomizeButton As Boolean = True
-    End Class
-
     Partial Public Class LayoutViewOptionsSingleRecordMode
         Public Property StretchCardToViewHeight As Boolean
-        Public Property StretchCardToViewWidth As Boolean
-        Public Property CardAlignment As Integer
     End Class
 
     Partial Public Class LayoutViewOptionsMultiRecordMode
         Public Property StretchCardToViewHeight As Boolean
-        Public Property StretchCardToViewWidth As Boolean
-        Public Property MultiColumnScrollBarOrientation As Integer
     End Class
 
     Partial Public Class LayoutViewHitInfo
         Inherits Base.ViewInfo.BaseHitInfo
-        Public Property InCard As Boolean
-        Public Property InField As Boolean
-        Public Property InFieldValue As Boolean
     End Class
 
     Partial Public Class LayoutViewPopupMenuShowingEventArgs
@@ -1087,20 +755,12 @@ Namespace DevExpress.XtraGrid.Views.Layout
         Public Property TextSize As Size
         Public ReadOnly Property AppearanceItemCaption As New AppearanceObject
         Public Property Padding As Padding
-        Public Property Spacing As Padding
     End Class
 End Namespace
 
 Namespace DevExpress.XtraGrid.Views.Card
     Partial Public Class CardOptionsView
         Public Property ShowCardCaption As Boolean = True
-        Public Property ShowQuickCustomizeButton As Boolean = True
-        Public Property ShowFieldCaptions As Boolean = True
-        Public Property ShowEmptyFields As Boolean = True
-        Public Property ShowLines As Boolean = True
-        Public Property ShowHorzScrollBar As Boolean = True
-        Public Property ShowCardExpandButton As Boolean = True
-        Public Property ShowFieldHints As Boolean = True
     End Class
 
     ''' <summary>A view of cards, one per row (here shown as the grid's rows).</summary>
@@ -1112,11 +772,7 @@ Namespace DevExpress.XtraGrid.Views.Card
             GridControl = grid
         End Sub
         Public ReadOnly Property OptionsView As New CardOptionsView
-        Public Property CardCaptionFormat As String
         Public Property CardWidth As Integer = 200
-        Public Property MaximumCardColumns As Integer = -1
-        Public Property MaximumCardRows As Integer = -1
-        Public Property FocusedCardTopFieldIndex As Integer
     End Class
 End Namespace
 
@@ -1135,39 +791,23 @@ Namespace DevExpress.XtraGrid.Views.WinExplorer
     Partial Public Class WinExplorerViewColumns
         Public Property TextColumn As GridColumn
         Public Property DescriptionColumn As GridColumn
-        Public Property CheckBoxColumn As GridColumn
         Public Property GroupColumn As GridColumn
-        Public Property ExtraLargeImageColumn As GridColumn
-        Public Property LargeImageColumn As GridColumn
-        Public Property MediumImageColumn As GridColumn
-        Public Property SmallImageColumn As GridColumn
-        Public Property ImageIndexColumn As GridColumn
         Public Property ExtraLargeImageIndexColumn As GridColumn
         Public Property LargeImageIndexColumn As GridColumn
         Public Property MediumImageIndexColumn As GridColumn
         Public Property SmallImageIndexColumn As GridColumn
-        Public Property EnabledColumn As GridColumn
     End Class
 
     Partial Public Class WinExplorerViewOptionsView
         Public Property Style As WinExplorerViewStyle
         Public Property ShowCheckBoxes As Boolean
-        Public Property ShowExpandCollapseButtons As Boolean
-        Public Property ShowViewCaption As Boolean
         Public Property AllowHtmlText As DefaultBoolean
-        Public Property DrawCheckedItemsAsSelected As Boolean
         Public Property ImageLayoutMode As Utils.Drawing.ImageLayoutMode
-        Public Property ShowCheckBoxInGroupCaption As Boolean
-        Public Property ShowDescription As DefaultBoolean
     End Class
 
     Partial Public Class WinExplorerViewStyleOptions
         Public Property ItemWidth As Integer
         Public Property ImageSize As Size
-        Public Property ItemHeight As Integer
-        Public Property SelectionDrawMode As Integer
-        Public Property ShowDescription As DefaultBoolean
-        Public Property GroupCaptionButtonIndent As Padding
     End Class
 
     ''' <summary>The item options of each view style.</summary>
@@ -1185,7 +825,6 @@ Namespace DevExpress.XtraGrid.Views.WinExplorer
     Partial Public Class WinExplorerViewOptionsSelection
         Inherits ColumnViewOptionsSelection
         Public Property AllowMarqueeSelection As Boolean
-        Public Property ItemSelectionMode As Integer
     End Class
 
     Partial Public Class WinExplorerViewItemClickEventArgs
@@ -1224,7 +863,6 @@ Namespace DevExpress.XtraGrid.Views.WinExplorer
         Public Shadows ReadOnly Property OptionsSelection As New WinExplorerViewOptionsSelection
         Public Event ItemClick As EventHandler(Of WinExplorerViewItemClickEventArgs)
         Public Event ItemDoubleClick As EventHandler(Of WinExplorerViewItemClickEventArgs)
-        Public Event ContextButtonClick As EventHandler
         Friend Overrides Sub OnTableCurrentChanged()
             MyBase.OnTableCurrentChanged()
             RaiseEvent ItemClick(Me, New WinExplorerViewItemClickEventArgs(FocusedRowHandle, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)))
@@ -1236,6 +874,5 @@ Namespace DevExpress.XtraGrid.Views.Tile
     Partial Public Class TileView
         Inherits ColumnView
         Public ReadOnly Property ColumnSet As New Object
-        Public ReadOnly Property OptionsTiles As New Object
     End Class
 End Namespace

@@ -13,7 +13,6 @@ Namespace DevExpress.XtraPrinting
     End Interface
 
     Public Enum PaperKindStandIn
-        Letter = 1
         A4 = 9
     End Enum
 
@@ -68,7 +67,6 @@ Namespace DevExpress.XtraPrinting
 
     Partial Public Class Watermark
         Public Property Text As String = String.Empty
-        Public Property TextDirection As Integer
         Public Property Font As Font
         Public Property ForeColor As Color = Color.Gray
         Public Property TextTransparency As Integer = 50
@@ -91,9 +89,6 @@ Namespace DevExpress.XtraPrinting
             If x.@ShowBehind IsNot Nothing Then ShowBehind = CBool(x.@ShowBehind)
         End Sub
 
-        Public Sub CopyFrom(source As Watermark)
-            Text = source.Text : PageRange = source.PageRange : ForeColor = source.ForeColor : TextTransparency = source.TextTransparency
-        End Sub
     End Class
 
     Partial Public Class Page
@@ -140,17 +135,11 @@ Namespace DevExpress.XtraPrinting
         Public Property AutoFitToPagesWidth As Integer
         Public Property Name As String
         Public ReadOnly Property Pages As New Pages
-        Public ReadOnly Property PageCount As Integer
-            Get
-                Return Pages.Count
-            End Get
-        End Property
     End Class
 
     Partial Public Class PageHeaderFooter
         Public ReadOnly Property Header As New PageHeaderArea
         Public ReadOnly Property Footer As New PageHeaderArea
-        Public Property IncreaseMarginsByHeaderFooter As Boolean
     End Class
 
     Partial Public Class PageHeaderArea
@@ -170,10 +159,6 @@ Namespace DevExpress.XtraPrinting
                 Return Document.Pages
             End Get
         End Property
-        Public ReadOnly Property Links As New List(Of Object)
-        Public Property ShowMarginsWarning As Boolean
-        Public Property ShowPrintStatusDialog As Boolean
-        Public Property ExportOptions As New Object
         Friend Lines As New List(Of String)
         Friend Title As String
 
@@ -198,11 +183,6 @@ Namespace DevExpress.XtraPrinting
             For Each pg In Document.Pages.ToList()
                 handler(Document.Pages, pg, Document.Pages.Count)
             Next
-        End Sub
-
-        Public Sub ClearContent()
-            Lines.Clear()
-            Document.Pages.Clear()
         End Sub
 
         ''' <summary>Splits the lines into pages of 60 lines.</summary>
@@ -254,18 +234,6 @@ Namespace DevExpress.XtraPrinting
 
         Public Sub ExportToText(path As String)
             File.WriteAllLines(path, Lines)
-        End Sub
-
-        Public Sub ExportToPdf(path As String)
-            ExportToText(path)
-        End Sub
-
-        Public Sub ExportToXlsx(path As String)
-            ExportToText(path)
-        End Sub
-
-        Public Sub ExportToImage(path As String)
-            ExportToText(path)
         End Sub
 
         Public Sub SaveDocument(path As String)
@@ -331,8 +299,6 @@ Namespace DevExpress.XtraPrinting
         Public Property PaperName As String = String.Empty
         Public Property Margins As New Margins(50, 50, 50, 50)
         Public Property MinMargins As New Margins(10, 10, 10, 10)
-        Public Property CustomPaperSize As Size
-        Public Property EnablePageDialog As Boolean = True
 
         Protected Overridable Function GetLines() As List(Of String)
             Return New List(Of String)
@@ -350,10 +316,6 @@ Namespace DevExpress.XtraPrinting
         Public Sub CreateDocument(ps As PrintingSystemBase)
             _ps = ps
             CreateDocument()
-        End Sub
-
-        Public Sub ShowPreview()
-            ShowPreviewDialog()
         End Sub
 
         Public Sub ShowPreviewDialog()
@@ -401,15 +363,6 @@ Namespace DevExpress.XtraPrinting
             PageHeaderFooter.Footer.Content.AddRange(x.Element("Footer")?.Elements("Text").Select(Function(e) e.Value))
         End Sub
 
-        Public Sub ExportToPdf(path As String)
-            CreateDocument()
-            _ps.ExportToPdf(path)
-        End Sub
-
-        Public Sub ExportToXlsx(path As String)
-            CreateDocument()
-            _ps.ExportToXlsx(path)
-        End Sub
     End Class
 
     Partial Public Class Link
@@ -441,10 +394,6 @@ Namespace DevExpress.XtraPrinting
         End Sub
 
         Public Sub ShowRibbonPreviewDialog(lookAndFeel As Object)
-            ShowPreviewDialog()
-        End Sub
-
-        Public Sub ShowPreview()
             ShowPreviewDialog()
         End Sub
 
@@ -505,6 +454,5 @@ Namespace DevExpress.XtraPrintingLinks
         Public Sub New(ps As XtraPrinting.PrintingSystemBase)
             MyBase.New(ps)
         End Sub
-        Public ReadOnly Property Links As New List(Of XtraPrinting.LinkBase)
     End Class
 End Namespace

@@ -6,9 +6,6 @@ Namespace DevExpress.LookAndFeel
     Public Enum LookAndFeelStyle
         Flat = 0
         UltraFlat = 1
-        Style3D = 2
-        Office2003 = 3
-        WindowsXP = 4
         Skin = 5
     End Enum
 
@@ -28,21 +25,9 @@ Namespace DevExpress.LookAndFeel
         Public Property SkinName As String = String.Empty
         Public Property Style As LookAndFeelStyle = LookAndFeelStyle.Skin
         Public Property UseDefaultLookAndFeel As Boolean = True
-        Public Property UseWindowsXPTheme As Boolean
-        Public ReadOnly Property ActiveSkinName As String
-            Get
-                Return If(UseDefaultLookAndFeel AndAlso Me IsNot _default, [Default].SkinName, SkinName)
-            End Get
-        End Property
-        Public Event StyleChanged As EventHandler
         Public Sub SetSkinStyle(skinName As String)
             Me.SkinName = skinName
             Style = LookAndFeelStyle.Skin
-            RaiseEvent StyleChanged(Me, EventArgs.Empty)
-        End Sub
-        Public Sub SetDefaultStyle()
-            SkinName = String.Empty
-            RaiseEvent StyleChanged(Me, EventArgs.Empty)
         End Sub
         Public Sub Assign(source As UserLookAndFeel)
             If source Is Nothing Then Return
@@ -81,7 +66,6 @@ Namespace DevExpress.Skins
     Partial Public Class SkinColor
         Public Property BackColor As Color
         Public Property ForeColor As Color
-        Public Property BackColor2 As Color
     End Class
 
     Partial Public Class SkinElement
@@ -127,9 +111,6 @@ Namespace DevExpress.Skins
                 _colors(name) = value
             End Set
         End Property
-        Public Function GetColor(name As String) As Color
-            Return Item(name)
-        End Function
     End Class
 
     ''' <summary>A skin: named elements, colours and properties.</summary>
@@ -155,9 +136,6 @@ Namespace DevExpress.Skins
             If c.IsSystemColor Then Return Colors(c.Name)
             Return c
         End Function
-        Public Function GetSystemColor(c As Color) As Color
-            Return TranslateColor(c)
-        End Function
     End Class
 
     Friend Module SkinStore
@@ -173,8 +151,6 @@ Namespace DevExpress.Skins
     End Module
 
     Partial Public Class CommonSkins
-        Public Const SkinLabel As String = "Label"
-        Public Const SkinButton As String = "Button"
         Public Shared Function GetSkin(provider As Object) As Skin
             Return SkinStore.GetSkin("Common")
         End Function
@@ -206,14 +182,8 @@ Namespace DevExpress.Skins
 
     Partial Public Class SkinManager
         Public Shared ReadOnly Property [Default] As New SkinManager
-        Public Shared Sub EnableFormSkins()
-        End Sub
-        Public Shared Sub EnableMdiFormSkins()
-        End Sub
         Public ReadOnly Property Skins As New List(Of SkinContainer) From {
             New SkinContainer("Metropolis"), New SkinContainer("Office 2016 Colorful"), New SkinContainer("DevExpress Style"), New SkinContainer("Visual Studio 2013 Light")}
-        Public Sub RegisterAssembly(asm As Reflection.Assembly)
-        End Sub
     End Class
 
     Partial Public Class SkinContainer

@@ -26,18 +26,13 @@ Namespace DevExpress.Utils
 
     Public Enum WordWrap
         [Default] = 0
-        Wrap = 1
         NoWrap = 2
     End Enum
 
     Public Enum Trimming
         [Default] = 0
         None = 1
-        Character = 2
-        Word = 3
         EllipsisCharacter = 4
-        EllipsisWord = 5
-        EllipsisPath = 6
     End Enum
 
     Public Enum FormatType
@@ -63,7 +58,6 @@ Namespace DevExpress.Utils
 
     Public Enum ToolTipType
         [Default] = 0
-        Standard = 1
         SuperTip = 2
     End Enum
 
@@ -81,7 +75,6 @@ Namespace DevExpress.Utils
         Public Property VAlignment As VertAlignment
         Public Property WordWrap As WordWrap
         Public Property Trimming As Trimming
-        Public Property HotkeyPrefix As Integer
 
         Public Sub Assign(source As TextOptions)
             If source Is Nothing Then Return
@@ -125,7 +118,6 @@ Namespace DevExpress.Utils
         Public ReadOnly Property TextOptions As New TextOptions
         Public Property Name As String
         Public Property Image As Image
-        Public Property GradientMode As Drawing2D.LinearGradientMode
 
         Public Property BackColor As Color
             Get
@@ -133,15 +125,6 @@ Namespace DevExpress.Utils
             End Get
             Set(value As Color)
                 _backColor = value : Options.UseBackColor = Not value.IsEmpty : OnChanged()
-            End Set
-        End Property
-
-        Public Property BackColor2 As Color
-            Get
-                Return _backColor2
-            End Get
-            Set(value As Color)
-                _backColor2 = value : OnChanged()
             End Set
         End Property
 
@@ -171,13 +154,6 @@ Namespace DevExpress.Utils
                 _font = value : Options.UseFont = value IsNot Nothing : OnChanged()
             End Set
         End Property
-
-        Public ReadOnly Property FontSizeDelta As Integer
-            Get
-                Return 0
-            End Get
-        End Property
-        Public Property FontStyleDelta As FontStyle
 
         Public Property HAlignment As HorzAlignment
             Get
@@ -216,12 +192,6 @@ Namespace DevExpress.Utils
             Assign(source)
         End Sub
 
-        Public Sub Reset()
-            _backColor = Color.Empty : _backColor2 = Color.Empty : _foreColor = Color.Empty : _borderColor = Color.Empty
-            _font = Nothing : Options.UseBackColor = False : Options.UseForeColor = False : Options.UseFont = False
-            OnChanged()
-        End Sub
-
         Public Function GetFont() As Font
             Return Font
         End Function
@@ -246,9 +216,6 @@ Namespace DevExpress.Utils
             End Using
         End Sub
 
-        Public Function CalcTextSize(g As Graphics, text As String, width As Integer) As SizeF
-            Return g.MeasureString(text, Font, width)
-        End Function
     End Class
 
     Partial Public Class SerializableAppearanceObject
@@ -266,26 +233,18 @@ Namespace DevExpress.Utils
             MyBase.New(buttons, clicks, x, y, delta)
         End Sub
         Public Property Handled As Boolean
-        Public Shared Function GetMouseArgs(e As EventArgs) As DXMouseEventArgs
-            Dim m = TryCast(e, MouseEventArgs)
-            If m Is Nothing Then Return New DXMouseEventArgs(MouseButtons.None, 0, 0, 0, 0)
-            Return New DXMouseEventArgs(m.Button, m.Clicks, m.X, m.Y, m.Delta)
-        End Function
     End Class
 
     ''' <summary>Layout options of a control: which parts a saved layout carries.</summary>
     Partial Public Class OptionsLayoutBase
         Public Shared ReadOnly Property FullLayout As New OptionsLayoutBase
-        Public Property LayoutVersion As String = String.Empty
     End Class
 
     Partial Public Class OptionsLayoutGrid
         Inherits OptionsLayoutBase
         Public Property StoreAllOptions As Boolean
         Public Property StoreAppearance As Boolean
-        Public Property StoreDataSettings As Boolean = True
         Public Property StoreVisualOptions As Boolean = True
-        Public Property StoreFormatRules As Boolean
         Public ReadOnly Property Columns As New OptionsColumnLayout
     End Class
 
@@ -294,7 +253,6 @@ Namespace DevExpress.Utils
         Public Property StoreAppearance As Boolean
         Public Property StoreLayout As Boolean = True
         Public Property AddNewColumns As Boolean = True
-        Public Property RemoveOldColumns As Boolean = True
     End Class
 
     Partial Public Class KeyShortcut
@@ -311,7 +269,6 @@ Namespace DevExpress.Utils
         Public Property Text As String = String.Empty
         Public Property AllowHtmlText As DefaultBoolean = DefaultBoolean.Default
         Public Property Image As Image
-        Public Property LeftIndent As Integer
         Public Property MaxWidth As Integer
         Public Property Font As Font
         Public Property Icon As Icon
@@ -339,7 +296,6 @@ Namespace DevExpress.Utils
         Public ReadOnly Property Items As New ToolTipItemCollection
         Public Property AllowHtmlText As DefaultBoolean = DefaultBoolean.Default
         Public Property MaxWidth As Integer
-        Public Property FixedTooltipWidth As Boolean
         Public Property Padding As Padding
 
         Public ReadOnly Property IsEmpty As Boolean
@@ -360,19 +316,11 @@ Namespace DevExpress.Utils
             Return String.Join(Environment.NewLine, Items.Where(Function(i) Not TypeOf i Is ToolTipSeparatorItem).Select(Function(i) i.Text))
         End Function
 
-        Public Sub Setup(args As SuperToolTipSetupArgs)
-            Items.Clear()
-            If args.Title IsNot Nothing AndAlso args.Title.Text <> "" Then Items.Add(New ToolTipTitleItem With {.Text = args.Title.Text})
-            If args.Contents IsNot Nothing AndAlso args.Contents.Text <> "" Then Items.Add(New ToolTipItem With {.Text = args.Contents.Text})
-            If args.Footer IsNot Nothing AndAlso args.Footer.Text <> "" Then Items.Add(New ToolTipSeparatorItem) : Items.Add(New ToolTipTitleItem With {.Text = args.Footer.Text})
-        End Sub
     End Class
 
     Partial Public Class SuperToolTipSetupArgs
         Public Property Title As New ToolTipTitleItem
-        Public Property Contents As New ToolTipItem
         Public Property Footer As New ToolTipTitleItem
-        Public Property ShowFooterSeparator As Boolean
         Public Property AllowHtmlText As DefaultBoolean
     End Class
 
@@ -380,7 +328,6 @@ Namespace DevExpress.Utils
         Inherits EventArgs
         Public Property Link As String
         Public Property Text As String
-        Public Property MouseArgs As MouseEventArgs
     End Class
 
     Public Delegate Sub HyperlinkClickEventHandler(sender As Object, e As HyperlinkClickEventArgs)
@@ -400,35 +347,13 @@ Namespace DevExpress.Utils
 
         Public Property ActiveObject As Object
         Public Property AllowHtmlText As Boolean
-        Public Property ToolTipType As ToolTipType
-        Public Property AutoPopDelay As Integer = 5000
-        Public Property InitialDelay As Integer = 500
-        Public Property KeepWhileHovered As Boolean
-        Public Property CloseOnClick As DefaultBoolean
         Public ReadOnly Property Appearance As New AppearanceObject
         Public Event HyperlinkClick As HyperlinkClickEventHandler
-
-        Public Sub SetSuperTip(ctrl As Control, tip As SuperToolTip)
-            _tip.SetToolTip(ctrl, If(tip Is Nothing, Nothing, tip.ToolTipText()))
-        End Sub
 
         Public Sub SetToolTip(ctrl As Control, text As String)
             _tip.SetToolTip(ctrl, text)
         End Sub
 
-        Public Sub ShowHint(text As String, location As Point)
-            If Form.ActiveForm IsNot Nothing Then _tip.Show(text, Form.ActiveForm, Form.ActiveForm.PointToClient(location), AutoPopDelay)
-        End Sub
-
-        Public Sub HideHint()
-            If Form.ActiveForm IsNot Nothing Then _tip.Hide(Form.ActiveForm)
-        End Sub
-
-        ''' <summary>Raises HyperlinkClick as a click on a link of the shown tip.</summary>
-        Public Sub OnHyperlinkClick(activeObject As Object, e As HyperlinkClickEventArgs)
-            Me.ActiveObject = activeObject
-            RaiseEvent HyperlinkClick(Me, e)
-        End Sub
     End Class
 
     ' ---- images ----
@@ -461,10 +386,6 @@ Namespace DevExpress.Utils
             _list.Images.Add(img)
         End Sub
         Public Sub AddImage(img As Image, name As String)
-            _list.Images.Add(name, img)
-        End Sub
-
-        Public Sub InsertGalleryImage(name As String, resource As String, img As Image, index As Integer)
             _list.Images.Add(name, img)
         End Sub
 
@@ -507,10 +428,6 @@ Namespace DevExpress.Utils
         Inherits EventArgs
     End Class
 
-    Partial Public Class FlyoutPanelHidingEventArgs
-        Inherits System.ComponentModel.CancelEventArgs
-    End Class
-
     Public Delegate Sub FlyoutPanelEventHandler(sender As Object, e As FlyoutPanelEventArgs)
 
     Partial Public Class FlyoutPanelOptions
@@ -518,8 +435,6 @@ Namespace DevExpress.Utils
         Public Property AnimationType As Win.PopupToolWindowAnimation
         Public Property CloseOnOuterClick As Boolean
         Public Property Location As Point
-        Public Property HorzIndent As Integer
-        Public Property VertIndent As Integer
     End Class
 
     Partial Public Class ToolFormObjectInfo
@@ -533,13 +448,10 @@ Namespace DevExpress.Utils
 
         Public Property OwnerControl As Control
         Public ReadOnly Property Options As New FlyoutPanelOptions
-        Public ReadOnly Property OptionsButtonPanel As New FlyoutPanelButtonOptions
         Public ReadOnly Property Appearance As New AppearanceObject
-        Public Property AnimationRate As Integer
         Public Event Shown As FlyoutPanelEventHandler
         Public Event Showing As FlyoutPanelEventHandler
         Public Event Hidden As FlyoutPanelEventHandler
-        Public Event Hiding As EventHandler(Of FlyoutPanelHidingEventArgs)
 
         Public ReadOnly Property IsPopupOpen As Boolean
             Get
@@ -583,9 +495,6 @@ Namespace DevExpress.Utils
 
         Public Sub HidePopup(immediate As Boolean)
             If _window Is Nothing Then Return
-            Dim e As New FlyoutPanelHidingEventArgs
-            RaiseEvent Hiding(Me, e)
-            If e.Cancel Then Return
             Dim w = _window
             _window = Nothing
             w.Controls.Remove(Me)
@@ -596,11 +505,6 @@ Namespace DevExpress.Utils
         Public Function GetCurrentObjectInfo() As ToolFormObjectInfo
             Return New ToolFormObjectInfo With {.Form = _window}
         End Function
-    End Class
-
-    Partial Public Class FlyoutPanelButtonOptions
-        Public Property ShowButtonPanel As Boolean
-        Public Property ButtonPanelLocation As FlyoutPanelButtonPanelLocation
     End Class
 
     Public Enum FlyoutPanelButtonPanelLocation
@@ -639,12 +543,8 @@ Namespace DevExpress.Utils.Drawing
     Public Enum ImageLayoutMode
         [Default] = 0
         MiddleCenter = 1
-        Stretch = 2
         ZoomInside = 3
         ZoomOutside = 4
-        Squeeze = 5
-        StretchHorizontal = 6
-        StretchVertical = 7
         TopLeft = 8
     End Enum
 
@@ -658,12 +558,6 @@ Namespace DevExpress.Utils.Drawing
             Graphics = e.Graphics
         End Sub
         Public ReadOnly Property Graphics As Graphics
-        Public Function GetSolidBrush(c As Color) As Brush
-            Return New SolidBrush(c)
-        End Function
-        Public Function GetPen(c As Color) As Pen
-            Return New Pen(c)
-        End Function
         Public Sub FillRectangle(brush As Brush, r As Rectangle)
             Graphics.FillRectangle(brush, r)
         End Sub
@@ -684,7 +578,6 @@ Namespace DevExpress.Utils.Drawing
 
     Public Enum ObjectState
         Normal = 0
-        Hot = 1
         Pressed = 2
         Disabled = 4
         Selected = 8
@@ -695,7 +588,6 @@ Namespace DevExpress.Utils.Menu
     Public Enum MenuViewType
         Menu = 0
         Toolbar = 1
-        RibbonMiniToolbar = 2
     End Enum
 
     Public Interface IDXMenuManager
@@ -758,7 +650,6 @@ Namespace DevExpress.Utils.Menu
 
     Partial Public Class MenuImageOptions
         Public Property Image As Image
-        Public Property SvgImage As Object
     End Class
 
     Partial Public Class DXMenuCheckItem
@@ -789,9 +680,6 @@ Namespace DevExpress.Utils.Menu
 
     Partial Public Class DXMenuItemCollection
         Inherits System.Collections.ObjectModel.Collection(Of DXMenuItem)
-        Public Function FindByTag(tag As Object) As DXMenuItem
-            Return Me.FirstOrDefault(Function(i) Object.Equals(i.Tag, tag))
-        End Function
         Protected Overrides Sub InsertItem(index As Integer, item As DXMenuItem)
             item.Collection = Me
             MyBase.InsertItem(index, item)
@@ -809,9 +697,7 @@ Namespace DevExpress.Utils.Menu
             MyBase.New(caption, click)
         End Sub
         Public ReadOnly Property Items As New DXMenuItemCollection
-        Public Event BeforePopup As EventHandler
         Public Overrides Function ToToolStripItem() As ToolStripItem
-            RaiseEvent BeforePopup(Me, EventArgs.Empty)
             Dim ti As New ToolStripMenuItem(Caption, Image) With {.Enabled = Enabled, .Visible = Visible, .Tag = Me}
             For Each i In Items
                 If i.BeginGroup AndAlso ti.DropDownItems.Count > 0 Then ti.DropDownItems.Add(New ToolStripSeparator)
@@ -849,16 +735,8 @@ Namespace DevExpress.Utils.Menu
         Implements IDXMenuManager
         Public Sub New(lookAndFeel As Object)
         End Sub
-        Public Sub ShowPopupMenu(menu As DXPopupMenu, ctrl As Control, pos As Point)
-            menu.ShowPopup(ctrl, pos)
-        End Sub
     End Class
 
-    Public Module MenuManagerHelper
-        Public Function GetMenuManager(lookAndFeel As Object, ctrl As Control) As IDXMenuManager
-            Return New SkinMenuManager(lookAndFeel)
-        End Function
-    End Module
 End Namespace
 
 Namespace DevExpress.Utils.Helpers
@@ -892,9 +770,6 @@ Namespace DevExpress.Images
             Return bmp
         End Function
 
-        Public Function GetAllResourceKeys() As String()
-            Return _cache.Keys.ToArray()
-        End Function
     End Class
 End Namespace
 
@@ -904,10 +779,7 @@ Namespace DevExpress.XtraEditors.Controls
         NoBorder = 1
         Simple = 2
         Flat = 3
-        HotFlat = 4
         UltraFlat = 5
-        Style3D = 6
-        Office2003 = 7
     End Enum
 End Namespace
 

@@ -16,21 +16,17 @@ Namespace FlexCel.Core
         ShiftRowDown
         ShiftColRight
         NoneDown
-        NoneRight
     End Enum
 
     Public Enum TRangeCopyMode
         All
-        AllIncludingDontMoveAndSizeObjects
         Formulas
-        OnlyFormulasAndNoObjects
         None
     End Enum
 
     Public Enum TSheetCalcMode
         Automatic
         Manual
-        AutomaticExceptTables
     End Enum
 
     ''' <summary>A formula (Text starts with "="), with its last computed Result.</summary>

@@ -98,24 +98,6 @@ Namespace FlexCel.XlsAdapter
             End Set
         End Property
 
-        Public Property ActiveSheetByName As String
-            Get
-                Return SheetName
-            End Get
-            Set(value As String)
-                ActiveSheet = _xl.Worksheet(value).Position
-            End Set
-        End Property
-
-        Public Property SheetName As String
-            Get
-                Return Sheet(_active).Name
-            End Get
-            Set(value As String)
-                Sheet(_active).Name = value
-            End Set
-        End Property
-
         Public Function GetSheetName(pSheet As Integer) As String
             Return Sheet(pSheet).Name
         End Function

@@ -12,7 +12,6 @@ End Namespace
 Namespace DevExpress.XtraLayout
     Partial Public Class LayoutControlItem
         Public Property ControlMinSize As Size
-        Public Property ControlMaxSize As Size
         Public Property ImageAlignment As ContentAlignment
         Public Property ImageToTextDistance As Integer = 5
     End Class

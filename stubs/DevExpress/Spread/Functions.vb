@@ -11,7 +11,6 @@ Namespace DevExpress.Spreadsheet.Functions
     Public Enum ParameterAttributes
         Required
         [Optional]
-        OptionalUnlimited
     End Enum
 
     Public Class ParameterInfo

@@ -359,10 +359,6 @@ Namespace DevExpress.Spreadsheet
         Public Function GetExistingCells() As IEnumerable(Of Cell)
             Return XLSheet.CellsUsed(True).Select(Function(c) New Cell(Me, c)).ToList()
         End Function
-        Public Function GetUsedRange() As Range
-            Dim _used = XLSheet.RangeUsed()
-            Return If(_used Is Nothing, New Range(Me, XLSheet.Range("A1:A1")), New Range(Me, _used))
-        End Function
         Public Sub Calculate()
             Workbook.OnChanged()
         End Sub
@@ -378,11 +374,6 @@ Namespace DevExpress.Spreadsheet
         Public Shared Shadows Function FromObject(pValue As Object) As CellValue
             Return New CellValue(pValue)
         End Function
-        Public ReadOnly Property DateTimeValue As Date
-            Get
-                Return Date.FromOADate(NumericValue)
-            End Get
-        End Property
     End Class
 
     Partial Public Class Range
@@ -427,9 +418,6 @@ Namespace DevExpress.Spreadsheet
                 Item(0, 0).Value = value
             End Set
         End Property
-        Public Overridable Function GetReferenceA1() As String
-            Return XLRange.RangeAddress.ToStringRelative()
-        End Function
     End Class
 
     Public Class CellProtection
@@ -517,9 +505,6 @@ Namespace DevExpress.Spreadsheet
                 Return If(_h.IsExternal, _h.ExternalAddress.OriginalString, _h.InternalAddress)
             End Get
         End Property
-        Public Overrides Function GetReferenceA1() As String
-            Return XLCell.Address.ToStringRelative()
-        End Function
     End Class
 
     Public Class Comment

@@ -21,9 +21,6 @@ Namespace DevExpress.XtraSpreadsheet
         Cell
         Row
         Column
-        SheetTab
-        AutoFilter
-        PictureSelection
     End Enum
 
     Public Class SpreadsheetCellEventArgs

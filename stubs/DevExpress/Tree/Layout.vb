@@ -11,7 +11,6 @@ Namespace DevExpress.XtraLayout.Utils
     Public Enum LayoutVisibility
         Always = 0
         Never = 1
-        OnlyInCustomization = 2
         OnlyInRuntime = 3
     End Enum
 
@@ -42,7 +41,6 @@ Namespace DevExpress.XtraLayout
 
     Public Enum SizeConstraintsType
         [Default] = 0
-        SupportHorzAlignment = 1
         Custom = 2
     End Enum
 
@@ -54,9 +52,7 @@ Namespace DevExpress.XtraLayout
     End Enum
 
     Public Enum TextAlignModeItem
-        UseParentOptions = 0
         AutoSize = 1
-        CustomSize = 2
     End Enum
 
     ''' <summary>The layout control that owns an item.</summary>
@@ -101,15 +97,12 @@ Namespace DevExpress.XtraLayout
         Public Property TextLocation As DevExpress.Utils.Locations
         Public Property TextSize As Size
         Public Property TextToControlDistance As Integer = 5
-        Public Property TextAlignMode As TextAlignModeItem
         Public Property MinSize As Size
         Public Property MaxSize As Size
         Public Property SizeConstraintsType As SizeConstraintsType
         Public Property AllowHotTrack As Boolean = True
         Public Property ShowInCustomizationForm As Boolean = True
         Public Property Padding As New Utils.Padding(5)
-        Public Property Spacing As New Utils.Padding(0)
-        Public Property OptionsToolTip As Object
         Public Property Image As Image
         Public Property Owner As ILayoutControl
         Public Property Parent As LayoutGroup
@@ -209,12 +202,6 @@ Namespace DevExpress.XtraLayout
             End Get
         End Property
 
-        Public ReadOnly Property IsGroup As Boolean
-            Get
-                Return TypeOf Me Is LayoutGroup
-            End Get
-        End Property
-
         Friend ReadOnly Property LayoutControl As LayoutControl
             Get
                 Return TryCast(Owner, LayoutControl)
@@ -227,11 +214,6 @@ Namespace DevExpress.XtraLayout
 
         Public Sub HideToCustomization()
             Parent?.Remove(Me)
-        End Sub
-
-        Public Sub RestoreFromCustomization(baseItem As BaseLayoutItem, insertType As InsertType)
-            Dim _group = If(baseItem?.Parent, LayoutControl?.Root)
-            _group?.AddItem(Me, baseItem, insertType)
         End Sub
 
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit
@@ -283,7 +265,6 @@ Namespace DevExpress.XtraLayout
     ''' <summary>A bar between items; dragging it moves the border between its neighbours (here it only keeps its place).</summary>
     Partial Public Class SplitterItem
         Inherits EmptySpaceItem
-        Public Property IsVertical As Boolean
     End Class
 
     ''' <summary>An item that shows only its caption text.</summary>
@@ -292,10 +273,6 @@ Namespace DevExpress.XtraLayout
         Public Sub New()
             TextVisible = True
         End Sub
-    End Class
-
-    Partial Public Class SimpleSeparator
-        Inherits EmptySpaceItem
     End Class
 
     ''' <summary>A group of items, with a caption and border when GroupBordersVisible.</summary>
@@ -307,10 +284,7 @@ Namespace DevExpress.XtraLayout
         Public ReadOnly Property Items As New LayoutGroupItemCollection(Me)
         Public Property GroupBordersVisible As Boolean = True
         Public Property EnableIndentsWithoutBorders As DevExpress.Utils.DefaultBoolean = DevExpress.Utils.DefaultBoolean.Default
-        Public Property ExpandButtonVisible As Boolean
         Public Property Expanded As Boolean = True
-        Public Property DefaultLayoutType As Object
-        Public ReadOnly Property AppearanceGroup As New DevExpress.Utils.AppearanceObject
 
         Public Property CaptionImage As Image
             Get
@@ -437,10 +411,6 @@ Namespace DevExpress.XtraLayout
             End Get
         End Property
 
-        Public Function FindByName(name As String) As BaseLayoutItem
-            Return _items.FirstOrDefault(Function(i) i.Name = name)
-        End Function
-
         Public Sub Add(item As BaseLayoutItem)
             Insert(_items.Count, item)
         End Sub
@@ -506,10 +476,6 @@ Namespace DevExpress.XtraLayout
             End Get
         End Property
 
-        Public Function FindByName(name As String) As BaseLayoutItem
-            Return _list.FirstOrDefault(Function(i) i.Name = name)
-        End Function
-
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
             Return _list.GetEnumerator()
         End Function
@@ -537,12 +503,6 @@ Namespace DevExpress.XtraLayout
     Partial Public Class OptionsCustomizationForm
         Public Property DesignTimeCustomizationFormPositionAndSize As Rectangle
         Public Property ShowPropertyGrid As Boolean
-        Public Property ShowLoadButton As Boolean = True
-        Public Property ShowSaveButton As Boolean = True
-        Public Property ShowUndoButton As Boolean = True
-        Public Property ShowRedoButton As Boolean = True
-        Public Property EnableUndoManager As Boolean = True
-        Public Property AllowHandleDeleteKey As Boolean = True
     End Class
 
     Partial Public Class OptionsSerialization
@@ -564,21 +524,10 @@ Namespace DevExpress.XtraLayout
     End Class
 
     Partial Public Class OptionsView
-        Public Property UseDefaultDragAndDropRendering As Boolean = True
-        Public Property AllowItemSkinning As Boolean = True
-        Public Property ShareLookAndFeelWithChildren As Boolean = True
-        Public Property EnableIndentsInGroupsWithoutBorders As Boolean
-        Public Property DrawItemBorders As Boolean
-        Public Property HighlightFocusedItem As Boolean
     End Class
 
     Partial Public Class OptionsItemText
-        Public Property TextAlignMode As Object
         Public Property TextToControlDistance As Integer = 5
-    End Class
-
-    Partial Public Class OptionsFocus
-        Public Property EnableAutoTabOrder As Boolean = True
     End Class
 
 End Namespace

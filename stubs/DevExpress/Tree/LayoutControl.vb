@@ -42,11 +42,9 @@ Namespace DevExpress.XtraLayout
         Public ReadOnly Property OptionsSerialization As New OptionsSerialization
         Public ReadOnly Property OptionsView As New OptionsView
         Public ReadOnly Property OptionsItemText As New OptionsItemText
-        Public ReadOnly Property OptionsFocus As New OptionsFocus
         Public Property AllowCustomizationMenu As Boolean = True
         Public Property MenuManager As Object
         Public Property LookAndFeel As Object
-        Public Property HiddenItemsCustomizationMode As Object
         Public Property CustomizationForm As Customization.CustomizationForm
 
         Public Property Root As LayoutControlGroup
@@ -164,13 +162,7 @@ Namespace DevExpress.XtraLayout
             CustomizationForm.Show(FindForm())
         End Sub
 
-        Public Sub HideCustomizationForm()
-            CustomizationForm?.Hide()
-        End Sub
-
         Public Event PopupMenuShowing As PopupMenuShowingEventHandler
-        Public Event ItemAdded As EventHandler
-        Public Event ItemRemoved As EventHandler
 
         Protected Overrides Sub OnMouseDown(e As MouseEventArgs)
             MyBase.OnMouseDown(e)

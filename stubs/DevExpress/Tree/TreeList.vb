@@ -10,17 +10,12 @@ Namespace DevExpress.XtraTreeList
 
     Public Enum ShowFilterPanelMode
         [Default] = 0
-        ShowAlways = 1
         Never = 2
     End Enum
 
     Public Enum FilterMode
         [Default] = 0
-        Standard = 1
-        Smart = 2
         Extended = 3
-        ParentBranch = 4
-        EntireBranch = 5
         Matches = 6
     End Enum
 
@@ -29,7 +24,6 @@ Namespace DevExpress.XtraTreeList
         Cell = 1
         Column = 2
         Button = 3
-        StateImage = 4
         SelectImage = 5
         Empty = 6
         RowIndicator = 7
@@ -60,11 +54,8 @@ Namespace DevExpress.XtraTreeList
                 Changed?.Invoke()
             End Set
         End Property
-        Public Property ShowRoot As Boolean = True
-        Public Property ShowSummaryFooter As Boolean
         Public Property AllowHtmlDrawHeaders As Boolean
         Public Property ShowAutoFilterRow As Boolean
-        Public Property EnableAppearanceEvenRow As Boolean
         Public Property ShowFilterPanelMode As ShowFilterPanelMode
         Friend Changed As Action
         Public Sub Assign(source As TreeListOptionsView)
@@ -89,9 +80,7 @@ Namespace DevExpress.XtraTreeList
         Public Property AutoPopulateColumns As Boolean = True
         Public Property PopulateServiceColumns As Boolean
         Public Property EnableFiltering As Boolean
-        Public Property AllowRecursiveNodeChecking As Boolean
         Public Property [ReadOnly] As Boolean
-        Public Property AllowExpandOnDblClick As Boolean = True
     End Class
 
     Partial Public Class TreeListOptionsFind
@@ -116,19 +105,16 @@ Namespace DevExpress.XtraTreeList
     Partial Public Class TreeListOptionsMenu
         Public Property EnableFooterMenu As Boolean = True
         Public Property EnableColumnMenu As Boolean = True
-        Public Property EnableNodeMenu As Boolean = True
     End Class
 
     Partial Public Class TreeListOptionsSelection
         Public Property MultiSelect As Boolean
-        Public Property EnableAppearanceFocusedCell As Boolean = True
     End Class
 
     Partial Public Class TreeListOptionsLayout
         Public Property StoreAppearance As Boolean
         Public Property StoreAllOptions As Boolean
         Public Property AddNewColumns As Boolean = True
-        Public Property RemoveOldColumns As Boolean = True
     End Class
 
     ''' <summary>What lies under a point of the tree list: node, column and the kind of place.</summary>
@@ -1008,7 +994,4 @@ Namespace DevExpress.XtraTreeList
         End Function
     End Class
 
-
-
 End Namespace
-

@@ -217,11 +217,7 @@ Namespace DevExpress.XtraTreeList.Columns
         Public Property AllowEdit As Boolean = True
         Public Property [ReadOnly] As Boolean
         Public Property AllowSort As Boolean = True
-        Public Property AllowMove As Boolean = True
-        Public Property AllowSize As Boolean = True
-        Public Property FixedWidth As Boolean
         Public Property ShowInCustomizationForm As Boolean = True
-        Public Property AllowFocus As Boolean = True
     End Class
 
     ''' <summary>A column of a TreeList: the data field it shows, its caption, visibility, position and width.</summary>
@@ -241,7 +237,6 @@ Namespace DevExpress.XtraTreeList.Columns
         Public Property ColumnEdit As XtraEditors.Repository.RepositoryItem
         Public Property SortOrder As SortOrder
         Public Property SortIndex As Integer = -1
-        Public Property UnboundType As Object
         Public Property MinWidth As Integer = 20
         Public ReadOnly Property OptionsColumn As New OptionsColumn
         Public ReadOnly Property Format As New DevExpress.Utils.FormatInfo
@@ -321,12 +316,6 @@ Namespace DevExpress.XtraTreeList.Columns
             End Set
         End Property
 
-        Public ReadOnly Property AbsoluteIndex As Integer
-            Get
-                Return If(TreeList Is Nothing, -1, TreeList.Columns.IndexOf(Me))
-            End Get
-        End Property
-
         Private Sub Changed()
             TreeList?.RefreshView()
         End Sub
@@ -375,13 +364,6 @@ Namespace DevExpress.XtraTreeList.Columns
             Dim _c = Add()
             _c.FieldName = fieldName
             _c.Name = "col" & fieldName
-            Return _c
-        End Function
-
-        Public Function AddVisible(fieldName As String, Optional caption As String = Nothing) As TreeListColumn
-            Dim _c = AddField(fieldName)
-            _c.Caption = caption
-            _c.Visible = True
             Return _c
         End Function
 

@@ -34,10 +34,6 @@ Namespace DevExpress.XtraCharts
         Public Sub New(name As String, view As ViewType)
             Me.Name = name : Me.View = view
         End Sub
-        Public Sub ChangeView(view As ViewType)
-            Me.View = view
-            Owner?.Invalidate()
-        End Sub
         Public Overrides Function ToString() As String
             Return Name
         End Function

@@ -155,7 +155,6 @@ Namespace DevExpress.XtraGauges.Win
         End Sub
         Public ReadOnly Property Gauges As New List(Of Base.BaseGauge)
         Public Property BorderStyle As XtraEditors.Controls.BorderStyles
-        Public Property AutoLayout As Boolean = True
 
         Private Function AddGauge(Of T As Base.BaseGauge)(g As T) As T
             g.Owner = Me

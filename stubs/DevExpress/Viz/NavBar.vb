@@ -5,8 +5,6 @@ Namespace DevExpress.XtraNavBar
 
     Public Enum NavBarViewKind
         [Default]
-        ExplorerBar
-        SideBar
         NavigationPane
     End Enum
 

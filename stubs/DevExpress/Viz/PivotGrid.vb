@@ -21,7 +21,6 @@ Namespace DevExpress.XtraPivotGrid
     End Enum
     Public Enum PivotTotalsVisibility
         AutomaticTotals
-        CustomTotals
         None
     End Enum
     Public Enum PivotRowTotalsLocation
@@ -41,7 +40,6 @@ Namespace DevExpress.XtraPivotGrid
     End Enum
     Public Enum PivotGridMenuType
         Header
-        HeaderArea
         FieldValue
         Cell
     End Enum
@@ -668,10 +666,6 @@ Namespace DevExpress.XtraPivotGrid.Customization
         Excel2007
     End Enum
     Public Enum CustomizationFormLayout
-        StackedDefault
-        StackedSideBySide
-        TopPanelOnly
         BottomPanelOnly2by2
-        BottomPanelOnly1by4
     End Enum
 End Namespace

@@ -8,8 +8,6 @@ Namespace DevExpress.XtraScheduler
         Week
         Month
         Timeline
-        WorkWeek
-        Gantt
     End Enum
 
     ''' <summary>A period step of a timeline (a year, a month) with its caption.</summary>
