@@ -6,7 +6,6 @@ Namespace Csla.Validation
     Public Enum RuleSeverity
         [Error] = 0
         Warning = 1
-        Information = 2
     End Enum
 
     Public Class BrokenRule

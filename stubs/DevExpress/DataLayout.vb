@@ -6,6 +6,5 @@ Namespace DevExpress.XtraDataLayout
     Partial Public Class DataLayoutControl
         Inherits XtraLayout.LayoutControl
         Public Property DataSource As Object
-        Public Property DataMember As String
     End Class
 End Namespace

@@ -173,7 +173,6 @@ Namespace DevExpress.XtraBars.Docking2010.Views
         Public Property Image As Image
         Public Property Manager As DocumentManager
         Public ReadOnly Property Properties As New DocumentProperties
-        Public Property IsVisible As Boolean = True
     End Class
 
     Partial Public Class DocumentProperties
@@ -221,7 +220,6 @@ Namespace DevExpress.XtraBars.Docking2010.Views.WindowsUI
 
     Public Enum NavigationMode
         [New] = 0
-        Back = 1
         Refresh = 3
     End Enum
 
@@ -500,7 +498,6 @@ Namespace DevExpress.XtraBars.Docking2010.Views.WindowsUI
         End Sub
         Public ReadOnly Property Source As IContentContainer
         Public ReadOnly Property Target As IContentContainer
-        Public Property Parameter As Object
     End Class
 
     ''' <summary>
@@ -635,10 +632,6 @@ Namespace DevExpress.XtraBars.Docking2010.Views.WindowsUI
         Public Property View As WindowsUIView
         Public Function Activate(container As IContentContainer) As Boolean
             View?.ActivateContainer(container)
-            Return View IsNot Nothing
-        End Function
-        Public Function Back() As Boolean
-            View?.GoBack()
             Return View IsNot Nothing
         End Function
     End Class

@@ -67,7 +67,6 @@ Namespace DevExpress.XtraEditors
     Public Enum PopupCloseMode
         Normal = 0
         Cancel = 1
-        Immediate = 2
         ButtonClick = 3
     End Enum
 
@@ -859,7 +858,6 @@ Namespace DevExpress.XtraEditors
     Partial Public Class CheckButton
         Inherits SimpleButton
         Public Property Checked As Boolean
-        Public Property GroupIndex As Integer
     End Class
 
     Partial Public Class PanelControl
@@ -935,7 +933,6 @@ Namespace DevExpress.XtraEditors
         Private ReadOnly _split As New SplitContainer With {.Dock = DockStyle.Fill}
         Public ReadOnly Property Panel1 As New SplitGroupPanel
         Public ReadOnly Property Panel2 As New SplitGroupPanel
-        Public Property CollapsePanel As SplitCollapsePanel
         Public Property ShowCaption As Boolean
         Public ReadOnly Property LookAndFeel As New LookAndFeel.UserLookAndFeel(Me)
 
@@ -966,14 +963,6 @@ Namespace DevExpress.XtraEditors
             End Set
         End Property
 
-        Public Property Collapsed As Boolean
-            Get
-                Return _split.Panel1Collapsed OrElse _split.Panel2Collapsed
-            End Get
-            Set(value As Boolean)
-                If CollapsePanel = SplitCollapsePanel.Panel2 Then _split.Panel2Collapsed = value Else _split.Panel1Collapsed = value
-            End Set
-        End Property
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit
         End Sub
         Public Sub EndInit() Implements ISupportInitialize.EndInit
@@ -1169,7 +1158,6 @@ Namespace DevExpress.XtraEditors.Controls
 
     Public Enum PaintStyles
         [Default] = 0
-        Light = 1
     End Enum
 
     Public Enum PictureSizeMode
@@ -1474,7 +1462,6 @@ Namespace DevExpress.XtraEditors.Mask
         DateTime = 1
         Numeric = 3
         RegEx = 4
-        Regular = 5
         Simple = 6
         Custom = 7
         TimeSpan = 8
@@ -1653,8 +1640,6 @@ Namespace DevExpress.XtraEditors.Repository
     Partial Public Class RepositoryItemMemoEdit
         Inherits RepositoryItemTextEdit
         Public Property WordWrap As Boolean = True
-        Public Property ScrollBars As ScrollBars
-        Public Property AcceptsReturn As Boolean = True
         Public Overrides Function CreateEditor() As BaseEdit
             Dim e As New MemoEdit
             e.Properties.Assign(Me)
@@ -1863,7 +1848,6 @@ Namespace DevExpress.XtraEditors.Repository
 
     Partial Public Class RepositoryItemImageEdit
         Inherits RepositoryItemPictureEdit
-        Public Property PopupFormSize As Size
         Public Property Buttons As New EditorButtonCollection
     End Class
 
@@ -2131,7 +2115,6 @@ Namespace DevExpress.XtraEditors.DXErrorProvider
     Public Enum ErrorType
         None = 0
         [Default] = 1
-        Information = 2
         Warning = 3
         Critical = 4
     End Enum
@@ -2149,7 +2132,6 @@ Namespace DevExpress.XtraEditors.DXErrorProvider
         End Sub
 
         Public Property ContainerControl As ContainerControl
-        Public Property DataMember As String
 
         Public Property DataSource As Object
             Get

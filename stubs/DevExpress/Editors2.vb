@@ -54,7 +54,6 @@ Namespace DevExpress.XtraEditors
     Public Enum TileItemCheckMode
         None = 0
         [Single] = 1
-        Multiple = 2
     End Enum
 
     Partial Public Class TileItemAppearances

@@ -553,14 +553,6 @@ Namespace DevExpress.XtraGrid.Columns
             Return c
         End Function
 
-        Public Function AddField(fieldName As String) As GridColumn
-            Dim c = _view.CreateColumn()
-            c.FieldName = fieldName
-            c.Name = "col" & fieldName
-            Add(c)
-            Return c
-        End Function
-
         Public Sub AddRange(columns As GridColumn())
             For Each c In columns
                 Add(c)
@@ -977,15 +969,11 @@ Namespace DevExpress.XtraGrid.Views.Base
         End Sub
         Public ReadOnly Property RowHandle As Integer
         Public ReadOnly Property Row As Object
-        Public Property Valid As Boolean = True
-        Public Property ErrorText As String
     End Class
 
     Partial Public Class BaseContainerValidateEditorEventArgs
         Inherits EventArgs
         Public Property Value As Object
-        Public Property Valid As Boolean = True
-        Public Property ErrorText As String
     End Class
 
     Partial Public Class CustomColumnDisplayTextEventArgs

@@ -76,7 +76,6 @@ Namespace DevExpress.XtraGrid.Views.Grid
 
     Partial Public Class GridOptionsCustomization
         Public Property AllowFilter As Boolean = True
-        Public Property AllowSort As Boolean = True
         Public Property AllowQuickHideColumns As Boolean = True
     End Class
 
@@ -469,7 +468,6 @@ Namespace DevExpress.XtraGrid.Views.BandedGrid
     Partial Public Class GridBandOptions
         Public Property AllowHotTrack As Boolean = True
         Public Property ShowCaption As Boolean = True
-        Public Property ShowInCustomizationForm As Boolean = True
     End Class
 
     ''' <summary>A band: a caption over a group of columns and child bands.</summary>
@@ -626,7 +624,6 @@ Namespace DevExpress.XtraGrid.Views.BandedGrid.ViewInfo
         None = 0
         Column = 1
         ColumnEdge = 2
-        ColumnPanel = 3
         RowIndicator = 8
         RowCell = 9
         Row = 10
@@ -714,7 +711,6 @@ Namespace DevExpress.XtraGrid.Views.Layout
         Public Property TemplateCard As LayoutViewCard = New LayoutViewCard
         Public Property CardMinSize As Size
         Public ReadOnly Property Items As New List(Of Object)
-        Public ReadOnly Property HiddenItems As New List(Of Object)
         Public Event PopupMenuShowing As EventHandler(Of LayoutViewPopupMenuShowingEventArgs)
         Public Overrides Function CreateColumn() As GridColumn
             Return New LayoutViewColumn
@@ -742,7 +738,6 @@ Namespace DevExpress.XtraGrid.Views.Layout
         Inherits EventArgs
         Public Property Menu As DXPopupMenu
         Public Property HitInfo As LayoutViewHitInfo
-        Public Property Allow As Boolean = True
     End Class
 
     Partial Public Class LayoutViewField

@@ -145,7 +145,6 @@ Namespace DevExpress.XtraPrinting
     Partial Public Class PageHeaderArea
         Public ReadOnly Property Content As New List(Of String)
         Public Property Font As Font
-        Public Property LineAlignment As Integer
     End Class
 
     ''' <summary>Holds the document built from a link and its page settings; prints and exports it.</summary>

@@ -4,7 +4,6 @@ Imports System.Windows.Forms
 
 Namespace DevExpress.LookAndFeel
     Public Enum LookAndFeelStyle
-        Flat = 0
         UltraFlat = 1
         Skin = 5
     End Enum

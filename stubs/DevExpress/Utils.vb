@@ -63,7 +63,6 @@ Namespace DevExpress.Utils
 
     Public Enum ToolTipIconType
         None = 0
-        Information = 1
         Warning = 2
         [Error] = 3
         Question = 4
@@ -320,7 +319,6 @@ Namespace DevExpress.Utils
 
     Partial Public Class SuperToolTipSetupArgs
         Public Property Title As New ToolTipTitleItem
-        Public Property Footer As New ToolTipTitleItem
         Public Property AllowHtmlText As DefaultBoolean
     End Class
 
@@ -349,10 +347,6 @@ Namespace DevExpress.Utils
         Public Property AllowHtmlText As Boolean
         Public ReadOnly Property Appearance As New AppearanceObject
         Public Event HyperlinkClick As HyperlinkClickEventHandler
-
-        Public Sub SetToolTip(ctrl As Control, text As String)
-            _tip.SetToolTip(ctrl, text)
-        End Sub
 
     End Class
 
@@ -620,7 +614,6 @@ Namespace DevExpress.Utils.Menu
 
         Public Property Caption As String
         Public Property Image As Image
-        Public Property LargeImage As Image
         Public Property Tag As Object
         Public Property Enabled As Boolean = True
         Public Property Visible As Boolean = True
@@ -778,7 +771,6 @@ Namespace DevExpress.XtraEditors.Controls
         [Default] = 0
         NoBorder = 1
         Simple = 2
-        Flat = 3
         UltraFlat = 5
     End Enum
 End Namespace
@@ -790,13 +782,10 @@ Namespace DevExpress.Utils
         End Sub
         Public Shared ReadOnly Property Control As Color = SystemColors.Control
         Public Shared ReadOnly Property ControlLight As Color = SystemColors.ControlLight
-        Public Shared ReadOnly Property ControlDark As Color = SystemColors.ControlDark
         Public Shared ReadOnly Property ControlText As Color = SystemColors.ControlText
         Public Shared ReadOnly Property Window As Color = SystemColors.Window
-        Public Shared ReadOnly Property WindowText As Color = SystemColors.WindowText
         Public Shared ReadOnly Property Highlight As Color = SystemColors.Highlight
         Public Shared ReadOnly Property HighlightText As Color = SystemColors.HighlightText
-        Public Shared ReadOnly Property GrayText As Color = SystemColors.GrayText
         Public Shared ReadOnly Property Info As Color = SystemColors.Info
         Public Shared ReadOnly Property InfoText As Color = SystemColors.InfoText
     End Class

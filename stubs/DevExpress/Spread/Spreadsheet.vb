@@ -542,11 +542,6 @@ Namespace DevExpress.Spreadsheet
                 Return New Range(_ws, _r)
             End Get
         End Property
-        Public ReadOnly Property RefersTo As String
-            Get
-                Return "=" & _named.RefersTo
-            End Get
-        End Property
     End Class
 
 End Namespace

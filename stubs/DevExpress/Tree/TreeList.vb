@@ -122,11 +122,6 @@ Namespace DevExpress.XtraTreeList
         Public Property Node As TreeListNode
         Public Property Column As TreeListColumn
         Public Property HitInfoType As HitInfoType
-        Public ReadOnly Property InRow As Boolean
-            Get
-                Return Node IsNot Nothing
-            End Get
-        End Property
     End Class
 
     Partial Public Class NodeEventArgs
