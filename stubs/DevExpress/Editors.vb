@@ -1421,8 +1421,26 @@ Namespace DevExpress.XtraEditors.Controls
         Public Property Tag As Object
     End Class
 
+    ''' <summary>The items of a radio group; its editor shows them again whenever the list changes.</summary>
     Partial Public Class RadioGroupItemCollection
         Inherits System.Collections.ObjectModel.Collection(Of RadioGroupItem)
+        Friend Owner As RepositoryItemRadioGroup
+        Protected Overrides Sub InsertItem(index As Integer, item As RadioGroupItem)
+            MyBase.InsertItem(index, item)
+            Owner?.OwnerEdit?.OnPropertiesChanged()
+        End Sub
+        Protected Overrides Sub SetItem(index As Integer, item As RadioGroupItem)
+            MyBase.SetItem(index, item)
+            Owner?.OwnerEdit?.OnPropertiesChanged()
+        End Sub
+        Protected Overrides Sub RemoveItem(index As Integer)
+            MyBase.RemoveItem(index)
+            Owner?.OwnerEdit?.OnPropertiesChanged()
+        End Sub
+        Protected Overrides Sub ClearItems()
+            MyBase.ClearItems()
+            Owner?.OwnerEdit?.OnPropertiesChanged()
+        End Sub
         Public Sub AddRange(items As RadioGroupItem())
             For Each i In items
                 Add(i)
@@ -1768,6 +1786,9 @@ Namespace DevExpress.XtraEditors.Repository
 
     Partial Public Class RepositoryItemRadioGroup
         Inherits RepositoryItem
+        Public Sub New()
+            Items.Owner = Me
+        End Sub
         Public ReadOnly Property Items As New RadioGroupItemCollection
         Public Property Columns As Integer
         Public Property GlyphAlignment As HorzAlignment

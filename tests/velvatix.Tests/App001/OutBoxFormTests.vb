@@ -31,6 +31,9 @@ Namespace App001
                     box.Show()
                     Application.DoEvents()
                     Assert.Equal(3, box.TreeList1.AllNodesCount)
+                    ' The recipient choice shows its four items from the start, the designer's value chosen.
+                    Dim radios = box.RadioGroup1.Controls(0).Controls.OfType(Of RadioButton)()
+                    Assert.Equal({4, 1}, {radios.Count(), radios.Where(Function(r) r.Checked AndAlso r.Text = "Bittorent Sync").Count()})
                     If send Then box.SimpleButton3.PerformClick() Else box.SimpleButton4.PerformClick()
                     Assert.Equal(If(send, DialogResult.OK, DialogResult.Cancel), box.DialogResult)
                     box.Close()
