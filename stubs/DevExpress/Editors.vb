@@ -1421,20 +1421,12 @@ Namespace DevExpress.XtraEditors.Controls
         Public Property Tag As Object
     End Class
 
-    ''' <summary>The items of a radio group; its editor shows them again whenever the list changes.</summary>
+    ''' <summary>The items of a radio group; its editor shows them again when items are added or cleared.</summary>
     Partial Public Class RadioGroupItemCollection
         Inherits System.Collections.ObjectModel.Collection(Of RadioGroupItem)
         Friend Owner As RepositoryItemRadioGroup
         Protected Overrides Sub InsertItem(index As Integer, item As RadioGroupItem)
             MyBase.InsertItem(index, item)
-            Owner?.OwnerEdit?.OnPropertiesChanged()
-        End Sub
-        Protected Overrides Sub SetItem(index As Integer, item As RadioGroupItem)
-            MyBase.SetItem(index, item)
-            Owner?.OwnerEdit?.OnPropertiesChanged()
-        End Sub
-        Protected Overrides Sub RemoveItem(index As Integer)
-            MyBase.RemoveItem(index)
             Owner?.OwnerEdit?.OnPropertiesChanged()
         End Sub
         Protected Overrides Sub ClearItems()
