@@ -81,13 +81,6 @@ Public Class TreeGadget
         '- restore treelayout
         Dim treeLayoutStr As String = Nz(_settings.Descendants(XName.Get("_treeLayout")).Value, String.Empty)
         _treeLayout = Compressor.Decompress(treeLayoutStr)
-        ' The tree's key fields come from the saved layout before any data is bound (the TreeList stand-in's layout
-        ' restore leaves them out).
-        If _treeLayout.TrimStart().StartsWith("<") Then
-            Dim layoutXml As XElement = XElement.Parse(_treeLayout)
-            TreeList1.KeyFieldName = Nz(layoutXml.@KeyFieldName, TreeList1.KeyFieldName)
-            TreeList1.ParentFieldName = Nz(layoutXml.@ParentFieldName, TreeList1.ParentFieldName)
-        End If
         Dim me_sumColumns = Nz(_settings.Descendants(XName.Get("_sumColumns")).Value, String.Empty)
         ' An empty stored value leaves the current list unchanged rather than clearing it.
         If Not String.IsNullOrEmpty(me_sumColumns) Then _sumColumns = me_sumColumns.Split(CChar(",")).ToList

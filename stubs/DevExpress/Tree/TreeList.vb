@@ -282,8 +282,7 @@ Namespace DevExpress.XtraTreeList
             AddHandler Grid.CellPainting, AddressOf Grid_CellPainting
             AddHandler Grid.ColumnWidthChanged, Sub(s, e) If Not _filling AndAlso TypeOf e.Column.Tag Is TreeListColumn Then CType(e.Column.Tag, TreeListColumn).WidthCore = e.Column.Width
             AddHandler Grid.KeyDown, Sub(s, e) OnKeyDown(e)
-            ' a click gives the tree the keyboard (Mono's grid does not take it by itself)
-            AddHandler Grid.MouseDown, Sub(s, e) If Not Grid.Focused Then Grid.Focus()
+            AddHandler Grid.MouseDown, AddressOf Grid_MouseDown
             AddHandler Grid.MouseClick, Sub(s, e) OnMouseClick(ToMe(e))
             AddHandler Grid.MouseDoubleClick, Sub(s, e)
                                                   Dim _e = ToMe(e)
@@ -636,9 +635,23 @@ Namespace DevExpress.XtraTreeList
         End Sub
 
         Public Sub BestFitColumns(applyAutoWidth As Boolean)
-            For Each _c As DataGridViewColumn In Grid.Columns
-                If _c.Visible Then _c.Width = Math.Max(20, _c.GetPreferredWidth(DataGridViewAutoSizeColumnMode.AllCells, True))
+            For Each _c In VisibleColumns
+                BestFit(_c)
             Next
+        End Sub
+
+        ''' <summary>Gives the column the width of its widest text: the header (with room for the sort mark) and the shown
+        ''' rows' cells, the first column's with their indent and expand mark.</summary>
+        Friend Sub BestFit(column As TreeListColumn)
+            Dim _gc = Grid.Columns.Cast(Of DataGridViewColumn).FirstOrDefault(Function(c) c.Tag Is column)
+            If _gc Is Nothing Then Return
+            Dim _width = TextRenderer.MeasureText(_gc.HeaderText, If(Grid.ColumnHeadersDefaultCellStyle.Font, Grid.Font)).Width + 24
+            For Each _r As DataGridViewRow In Grid.Rows
+                Dim _text = CStr(_r.Cells(_gc.Index).Value)
+                If IsFirstColumn(_gc) Then _text = TreePrefix(CType(_r.Tag, TreeListNode)) & _text
+                _width = Math.Max(_width, TextRenderer.MeasureText(_text, If(Grid.DefaultCellStyle.Font, Grid.Font)).Width + 8)
+            Next
+            _gc.Width = _width
         End Sub
 
         Public Function CalcHitInfo(pt As Point) As TreeListHitInfo
@@ -804,10 +817,7 @@ Namespace DevExpress.XtraTreeList
         End Sub
 
         Private Sub Grid_CellMouseDown(sender As Object, e As DataGridViewCellMouseEventArgs)
-            If e.RowIndex < 0 OrElse e.ColumnIndex < 0 Then
-                If e.Button = MouseButtons.Right Then ShowMenu(Grid.PointToClient(Cursor.Position))
-                Return
-            End If
+            If e.RowIndex < 0 OrElse e.ColumnIndex < 0 Then Return
             Dim _n = TryCast(Grid.Rows(e.RowIndex).Tag, TreeListNode)
             If e.Button = MouseButtons.Right Then
                 Grid.CurrentCell = Grid.Rows(e.RowIndex).Cells(If(Grid.Columns(e.ColumnIndex).Visible, e.ColumnIndex, 0))
@@ -816,6 +826,13 @@ Namespace DevExpress.XtraTreeList
             ElseIf e.Button = MouseButtons.Left AndAlso _n IsNot Nothing AndAlso _n.HasChildren AndAlso IsFirstColumn(Grid.Columns(e.ColumnIndex)) AndAlso e.X < TextRenderer.MeasureText(TreePrefix(_n), Grid.Font).Width + 4 Then
                 _n.Expanded = Not _n.Expanded
             End If
+        End Sub
+
+        ''' <summary>A click gives the tree the keyboard (Mono's grid does not take it by itself); a right click outside the
+        ''' cells (a column header, the empty area), where Mono's grid raises no CellMouseDown, shows that place's menu.</summary>
+        Private Sub Grid_MouseDown(sender As Object, e As MouseEventArgs)
+            If Not Grid.Focused Then Grid.Focus()
+            If e.Button = MouseButtons.Right AndAlso Grid.HitTest(e.X, e.Y).Type <> DataGridViewHitTestType.Cell Then ShowMenu(e.Location)
         End Sub
 
         ''' <summary>Raises PopupMenuShowing with a menu for the clicked place and shows the menu the handlers filled.</summary>
@@ -900,7 +917,7 @@ Namespace DevExpress.XtraTreeList
 #End Region
 
 #Region "Layout"
-        ''' <summary>Writes the columns (field, name, caption, visibility, order, width) and view options as XML.</summary>
+        ''' <summary>Writes the key fields, the columns (field, name, caption, visibility, order, width) and view options as XML.</summary>
         Public Sub SaveLayoutToStream(stream As Stream)
             Dim _x As New XElement("TreeListLayout", New XAttribute("KeyFieldName", KeyFieldName), New XAttribute("ParentFieldName", ParentFieldName),
                 New XElement("OptionsView", From p In GetType(TreeListOptionsView).GetProperties() Where p.CanWrite Select New XAttribute(p.Name, p.GetValue(OptionsView))),
@@ -924,11 +941,17 @@ Namespace DevExpress.XtraTreeList
             SaveLayoutToXml(xmlFile)
         End Sub
 
-        ''' <summary>Applies a layout written by SaveLayoutToStream: columns are matched by Name, then FieldName.</summary>
+        ''' <summary>Applies a layout written by SaveLayoutToStream: the key fields, the view options, and the columns
+        ''' (matched by Name, then FieldName).</summary>
         Public Sub RestoreLayoutFromStream(stream As Stream)
             Dim _x = XElement.Load(stream)
             BeginUpdate()
             Try
+                Dim _key = If(CStr(_x.@KeyFieldName), _keyFieldName), _parent = If(CStr(_x.@ParentFieldName), _parentFieldName)
+                If _key <> _keyFieldName OrElse _parent <> _parentFieldName Then
+                    _keyFieldName = _key : _parentFieldName = _parent
+                    RefreshDataSource()
+                End If
                 Dim _ov = _x.Element("OptionsView")
                 If _ov IsNot Nothing Then
                     For Each _p In GetType(TreeListOptionsView).GetProperties().Where(Function(p) p.CanWrite)

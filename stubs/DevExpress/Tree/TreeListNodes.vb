@@ -321,7 +321,7 @@ Namespace DevExpress.XtraTreeList.Columns
         End Sub
 
         Public Sub BestFit()
-            TreeList?.BestFitColumns()
+            TreeList?.BestFit(Me)
         End Sub
 
         Public Overrides Function ToString() As String

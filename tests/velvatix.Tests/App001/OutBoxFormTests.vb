@@ -50,6 +50,10 @@ Namespace App001
                 box.TreeList1.ExpandAll()
                 ClickMenuItem(box.TreeList1, HitInfoType.Empty, Nothing, "CollapseAll")
                 Assert.False(box.TreeList1.Nodes(0).Expanded)
+                ' Best Fit gives the column at least its caption's width.
+                Dim name = box.TreeList1.Columns.ColumnByFieldName("DocumentName")
+                ClickMenuItem(box.TreeList1, HitInfoType.Column, name, "BestFit")
+                Assert.InRange(name.Width, TextRenderer.MeasureText(name.GetCaption(), box.TreeList1.Font).Width, 400)
                 ClickMenuItem(box.TreeList1, HitInfoType.Column, box.TreeList1.Columns.ColumnByFieldName("DocRef"), "MemoEdit")
                 box.Close()
             End Using
