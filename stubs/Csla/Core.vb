@@ -79,11 +79,6 @@ Namespace Csla.Core
                 Return _isDirty
             End Get
         End Property
-        Public ReadOnly Property IsDeleted As Boolean
-            Get
-                Return _isDeleted
-            End Get
-        End Property
         Public Overridable ReadOnly Property IsValid As Boolean Implements IEditableBusinessObject.IsValid
             Get
                 CheckRules()

@@ -194,7 +194,6 @@ Namespace DevExpress.XtraBars.Ribbon
         Public Property Enabled As Boolean = True
         Public Property SuperTip As SuperToolTip
         Public Property GalleryGroup As GalleryItemGroup
-        Public ReadOnly Property ImageOptions As New Object
     End Class
 
     Partial Public Class GalleryItemCollection

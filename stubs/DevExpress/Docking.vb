@@ -362,7 +362,6 @@ Namespace DevExpress.XtraBars.Docking2010.Views.WindowsUI
     End Class
 
     Partial Public Class ContentContainerProperties
-        Public Property ShowCaption As Utils.DefaultBoolean
         Public Property AllowHtmlDraw As Utils.DefaultBoolean
         Public Property ItemSize As XtraEditors.TileItemSize
         Public Property ShowGroupText As Utils.DefaultBoolean

@@ -104,7 +104,6 @@ Namespace DevExpress.XtraEditors
 
         Public Property IsModified As Boolean
         Public Property EnterMoveNextControl As Boolean
-        Public Property ErrorText As String
         Public Property ErrorIcon As Image
         Public Property ToolTip As String
         Public Property ToolTipTitle As String
@@ -820,7 +819,6 @@ Namespace DevExpress.XtraEditors
     Partial Public Class SimpleButton
         Inherits Button
         Public ReadOnly Property Appearance As New AppearanceObject
-        Public ReadOnly Property ImageOptions As New SimpleButtonImageOptions(Me)
         Public ReadOnly Property LookAndFeel As New LookAndFeel.UserLookAndFeel(Me)
         Public Property ButtonStyle As BorderStyles
         Public Property ImageLocation As ImageLocation
@@ -933,7 +931,6 @@ Namespace DevExpress.XtraEditors
         Private ReadOnly _split As New SplitContainer With {.Dock = DockStyle.Fill}
         Public ReadOnly Property Panel1 As New SplitGroupPanel
         Public ReadOnly Property Panel2 As New SplitGroupPanel
-        Public Property ShowCaption As Boolean
         Public ReadOnly Property LookAndFeel As New LookAndFeel.UserLookAndFeel(Me)
 
         Public Sub New()
@@ -1215,7 +1212,6 @@ Namespace DevExpress.XtraEditors.Controls
         Public Property Tag As Object
         Public Property SuperTip As SuperToolTip
         Public ReadOnly Property Appearance As New AppearanceObject
-        Public ReadOnly Property ImageOptions As New EditorButtonImageOptions
         Public Property Index As Integer
         Public ReadOnly Property DisplayText As String
             Get
@@ -1588,8 +1584,6 @@ Namespace DevExpress.XtraEditors.Repository
         End Sub
         Public Sub EndInit() Implements ISupportInitialize.EndInit
         End Sub
-        Public Sub CancelUpdate()
-        End Sub
 
         Protected Friend Sub RaiseClick(sender As Object)
             RaiseEvent Click(sender, EventArgs.Empty)
@@ -1602,7 +1596,6 @@ Namespace DevExpress.XtraEditors.Repository
         Public Property CharacterCasing As CharacterCasing
         Public Property UseSystemPasswordChar As Boolean
         Public Property PasswordChar As Char
-        Public Property AutoComplete As Boolean
         Public Property NullValuePrompt As String
         Public ReadOnly Property Mask As New Mask.MaskProperties
         Public Overrides Sub Assign(item As RepositoryItem)
@@ -1740,7 +1733,6 @@ Namespace DevExpress.XtraEditors.Repository
         Public Property PictureUnchecked As Image
         Public Property PictureGrayed As Image
         Public Property GlyphAlignment As HorzAlignment
-        Public Property ImageOptions As New CheckEditImageOptions
         Public Overrides Sub Assign(item As RepositoryItem)
             MyBase.Assign(item)
             Dim c = TryCast(item, RepositoryItemCheckEdit)
@@ -1834,7 +1826,6 @@ Namespace DevExpress.XtraEditors.Repository
     Partial Public Class RepositoryItemPictureEdit
         Inherits RepositoryItem
         Public Property SizeMode As PictureSizeMode
-        Public Property ShowMenu As Boolean = True
         Public ReadOnly Property Buttons As New EditorButtonCollection
         ''' <summary>An image from an Image value or image bytes.</summary>
         Public Shared Function ToImage(value As Object) As Image
@@ -1875,8 +1866,6 @@ Namespace DevExpress.XtraEditors.Repository
         Public Property DisplayMember As String = String.Empty
         Public Property ValueMember As String = String.Empty
         Public Property PopupFormSize As Size
-        Public Property ShowFooter As Boolean = True
-        Public Property AutoComplete As Boolean = True
 
         Public Function GetRows() As IEnumerable
             Dim ds = DataSource

@@ -363,9 +363,6 @@ Namespace DevExpress.XtraGrid.Columns
         Public Property AllowEdit As Boolean = True
         Public Property [ReadOnly] As Boolean
         Public Property AllowMerge As DefaultBoolean = DefaultBoolean.Default
-        Public Property AllowSort As DefaultBoolean = DefaultBoolean.Default
-        Public Property ShowCaption As Boolean = True
-        Public Property ShowInCustomizationForm As Boolean = True
         Public Property TabStop As Boolean = True
         Public Property AllowCellMerge As DefaultBoolean = DefaultBoolean.Default
     End Class
@@ -392,7 +389,6 @@ Namespace DevExpress.XtraGrid.Columns
         Public Property CustomizationCaption As String = String.Empty
         Public Property ToolTip As String
         Public Property Width As Integer
-        Public Property MinWidth As Integer
         Public Property MaxWidth As Integer
         Public Property Fixed As FixedStyle
         Public Property GroupIndex As Integer = -1
@@ -410,8 +406,6 @@ Namespace DevExpress.XtraGrid.Columns
         Public ReadOnly Property AppearanceHeader As New AppearanceObject
         Public ReadOnly Property DisplayFormat As New FormatInfo
         Public ReadOnly Property SummaryItem As New GridColumnSummaryItem
-        Public ReadOnly Property Summary As New GridColumnSummaryItemCollection
-        Public ReadOnly Property ImageOptions As New EditorsImageOptions
 
         Public Property FieldName As String
             Get
@@ -490,9 +484,6 @@ Namespace DevExpress.XtraGrid.Columns
             Return SplitName(_fieldName)
         End Function
 
-        Public Function GetTextCaption() As String
-            Return GetCaption()
-        End Function
 
         ''' <summary>"OrderDate" shows as "Order Date".</summary>
         Friend Shared Function SplitName(name As String) As String
@@ -582,7 +573,6 @@ Namespace DevExpress.XtraGrid.Columns
     End Class
 
     Partial Public Class LayoutViewFieldOptions
-        Public Property ShowCaption As Boolean = True
     End Class
 
 End Namespace
@@ -791,9 +781,6 @@ Namespace DevExpress.XtraGrid.Views.Base
             GridControl?.Focus()
         End Sub
 
-        Public Sub PopulateColumns()
-            PopulateColumnsCore()
-        End Sub
 
         Protected Overridable Sub PopulateColumnsCore()
         End Sub
@@ -855,9 +842,6 @@ Namespace DevExpress.XtraGrid.Views.Base
             Return New List(Of String)
         End Function
 
-        Public Sub ExportToText(path As String, separator As String)
-            File.WriteAllLines(path, GetTextLines(separator))
-        End Sub
 
         Public Sub ShowPrintPreview()
             Dim link As New XtraPrinting.PrintableComponentLink With {.Component = GridControl}

@@ -12,7 +12,6 @@ Namespace DevExpress.XtraGrid.Views.Grid
 
     Public Enum GridMenuType
         User = 0
-        Summary = 1
         Column = 2
         Group = 3
         Row = 4
@@ -231,11 +230,6 @@ Namespace DevExpress.XtraGrid.Views.Grid
             End Get
         End Property
 
-        Public ReadOnly Property VisibleColumns As List(Of GridColumn)
-            Get
-                Return Columns.Where(Function(c) c.Visible).OrderBy(Function(c) c.VisibleIndex).ToList()
-            End Get
-        End Property
 
         Public Function GetGroupRowValue(rowHandle As Integer) As Object
             Dim c = GroupedColumns.FirstOrDefault()
@@ -374,7 +368,6 @@ Namespace DevExpress.XtraGrid.Views.Grid.ViewInfo
         Row = 10
         RowGroupButton = 12
         EmptyRow = 13
-        Footer = 14
         CustomizationForm = 16
         Band = 20
         Cell = 24
@@ -467,7 +460,6 @@ Namespace DevExpress.XtraGrid.Views.BandedGrid
 
     Partial Public Class GridBandOptions
         Public Property AllowHotTrack As Boolean = True
-        Public Property ShowCaption As Boolean = True
     End Class
 
     ''' <summary>A band: a caption over a group of columns and child bands.</summary>
@@ -482,7 +474,6 @@ Namespace DevExpress.XtraGrid.Views.BandedGrid
         Public Property Visible As Boolean = True
         Public Property VisibleIndex As Integer
         Public Property Width As Integer
-        Public Property MinWidth As Integer
         Public Property Fixed As FixedStyle
         Public Property Tag As Object
         Public Property Image As Image
@@ -495,7 +486,6 @@ Namespace DevExpress.XtraGrid.Views.BandedGrid
         Public ReadOnly Property Columns As GridBandColumnCollection
         Public ReadOnly Property Children As GridBandCollection
         Public ReadOnly Property AppearanceHeader As New AppearanceObject
-        Public ReadOnly Property ImageOptions As New EditorsImageOptions
         Public ReadOnly Property HasChildren As Boolean
             Get
                 Return Children.Count > 0
@@ -767,7 +757,6 @@ Namespace DevExpress.XtraGrid.Views.Card
             GridControl = grid
         End Sub
         Public ReadOnly Property OptionsView As New CardOptionsView
-        Public Property CardWidth As Integer = 200
     End Class
 End Namespace
 

@@ -101,7 +101,6 @@ Namespace DevExpress.XtraLayout
         Public Property MaxSize As Size
         Public Property SizeConstraintsType As SizeConstraintsType
         Public Property AllowHotTrack As Boolean = True
-        Public Property ShowInCustomizationForm As Boolean = True
         Public Property Padding As New Utils.Padding(5)
         Public Property Image As Image
         Public Property Owner As ILayoutControl

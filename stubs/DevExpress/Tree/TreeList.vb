@@ -55,7 +55,6 @@ Namespace DevExpress.XtraTreeList
             End Set
         End Property
         Public Property AllowHtmlDrawHeaders As Boolean
-        Public Property ShowAutoFilterRow As Boolean
         Public Property ShowFilterPanelMode As ShowFilterPanelMode
         Friend Changed As Action
         Public Sub Assign(source As TreeListOptionsView)
@@ -174,7 +173,6 @@ Namespace DevExpress.XtraTreeList
             MyBase.New(node)
         End Sub
         Public Property Valid As Boolean = True
-        Public Property ErrorText As String = String.Empty
     End Class
     Public Delegate Sub ValidateNodeEventHandler(sender As Object, e As ValidateNodeEventArgs)
 

@@ -236,7 +236,6 @@ Namespace DevExpress.XtraTreeList.Columns
         Public Property ToolTip As String = String.Empty
         Public Property ColumnEdit As XtraEditors.Repository.RepositoryItem
         Public Property SortOrder As SortOrder
-        Public Property SortIndex As Integer = -1
         Public Property MinWidth As Integer = 20
         Public ReadOnly Property OptionsColumn As New OptionsColumn
         Public ReadOnly Property Format As New DevExpress.Utils.FormatInfo
