@@ -1753,9 +1753,6 @@ Namespace DevExpress.XtraEditors.Repository
         End Function
     End Class
 
-    Partial Public Class CheckEditImageOptions
-    End Class
-
     Partial Public Class RepositoryItemToggleSwitch
         Inherits RepositoryItemCheckEdit
         Public Property OnText As String = "On"

@@ -484,7 +484,6 @@ Namespace DevExpress.XtraGrid.Columns
             Return SplitName(_fieldName)
         End Function
 
-
         ''' <summary>"OrderDate" shows as "Order Date".</summary>
         Friend Shared Function SplitName(name As String) As String
             If String.IsNullOrEmpty(name) Then Return String.Empty
@@ -570,9 +569,6 @@ Namespace DevExpress.XtraGrid.Columns
 
     Partial Public Class LayoutViewColumn
         Inherits GridColumn
-    End Class
-
-    Partial Public Class LayoutViewFieldOptions
     End Class
 
 End Namespace
@@ -781,7 +777,6 @@ Namespace DevExpress.XtraGrid.Views.Base
             GridControl?.Focus()
         End Sub
 
-
         Protected Overridable Sub PopulateColumnsCore()
         End Sub
 
@@ -841,7 +836,6 @@ Namespace DevExpress.XtraGrid.Views.Base
         Public Overridable Function GetTextLines(separator As String) As List(Of String)
             Return New List(Of String)
         End Function
-
 
         Public Sub ShowPrintPreview()
             Dim link As New XtraPrinting.PrintableComponentLink With {.Component = GridControl}
