@@ -33,10 +33,6 @@ Namespace DevExpress.XtraBars
         End Sub
     End Class
 
-    Partial Public Class BarOptions
-        Public Property MultiLine As Boolean
-    End Class
-
     ''' <summary>A tool bar: its links show as buttons in a ToolStrip docked on the manager's form.</summary>
     Partial Public Class Bar
         Inherits Component

@@ -178,23 +178,6 @@ Namespace DevExpress.XtraBars.Docking2010.Views
     Partial Public Class DocumentProperties
     End Class
 
-    Partial Public Class QueryControlEventArgs
-        Inherits EventArgs
-        Public Sub New(document As BaseDocument)
-            Me.Document = document
-        End Sub
-        Public ReadOnly Property Document As BaseDocument
-        Public Property Control As Control
-    End Class
-
-    Partial Public Class DocumentEventArgs
-        Inherits EventArgs
-        Public Sub New(document As BaseDocument)
-            Me.Document = document
-        End Sub
-        Public ReadOnly Property Document As BaseDocument
-    End Class
-
 End Namespace
 
 Namespace DevExpress.XtraBars.Docking2010.Views.WindowsUI
@@ -488,15 +471,6 @@ Namespace DevExpress.XtraBars.Docking2010.Views.WindowsUI
                 Return Me.FirstOrDefault(Function(c) c.Name = name)
             End Get
         End Property
-    End Class
-
-    Partial Public Class NavigationEventArgs
-        Inherits EventArgs
-        Public Sub New(source As IContentContainer, target As IContentContainer)
-            Me.Source = source : Me.Target = target
-        End Sub
-        Public ReadOnly Property Source As IContentContainer
-        Public ReadOnly Property Target As IContentContainer
     End Class
 
     ''' <summary>

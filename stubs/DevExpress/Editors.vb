@@ -329,35 +329,9 @@ Namespace DevExpress.XtraEditors
         End Property
     End Class
 
-    Partial Public Class SpinEdit
-        Inherits TextEdit
-        Public Property Value As Decimal
-            Get
-                Dim d As Decimal
-                Decimal.TryParse(Text, d)
-                Return d
-            End Get
-            Set(value As Decimal)
-                EditValue = value
-            End Set
-        End Property
-    End Class
-
     Partial Public Class DateEdit
         Inherits ButtonEdit
         Public Property DateTime As Date
-            Get
-                Return If(TypeOf EditValue Is Date, CDate(EditValue), Date.MinValue)
-            End Get
-            Set(value As Date)
-                EditValue = value
-            End Set
-        End Property
-    End Class
-
-    Partial Public Class TimeEdit
-        Inherits ButtonEdit
-        Public Property Time As Date
             Get
                 Return If(TypeOf EditValue Is Date, CDate(EditValue), Date.MinValue)
             End Get
@@ -837,27 +811,6 @@ Namespace DevExpress.XtraEditors
         End Sub
     End Class
 
-    Partial Public Class SimpleButtonImageOptions
-        Private ReadOnly _owner As Button
-        Public Sub New(owner As Button)
-            _owner = owner
-        End Sub
-        Public Property Image As Image
-            Get
-                Return _owner.Image
-            End Get
-            Set(value As Image)
-                _owner.Image = value
-            End Set
-        End Property
-        Public Property Location As ImageLocation
-    End Class
-
-    Partial Public Class CheckButton
-        Inherits SimpleButton
-        Public Property Checked As Boolean
-    End Class
-
     Partial Public Class PanelControl
         Inherits Panel
         Implements ISupportInitialize
@@ -903,17 +856,6 @@ Namespace DevExpress.XtraEditors
             End Set
         End Property
     End Class
-
-    Public Enum SplitFixedPanel
-        None = 0
-        Panel1 = 1
-        Panel2 = 2
-    End Enum
-
-    Public Enum SplitPanelVisibility
-        Panel1 = 1
-        Panel2 = 2
-    End Enum
 
     Partial Public Class SplitGroupPanel
         Inherits GroupControl
@@ -966,17 +908,6 @@ Namespace DevExpress.XtraEditors
         End Sub
     End Class
 
-    Public Enum SplitCollapsePanel
-        None = 0
-        Panel1 = 1
-        Panel2 = 2
-    End Enum
-
-    Partial Public Class XtraScrollableControl
-        Inherits ScrollableControl
-        Public ReadOnly Property Appearance As New AppearanceObject
-    End Class
-
     Partial Public Class XtraUserControl
         Inherits UserControl
         Public ReadOnly Property Appearance As New AppearanceObject
@@ -994,106 +925,6 @@ Namespace DevExpress.XtraEditors
         Public ReadOnly Property Appearance As New AppearanceObject
         Public ReadOnly Property LookAndFeel As New LookAndFeel.UserLookAndFeel(Me)
         Public Property FormBorderEffect As FormBorderEffect
-    End Class
-
-    Partial Public Class FormIconOptions
-        Private ReadOnly _f As Form
-        Public Sub New(f As Form)
-            _f = f
-        End Sub
-        Public Property Icon As Icon
-            Get
-                Return _f.Icon
-            End Get
-            Set(value As Icon)
-                _f.Icon = value
-            End Set
-        End Property
-        Public Property Image As Image
-    End Class
-
-    Partial Public Class XtraDialogArgs
-        Public Property Caption As String
-        Public Property Content As Control
-        Public Property Buttons As DialogResult()
-        Public Property Owner As IWin32Window
-    End Class
-
-    ''' <summary>Shows a control inside a modal dialog with OK/Cancel (or the given) buttons.</summary>
-    Partial Public Class XtraDialog
-        Public Shared Function Show(owner As IWin32Window, content As Control, caption As String) As DialogResult
-            Return Show(New XtraDialogArgs With {.Owner = owner, .Content = content, .Caption = caption, .Buttons = {DialogResult.OK, DialogResult.Cancel}})
-        End Function
-        Public Shared Function Show(owner As IWin32Window, content As Control, caption As String, buttons As MessageBoxButtons) As DialogResult
-            Dim b = If(buttons = MessageBoxButtons.OK, {DialogResult.OK}, If(buttons = MessageBoxButtons.YesNo, {DialogResult.Yes, DialogResult.No}, {DialogResult.OK, DialogResult.Cancel}))
-            Return Show(New XtraDialogArgs With {.Owner = owner, .Content = content, .Caption = caption, .Buttons = b})
-        End Function
-        Public Shared Function Show(content As Control, caption As String) As DialogResult
-            Return Show(Nothing, content, caption)
-        End Function
-        Public Shared Function Show(args As XtraDialogArgs) As DialogResult
-            Using f As New Form With {.Text = args.Caption, .StartPosition = FormStartPosition.CenterParent, .MinimizeBox = False, .MaximizeBox = False}
-                Dim bar As New FlowLayoutPanel With {.Dock = DockStyle.Bottom, .FlowDirection = FlowDirection.RightToLeft, .Height = 34}
-                For Each r In If(args.Buttons, {DialogResult.OK, DialogResult.Cancel})
-                    bar.Controls.Add(New Button With {.Text = r.ToString(), .DialogResult = r})
-                Next
-                args.Content.Dock = DockStyle.Fill
-                f.ClientSize = New Size(Math.Max(200, args.Content.Width), args.Content.Height + bar.Height)
-                f.Controls.Add(args.Content)
-                f.Controls.Add(bar)
-                Dim res = f.ShowDialog(args.Owner)
-                f.Controls.Remove(args.Content)
-                Return res
-            End Using
-        End Function
-    End Class
-
-    ''' <summary>Message boxes shown with the WinForms MessageBox.</summary>
-    Partial Public Class XtraMessageBox
-        Public Shared Property AllowHtmlText As Boolean
-        Public Shared Function Show(text As String) As DialogResult
-            Return MessageBox.Show(text)
-        End Function
-        Public Shared Function Show(text As String, caption As String) As DialogResult
-            Return MessageBox.Show(text, caption)
-        End Function
-        Public Shared Function Show(text As String, caption As String, buttons As MessageBoxButtons) As DialogResult
-            Return MessageBox.Show(text, caption, buttons)
-        End Function
-        Public Shared Function Show(text As String, caption As String, buttons As MessageBoxButtons, icon As MessageBoxIcon) As DialogResult
-            Return MessageBox.Show(text, caption, buttons, icon)
-        End Function
-        Public Shared Function Show(text As String, caption As String, buttons As MessageBoxButtons, icon As MessageBoxIcon, defaultButton As MessageBoxDefaultButton) As DialogResult
-            Return MessageBox.Show(text, caption, buttons, icon, defaultButton)
-        End Function
-        Public Shared Function Show(owner As IWin32Window, text As String) As DialogResult
-            Return MessageBox.Show(owner, text)
-        End Function
-        Public Shared Function Show(owner As IWin32Window, text As String, caption As String) As DialogResult
-            Return MessageBox.Show(owner, text, caption)
-        End Function
-        Public Shared Function Show(owner As IWin32Window, text As String, caption As String, buttons As MessageBoxButtons) As DialogResult
-            Return MessageBox.Show(owner, text, caption, buttons)
-        End Function
-        Public Shared Function Show(owner As IWin32Window, text As String, caption As String, buttons As MessageBoxButtons, icon As MessageBoxIcon) As DialogResult
-            Return MessageBox.Show(owner, text, caption, buttons, icon)
-        End Function
-    End Class
-
-    Partial Public Class XtraInputBox
-        Public Shared Function Show(prompt As String, title As String, defaultResponse As String) As String
-            Return Interaction.InputBox(prompt, title, defaultResponse)
-        End Function
-    End Class
-
-    Partial Public Class ChangingEventArgs
-        Inherits CancelEventArgs
-        Public Sub New(oldValue As Object, newValue As Object)
-            Me.OldValue = oldValue
-            Me.NewValue = newValue
-        End Sub
-        Public ReadOnly Property OldValue As Object
-        Public Property NewValue As Object
     End Class
 
     ''' <summary>A list of items to pick one from.</summary>
@@ -1153,27 +984,8 @@ Namespace DevExpress.XtraEditors.Controls
         NoAction = 2
     End Enum
 
-    Public Enum PaintStyles
-        [Default] = 0
-    End Enum
-
     Public Enum PictureSizeMode
         Zoom = 2
-    End Enum
-
-    Public Enum ShowDropDown
-        Never = 0
-        SingleClick = 1
-        DoubleClick = 2
-    End Enum
-
-    Public Enum BestFitMode
-        None = 0
-        BestFit = 1
-    End Enum
-
-    Public Enum EditorButtonsStyle
-        [Default] = 0
     End Enum
 
     ''' <summary>A button of a ButtonEdit: kind, caption, image, tag.</summary>
@@ -1233,11 +1045,6 @@ Namespace DevExpress.XtraEditors.Controls
         End Property
     End Class
 
-    Partial Public Class EditorButtonImageOptions
-        Public Property Image As Image
-        Public Property Location As XtraEditors.ImageLocation
-    End Class
-
     Partial Public Class EditorButtonCollection
         Inherits System.Collections.ObjectModel.Collection(Of EditorButton)
         Public Sub AddRange(buttons As EditorButton())
@@ -1278,29 +1085,6 @@ Namespace DevExpress.XtraEditors.Controls
     End Class
 
     Public Delegate Sub OpenLinkEventHandler(sender As Object, e As OpenLinkEventArgs)
-
-    Partial Public Class CloseUpEventArgs
-        Inherits EventArgs
-        Public Sub New(value As Object, accept As Boolean)
-            Me.Value = value
-            AcceptValue = accept
-        End Sub
-        Public Property Value As Object
-        Public Property AcceptValue As Boolean
-        Public Property CloseMode As XtraEditors.PopupCloseMode
-    End Class
-
-    Partial Public Class ConvertEditValueEventArgs
-        Inherits EventArgs
-        Public Property Value As Object
-        Public Property Handled As Boolean
-    End Class
-
-    Partial Public Class CustomDisplayTextEventArgs
-        Inherits EventArgs
-        Public Property Value As Object
-        Public Property DisplayText As String
-    End Class
 
     Partial Public Class ExceptionEventArgs
         Inherits EventArgs
@@ -1671,12 +1455,6 @@ Namespace DevExpress.XtraEditors.Repository
         End Function
     End Class
 
-    Partial Public Class RepositoryItemSpinEdit
-        Inherits RepositoryItemButtonEdit
-        Public Property MinValue As Decimal
-        Public Property MaxValue As Decimal
-    End Class
-
     Partial Public Class RepositoryItemDateEdit
         Inherits RepositoryItemButtonEdit
         Public Property MinValue As Date
@@ -1847,11 +1625,6 @@ Namespace DevExpress.XtraEditors.Repository
         End Function
     End Class
 
-    Partial Public Class RepositoryItemImageEdit
-        Inherits RepositoryItemPictureEdit
-        Public Property Buttons As New EditorButtonCollection
-    End Class
-
     ''' <summary>Lookup settings: the rows (DataSource), which member is shown and which is the value.</summary>
     Partial Public Class RepositoryItemLookUpEditBase
         Inherits RepositoryItemButtonEdit
@@ -1937,11 +1710,6 @@ Namespace DevExpress.XtraEditors.Repository
         End Function
     End Class
 
-    Partial Public Class RepositoryItemGridLookUpEdit
-        Inherits RepositoryItemGridLookUpEditBase
-        Public Property View As XtraGrid.Views.Grid.GridView = New XtraGrid.Views.Grid.GridView
-    End Class
-
     Partial Public Class RepositoryItemCollection
         Inherits System.Collections.ObjectModel.Collection(Of RepositoryItem)
         Public Sub AddRange(items As RepositoryItem())
@@ -1965,10 +1733,6 @@ Namespace DevExpress.XtraEditors.Repository
         End Property
     End Class
 
-    Partial Public Class PersistentRepository
-        Inherits Component
-        Public ReadOnly Property Items As New RepositoryItemCollection
-    End Class
 End Namespace
 
 Namespace DevExpress.Utils

@@ -326,10 +326,6 @@ Namespace DevExpress.XtraEditors
     End Class
 
     ' ---- range control ----
-    Public Enum RangeControlSelectionType
-        Flag = 1
-    End Enum
-
     Partial Public Class RangeControlRange
         Public Sub New()
         End Sub

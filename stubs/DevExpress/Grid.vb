@@ -216,31 +216,11 @@ Namespace DevExpress.XtraGrid
         DisplayText = 1
     End Enum
 
-    Public Enum FormatRuleApplyTo
-        Column = 0
-        Row = 1
-    End Enum
-
-    Partial Public Class GridFormatRule
-        Public Property Column As GridColumn
-        Public Property Name As String
-        Public Property Enabled As Boolean = True
-    End Class
-
-    Partial Public Class StyleFormatCondition
-        Public Property Column As GridColumn
-        Public Property Condition As Integer
-        Public Property Value1 As Object
-        Public Property Value2 As Object
-        Public ReadOnly Property Appearance As New AppearanceObject
-    End Class
-
     Partial Public Class GridSummaryItem
         Public Property FieldName As String
         Public Property SummaryType As Data.SummaryItemType = Data.SummaryItemType.None
         Public Property DisplayFormat As String = String.Empty
         Public Property Tag As Object
-        Public Property ShowInGroupColumnFooter As GridColumn
         Public Sub New()
         End Sub
         Public Sub New(type As Data.SummaryItemType, fieldName As String, displayFormat As String)
@@ -260,39 +240,6 @@ Namespace DevExpress.XtraGrid
         End Sub
     End Class
 
-    Partial Public Class GridGroupSummaryItem
-        Inherits GridSummaryItem
-        Public Sub New()
-        End Sub
-        Public Sub New(type As Data.SummaryItemType, fieldName As String, showInColumn As GridColumn, displayFormat As String)
-            MyBase.New(type, fieldName, displayFormat)
-            ShowInGroupColumnFooter = showInColumn
-        End Sub
-    End Class
-
-    Partial Public Class GridGroupSummaryItemCollection
-        Inherits List(Of GridSummaryItem)
-        Public Overloads Function Add(type As Data.SummaryItemType, fieldName As String, showInColumn As GridColumn, displayFormat As String) As GridGroupSummaryItem
-            Dim s As New GridGroupSummaryItem(type, fieldName, showInColumn, displayFormat)
-            Add(s)
-            Return s
-        End Function
-        Public Overloads Function Add(type As Data.SummaryItemType, fieldName As String, showInColumn As GridColumn) As GridGroupSummaryItem
-            Return Add(type, fieldName, showInColumn, "")
-        End Function
-    End Class
-
-    Partial Public Class GridColumnSummaryItemCollection
-        Inherits List(Of GridSummaryItem)
-        Public Overloads Function Add(type As Data.SummaryItemType, fieldName As String, displayFormat As String) As GridColumnSummaryItem
-            Dim s As New GridColumnSummaryItem(type, fieldName, displayFormat)
-            Add(s)
-            Return s
-        End Function
-        Public Overloads Function Add(type As Data.SummaryItemType) As GridColumnSummaryItem
-            Return Add(type, "", "")
-        End Function
-    End Class
 End Namespace
 
 Namespace DevExpress.Data
@@ -312,21 +259,6 @@ Namespace DevExpress.Data
         Descending = 2
     End Enum
 
-    Public Enum UnboundColumnType
-        [Integer] = 1
-        [Decimal] = 2
-        DateTime = 3
-        [String] = 4
-        [Boolean] = 5
-        [Object] = 6
-    End Enum
-
-    Public Enum SelectionChangedAction
-        Add = 0
-        Remove = 1
-        Refresh = 2
-    End Enum
-
     Partial Public Class SelectionChangedEventArgs
         Inherits EventArgs
         Public Sub New()
@@ -343,12 +275,6 @@ Namespace DevExpress.Data
 
     Public Delegate Sub SelectionChangedEventHandler(sender As Object, e As SelectionChangedEventArgs)
 
-    Partial Public Class CustomSummaryEventArgs
-        Inherits EventArgs
-        Public Property Item As Object
-        Public Property FieldValue As Object
-        Public Property RowHandle As Integer
-    End Class
 End Namespace
 
 Namespace DevExpress.XtraGrid.Columns
@@ -509,12 +435,6 @@ Namespace DevExpress.XtraGrid.Columns
         End Function
     End Class
 
-    Partial Public Class EditorsImageOptions
-        Public Property Image As Image
-        Public Property Alignment As StringAlignment
-        Public Property ImageIndex As Integer = -1
-    End Class
-
     Partial Public Class GridColumnCollection
         Inherits System.Collections.ObjectModel.Collection(Of GridColumn)
         Private ReadOnly _view As ColumnView
@@ -584,10 +504,6 @@ Namespace DevExpress.XtraGrid.Views.Base
     Public Enum ShowFilterPanelMode
         [Default] = 0
         Never = 2
-    End Enum
-
-    Public Enum ShowButtonModeEnum
-        [Default] = 0
     End Enum
 
     Partial Public Class ColumnViewOptionsBehavior
@@ -896,15 +812,6 @@ Namespace DevExpress.XtraGrid.Views.Base
 
     Public Delegate Sub FocusedRowChangedEventHandler(sender As Object, e As FocusedRowChangedEventArgs)
 
-    Partial Public Class FocusedRowObjectChangedEventArgs
-        Inherits FocusedRowChangedEventArgs
-        Public Sub New(prev As Integer, focused As Integer, row As Object)
-            MyBase.New(prev, focused)
-            Me.Row = row
-        End Sub
-        Public ReadOnly Property Row As Object
-    End Class
-
     Partial Public Class FocusedColumnChangedEventArgs
         Inherits EventArgs
         Public Sub New(prev As GridColumn, focused As GridColumn)
@@ -916,14 +823,6 @@ Namespace DevExpress.XtraGrid.Views.Base
     End Class
 
     Public Delegate Sub FocusedColumnChangedEventHandler(sender As Object, e As FocusedColumnChangedEventArgs)
-
-    Partial Public Class RowEventArgs
-        Inherits EventArgs
-        Public Sub New(rowHandle As Integer)
-            Me.RowHandle = rowHandle
-        End Sub
-        Public ReadOnly Property RowHandle As Integer
-    End Class
 
     Partial Public Class CellValueChangedEventArgs
         Inherits EventArgs
@@ -938,28 +837,6 @@ Namespace DevExpress.XtraGrid.Views.Base
     End Class
 
     Public Delegate Sub CellValueChangedEventHandler(sender As Object, e As CellValueChangedEventArgs)
-
-    Partial Public Class ValidateRowEventArgs
-        Inherits EventArgs
-        Public Sub New(rowHandle As Integer, row As Object)
-            Me.RowHandle = rowHandle
-            Me.Row = row
-        End Sub
-        Public ReadOnly Property RowHandle As Integer
-        Public ReadOnly Property Row As Object
-    End Class
-
-    Partial Public Class BaseContainerValidateEditorEventArgs
-        Inherits EventArgs
-        Public Property Value As Object
-    End Class
-
-    Partial Public Class CustomColumnDisplayTextEventArgs
-        Inherits EventArgs
-        Public Property Column As GridColumn
-        Public Property Value As Object
-        Public Property DisplayText As String
-    End Class
 
     ''' <summary>Arguments of custom-draw events: the row, its appearance and the drawing surface.</summary>
     Partial Public Class RowObjectCustomDrawEventArgs
@@ -981,23 +858,6 @@ Namespace DevExpress.XtraGrid.Views.Base
     End Class
 
     Public Delegate Sub RowObjectCustomDrawEventHandler(sender As Object, e As RowObjectCustomDrawEventArgs)
-
-    Partial Public Class RowCellCustomDrawEventArgs
-        Inherits EventArgs
-        Public Property RowHandle As Integer
-        Public Property Column As GridColumn
-        Public Property CellValue As Object
-        Public Property DisplayText As String
-        Public Property Appearance As AppearanceObject
-        Public Property Bounds As Rectangle
-        Public Property Handled As Boolean
-        Public Property Cache As Utils.Drawing.GraphicsCache
-        Public ReadOnly Property Graphics As Graphics
-            Get
-                Return Cache?.Graphics
-            End Get
-        End Property
-    End Class
 
     Partial Public Class CustomRowCellEditEventArgs
         Inherits EventArgs
@@ -1563,16 +1423,6 @@ Namespace DevExpress.XtraGrid.Views.Base
         End Function
     End Class
 
-    ''' <summary>Answers what DevExpress's data controller is asked for: the list and its row count.</summary>
-    Partial Public Class DataControllerStandIn
-        Private ReadOnly _view As ColumnView
-        Public Sub New(view As ColumnView)
-            _view = view
-        End Sub
-        Public Function GetRow(rowHandle As Integer) As Object
-            Return _view.GetRow(rowHandle)
-        End Function
-    End Class
 End Namespace
 
 Namespace DevExpress.XtraGrid.Columns

@@ -34,23 +34,6 @@ Namespace DevExpress.XtraGrid.Views.Grid
         CellFocus = 1
     End Enum
 
-    Public Enum NewItemRowPosition
-        None = 0
-        Top = 1
-        Bottom = 2
-    End Enum
-
-    Public Enum EditFormModifiedAction
-        [Default] = 0
-        Save = 1
-        Cancel = 2
-        [Nothing] = 3
-    End Enum
-
-    Public Enum ShowButtonModeEnum
-        [Default] = 0
-    End Enum
-
     Partial Public Class GridOptionsBehavior
         Inherits ColumnViewOptionsBehavior
     End Class
@@ -134,17 +117,6 @@ Namespace DevExpress.XtraGrid.Views.Grid
 
     Public Delegate Sub RowStyleEventHandler(sender As Object, e As RowStyleEventArgs)
 
-    Partial Public Class RowCellStyleEventArgs
-        Inherits EventArgs
-        Public Sub New(rowHandle As Integer, column As GridColumn, appearance As AppearanceObject)
-            Me.RowHandle = rowHandle : Me.Column = column : Me.Appearance = appearance
-        End Sub
-        Public ReadOnly Property RowHandle As Integer
-        Public ReadOnly Property Column As GridColumn
-        Public ReadOnly Property Appearance As AppearanceObject
-        Public ReadOnly Property CellValue As Object
-    End Class
-
     Partial Public Class GroupLevelStyleEventArgs
         Inherits EventArgs
         Public Sub New(level As Integer, appearance As AppearanceObject)
@@ -161,31 +133,6 @@ Namespace DevExpress.XtraGrid.Views.Grid
         Public Sub New(rowHandle As Integer, column As GridColumn, item As XtraEditors.Repository.RepositoryItem)
             MyBase.New(rowHandle, column, item)
         End Sub
-    End Class
-
-    Partial Public Class RowClickEventArgs
-        Inherits MouseEventArgs
-        Public Sub New(e As MouseEventArgs, rowHandle As Integer)
-            MyBase.New(e.Button, e.Clicks, e.X, e.Y, e.Delta)
-            Me.RowHandle = rowHandle
-        End Sub
-        Public ReadOnly Property RowHandle As Integer
-        Public Property Handled As Boolean
-    End Class
-
-    Partial Public Class RowCellClickEventArgs
-        Inherits RowClickEventArgs
-        Public Sub New(e As MouseEventArgs, rowHandle As Integer, column As GridColumn)
-            MyBase.New(e, rowHandle)
-            Me.Column = column
-        End Sub
-        Public ReadOnly Property Column As GridColumn
-        Public Property CellValue As Object
-    End Class
-
-    Partial Public Class CalcRowHeightEventArgs
-        Inherits EventArgs
-        Public Property RowHandle As Integer
     End Class
 
     ''' <summary>A table view with grouping, find panel, row styles and column menus.</summary>
@@ -229,7 +176,6 @@ Namespace DevExpress.XtraGrid.Views.Grid
                 Return Columns.Where(Function(c) c.GroupIndex >= 0).OrderBy(Function(c) c.GroupIndex).ToList()
             End Get
         End Property
-
 
         Public Function GetGroupRowValue(rowHandle As Integer) As Object
             Dim c = GroupedColumns.FirstOrDefault()
@@ -346,13 +292,6 @@ Namespace DevExpress.XtraGrid.Views.Grid
         End Property
     End Class
 
-    Partial Public Class GridCell
-        Public Sub New(rowHandle As Integer, column As GridColumn)
-            Me.RowHandle = rowHandle : Me.Column = column
-        End Sub
-        Public ReadOnly Property RowHandle As Integer
-        Public ReadOnly Property Column As GridColumn
-    End Class
 End Namespace
 
 Namespace DevExpress.XtraGrid.Views.Grid.ViewInfo
@@ -410,9 +349,6 @@ Namespace DevExpress.XtraGrid.Views.Grid.ViewInfo
         Public Property Bounds As Rectangle
     End Class
 
-    Partial Public Class GridViewInfo
-        Public Property View As GridView
-    End Class
 End Namespace
 
 Namespace DevExpress.XtraGrid.Views.BandedGrid
@@ -456,10 +392,6 @@ Namespace DevExpress.XtraGrid.Views.BandedGrid
                 Return TryCast(ColumnByFieldName(fieldName), BandedGridColumn)
             End Get
         End Property
-    End Class
-
-    Partial Public Class GridBandOptions
-        Public Property AllowHotTrack As Boolean = True
     End Class
 
     ''' <summary>A band: a caption over a group of columns and child bands.</summary>
@@ -712,14 +644,6 @@ Namespace DevExpress.XtraGrid.Views.Layout
         End Function
     End Class
 
-    Partial Public Class LayoutViewOptionsSingleRecordMode
-        Public Property StretchCardToViewHeight As Boolean
-    End Class
-
-    Partial Public Class LayoutViewOptionsMultiRecordMode
-        Public Property StretchCardToViewHeight As Boolean
-    End Class
-
     Partial Public Class LayoutViewHitInfo
         Inherits Base.ViewInfo.BaseHitInfo
     End Class
@@ -730,17 +654,6 @@ Namespace DevExpress.XtraGrid.Views.Layout
         Public Property HitInfo As LayoutViewHitInfo
     End Class
 
-    Partial Public Class LayoutViewField
-        Public Property Name As String
-        Public Property Column As GridColumn
-        Public Property TextVisible As Boolean = True
-        Public Property Size As Size
-        Public Property Location As Point
-        Public Property TextLocation As Locations
-        Public Property TextSize As Size
-        Public ReadOnly Property AppearanceItemCaption As New AppearanceObject
-        Public Property Padding As Padding
-    End Class
 End Namespace
 
 Namespace DevExpress.XtraGrid.Views.Card
@@ -855,8 +768,4 @@ Namespace DevExpress.XtraGrid.Views.WinExplorer
 End Namespace
 
 Namespace DevExpress.XtraGrid.Views.Tile
-    Partial Public Class TileView
-        Inherits ColumnView
-        Public ReadOnly Property ColumnSet As New Object
-    End Class
 End Namespace

@@ -12,10 +12,6 @@ Namespace DevExpress.XtraPrinting
         Function GetPrintLines() As List(Of String)
     End Interface
 
-    Public Enum PaperKindStandIn
-        A4 = 9
-    End Enum
-
     Partial Public Class XtraPageSettingsBase
         Public Property Landscape As Boolean
         Public Property PaperKind As PaperKind = PaperKind.A4
@@ -448,10 +444,4 @@ Namespace DevExpress.XtraPrinting
 End Namespace
 
 Namespace DevExpress.XtraPrintingLinks
-    Partial Public Class CompositeLink
-        Inherits XtraPrinting.LinkBase
-        Public Sub New(ps As XtraPrinting.PrintingSystemBase)
-            MyBase.New(ps)
-        End Sub
-    End Class
 End Namespace

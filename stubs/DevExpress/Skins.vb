@@ -34,14 +34,6 @@ Namespace DevExpress.LookAndFeel
         End Sub
     End Class
 
-    Partial Public Class DefaultLookAndFeel
-        Inherits System.ComponentModel.Component
-        Public ReadOnly Property LookAndFeel As UserLookAndFeel
-            Get
-                Return UserLookAndFeel.Default
-            End Get
-        End Property
-    End Class
 End Namespace
 
 Namespace DevExpress.Skins
@@ -161,24 +153,6 @@ Namespace DevExpress.Skins
         End Function
     End Class
 
-    Partial Public Class GridSkins
-        Public Shared Function GetSkin(provider As Object) As Skin
-            Return SkinStore.GetSkin("Grid")
-        End Function
-    End Class
-
-    Partial Public Class EditorsSkins
-        Public Shared Function GetSkin(provider As Object) As Skin
-            Return SkinStore.GetSkin("Editors")
-        End Function
-    End Class
-
-    Partial Public Class RibbonSkins
-        Public Shared Function GetSkin(provider As Object) As Skin
-            Return SkinStore.GetSkin("Ribbon")
-        End Function
-    End Class
-
     Partial Public Class SkinManager
         Public Shared ReadOnly Property [Default] As New SkinManager
         Public ReadOnly Property Skins As New List(Of SkinContainer) From {
@@ -194,8 +168,4 @@ Namespace DevExpress.Skins
 End Namespace
 
 Namespace DevExpress.UserSkins
-    Partial Public Class BonusSkins
-        Public Shared Sub Register()
-        End Sub
-    End Class
 End Namespace

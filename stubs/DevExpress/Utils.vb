@@ -56,18 +56,6 @@ Namespace DevExpress.Utils
         AfterText = 2
     End Enum
 
-    Public Enum ToolTipType
-        [Default] = 0
-        SuperTip = 2
-    End Enum
-
-    Public Enum ToolTipIconType
-        None = 0
-        Warning = 2
-        [Error] = 3
-        Question = 4
-    End Enum
-
     ''' <summary>How text is aligned and wrapped inside an appearance.</summary>
     Partial Public Class TextOptions
         Public Property HAlignment As HorzAlignment
@@ -317,11 +305,6 @@ Namespace DevExpress.Utils
 
     End Class
 
-    Partial Public Class SuperToolTipSetupArgs
-        Public Property Title As New ToolTipTitleItem
-        Public Property AllowHtmlText As DefaultBoolean
-    End Class
-
     Partial Public Class HyperlinkClickEventArgs
         Inherits EventArgs
         Public Property Link As String
@@ -501,10 +484,6 @@ Namespace DevExpress.Utils
         End Function
     End Class
 
-    Public Enum FlyoutPanelButtonPanelLocation
-        Top = 0
-        Bottom = 1
-    End Enum
 End Namespace
 
 Namespace DevExpress.Utils.Win
@@ -570,12 +549,6 @@ Namespace DevExpress.Utils.Drawing
         End Sub
     End Class
 
-    Public Enum ObjectState
-        Normal = 0
-        Pressed = 2
-        Disabled = 4
-        Selected = 8
-    End Enum
 End Namespace
 
 Namespace DevExpress.Utils.Menu
@@ -643,32 +616,6 @@ Namespace DevExpress.Utils.Menu
 
     Partial Public Class MenuImageOptions
         Public Property Image As Image
-    End Class
-
-    Partial Public Class DXMenuCheckItem
-        Inherits DXMenuItem
-        Public Sub New()
-        End Sub
-        Public Sub New(caption As String, check As Boolean)
-            MyBase.New(caption)
-            Checked = check
-        End Sub
-        Public Sub New(caption As String, check As Boolean, image As Image, click As EventHandler)
-            MyBase.New(caption, click, image)
-            Checked = check
-        End Sub
-        Public Property Checked As Boolean
-        Public Event CheckedChanged As EventHandler
-        Protected Overrides Sub OnClick()
-            Checked = Not Checked
-            RaiseEvent CheckedChanged(Me, EventArgs.Empty)
-            MyBase.OnClick()
-        End Sub
-        Public Overrides Function ToToolStripItem() As ToolStripItem
-            Dim ti = CType(MyBase.ToToolStripItem(), ToolStripMenuItem)
-            ti.Checked = Checked
-            Return ti
-        End Function
     End Class
 
     Partial Public Class DXMenuItemCollection

@@ -36,9 +36,6 @@ Namespace DevExpress.XtraLayout
 End Namespace
 
 Namespace DevExpress.XtraLayout
-End Namespace
-
-Namespace DevExpress.XtraLayout
     ''' <summary>The layout control an item belongs to is a control with a parent.</summary>
     Partial Public Interface ILayoutControl
         ReadOnly Property Parent As Control

@@ -135,9 +135,4 @@ Namespace DevExpress.Spreadsheet.Functions
 End Namespace
 
 Namespace DevExpress.Export.Xl
-    Public Enum XlDocumentFormat
-        Xlsx
-        Xls
-        Csv
-    End Enum
 End Namespace

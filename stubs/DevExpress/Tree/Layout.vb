@@ -51,10 +51,6 @@ Namespace DevExpress.XtraLayout
         Bottom = 3
     End Enum
 
-    Public Enum TextAlignModeItem
-        AutoSize = 1
-    End Enum
-
     ''' <summary>The layout control that owns an item.</summary>
     Public Interface ILayoutControl
         Sub RefreshLayout()

@@ -47,15 +47,6 @@ Namespace DevExpress.XtraScheduler
             Return start.ToString("MMM yyyy")
         End Function
     End Class
-    Public Class TimeScaleDay
-        Inherits TimeScale
-        Public Overrides Function Floor(d As Date) As Date
-            Return d.Date
-        End Function
-        Public Overrides Function GetNextDate(d As Date) As Date
-            Return d.Date.AddDays(1)
-        End Function
-    End Class
 
     Public Class TimeScaleCollection
         Inherits List(Of TimeScale)
