@@ -6,7 +6,6 @@ Namespace Csla.Validation
     Public Enum RuleSeverity
         [Error] = 0
         Warning = 1
-        Information = 2
     End Enum
 
     Public Class BrokenRule
@@ -80,11 +79,6 @@ Namespace Csla.Core
                 Return _isDirty
             End Get
         End Property
-        Public ReadOnly Property IsDeleted As Boolean
-            Get
-                Return _isDeleted
-            End Get
-        End Property
         Public Overridable ReadOnly Property IsValid As Boolean Implements IEditableBusinessObject.IsValid
             Get
                 CheckRules()
@@ -101,9 +95,6 @@ Namespace Csla.Core
         Protected Overridable Sub CheckRules()
         End Sub
 
-        Protected Sub MarkNew()
-            _isNew = True : _isDirty = True
-        End Sub
         Protected Sub MarkOld()
             _isNew = False : _isDirty = False
         End Sub

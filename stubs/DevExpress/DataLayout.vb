@@ -6,9 +6,5 @@ Namespace DevExpress.XtraDataLayout
     Partial Public Class DataLayoutControl
         Inherits XtraLayout.LayoutControl
         Public Property DataSource As Object
-        Public Property DataMember As String
-        Public Property AutoRetrieveFields As Boolean
-        Public Property AllowGeneratingNestedGroups As Utils.DefaultBoolean
-        Public Property AllowGeneratingCollectionProperties As Utils.DefaultBoolean
     End Class
 End Namespace

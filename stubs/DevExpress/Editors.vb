@@ -17,23 +17,16 @@ Namespace DevExpress.XtraEditors
         MiddleLeft = 5
         MiddleRight = 6
         BottomLeft = 7
-        BottomCenter = 8
         BottomRight = 9
     End Enum
 
     Public Enum ImageAlignToText
         None = 0
-        LeftTop = 1
         LeftCenter = 2
-        LeftBottom = 3
-        RightTop = 4
-        RightCenter = 5
-        RightBottom = 6
         TopLeft = 7
         TopCenter = 8
         TopRight = 9
         BottomLeft = 10
-        BottomCenter = 11
         BottomRight = 12
     End Enum
 
@@ -69,15 +62,12 @@ Namespace DevExpress.XtraEditors
     Public Enum FindMode
         [Default] = 0
         Always = 1
-        FindClick = 2
     End Enum
 
     Public Enum PopupCloseMode
         Normal = 0
         Cancel = 1
-        Immediate = 2
         ButtonClick = 3
-        CloseUpKey = 4
     End Enum
 
     ''' <summary>Base of the stand-in editors: a control holding an EditValue with its repository item as Properties.</summary>
@@ -87,9 +77,6 @@ Namespace DevExpress.XtraEditors
         Private _properties As RepositoryItem
 
         Public Event EditValueChanged As EventHandler
-        Public Event EditValueChanging As ChangingEventHandler
-        Public Event InvalidValue As InvalidValueExceptionEventHandler
-        Public Event Modified As EventHandler
 
         Public Sub New()
             Size = New Size(100, 20)
@@ -117,7 +104,6 @@ Namespace DevExpress.XtraEditors
 
         Public Property IsModified As Boolean
         Public Property EnterMoveNextControl As Boolean
-        Public Property ErrorText As String
         Public Property ErrorIcon As Image
         Public Property ToolTip As String
         Public Property ToolTipTitle As String
@@ -126,7 +112,6 @@ Namespace DevExpress.XtraEditors
         Public Property MenuManager As Object
         Public Property StyleController As Object
         Public Property BorderStyle As BorderStyles
-        Public Property AutoSizeInLayoutControl As Boolean
         Public ReadOnly Property LookAndFeel As New LookAndFeel.UserLookAndFeel(Me)
 
         <Bindable(True)>
@@ -136,15 +121,10 @@ Namespace DevExpress.XtraEditors
             End Get
             Set(value As Object)
                 If Object.Equals(_editValue, value) Then Return
-                Dim e As New ChangingEventArgs(_editValue, value)
-                RaiseEvent EditValueChanging(Me, e)
-                If e.Cancel Then Return
-                _editValue = e.NewValue
+                _editValue = value
                 OnEditValueChanged()
             End Set
         End Property
-
-        Public Property OldEditValue As Object
 
         Protected Overridable Sub OnEditValueChanged()
             IsModified = True
@@ -165,13 +145,6 @@ Namespace DevExpress.XtraEditors
             End Set
         End Property
 
-        Public Function DoValidate() As Boolean
-            Dim e As New CancelEventArgs
-            OnValidating(e)
-            If Not e.Cancel Then OnValidated(EventArgs.Empty)
-            Return Not e.Cancel
-        End Function
-
         Public Overridable Sub SelectAll()
         End Sub
         Public Sub BeginUpdate()
@@ -187,20 +160,9 @@ Namespace DevExpress.XtraEditors
                 Return False
             End Get
         End Property
-        Public Overridable Sub Reset()
-            EditValue = Nothing
-        End Sub
-        Public Sub SendKey(e As KeyEventArgs)
-            OnKeyDown(e)
-        End Sub
         Public Overridable Sub ShowPopup()
         End Sub
         Public Overridable Sub ClosePopup()
-        End Sub
-        Public Overridable Sub CancelPopup()
-        End Sub
-        Public Sub RefreshEditValue()
-            ShowValue()
         End Sub
         Public Sub BeginInit()
         End Sub
@@ -208,16 +170,7 @@ Namespace DevExpress.XtraEditors
         End Sub
 
         Protected Sub RaiseModified()
-            RaiseEvent Modified(Me, EventArgs.Empty)
         End Sub
-
-        Protected Sub RaiseInvalidValue(e As InvalidValueExceptionEventArgs)
-            RaiseEvent InvalidValue(Me, e)
-        End Sub
-
-        Public Overridable Function GetViewInfo() As ViewInfo.BaseEditViewInfo
-            Return New ViewInfo.BaseEditViewInfo(Properties) With {.Bounds = ClientRectangle, .ErrorIconText = ErrorText}
-        End Function
 
         ''' <summary>Called when the editor gets the focus.</summary>
         Protected Overridable Sub OnEditorEnter(e As EventArgs)
@@ -293,37 +246,10 @@ Namespace DevExpress.XtraEditors
             End Set
         End Property
 
-        Public Property SelectionLength As Integer
-            Get
-                Return Box.SelectionLength
-            End Get
-            Set(value As Integer)
-                Box.SelectionLength = value
-            End Set
-        End Property
-
-        Public Property SelectedText As String
-            Get
-                Return Box.SelectedText
-            End Get
-            Set(value As String)
-                Box.SelectedText = value
-            End Set
-        End Property
-
         Public Overrides Sub SelectAll()
             Box.SelectAll()
         End Sub
 
-        Public Sub DeselectAll()
-            Box.DeselectAll()
-        End Sub
-
-        Public ReadOnly Property MaskBox As TextBox
-            Get
-                Return Box
-            End Get
-        End Property
     End Class
 
     ''' <summary>A text box with buttons; a click raises ButtonClick / ButtonPressed.</summary>
@@ -332,7 +258,6 @@ Namespace DevExpress.XtraEditors
         Private ReadOnly _buttonPanel As New FlowLayoutPanel With {.Dock = DockStyle.Right, .AutoSize = True, .WrapContents = False, .Margin = Padding.Empty}
 
         Public Event ButtonClick As ButtonPressedEventHandler
-        Public Event ButtonPressed As ButtonPressedEventHandler
 
         Public Sub New()
             Controls.Add(_buttonPanel)
@@ -378,7 +303,6 @@ Namespace DevExpress.XtraEditors
         Public Sub PerformClick(button As EditorButton)
             Dim e As New ButtonPressedEventArgs(button)
             OnClickButton(New Drawing.EditorButtonObjectInfoArgs(button, Properties.Appearance))
-            RaiseEvent ButtonPressed(Me, e)
             RaiseEvent ButtonClick(Me, e)
             Properties.RaiseButtonClick(Me, e)
         End Sub
@@ -405,35 +329,9 @@ Namespace DevExpress.XtraEditors
         End Property
     End Class
 
-    Partial Public Class SpinEdit
-        Inherits TextEdit
-        Public Property Value As Decimal
-            Get
-                Dim d As Decimal
-                Decimal.TryParse(Text, d)
-                Return d
-            End Get
-            Set(value As Decimal)
-                EditValue = value
-            End Set
-        End Property
-    End Class
-
     Partial Public Class DateEdit
         Inherits ButtonEdit
         Public Property DateTime As Date
-            Get
-                Return If(TypeOf EditValue Is Date, CDate(EditValue), Date.MinValue)
-            End Get
-            Set(value As Date)
-                EditValue = value
-            End Set
-        End Property
-    End Class
-
-    Partial Public Class TimeEdit
-        Inherits ButtonEdit
-        Public Property Time As Date
             Get
                 Return If(TypeOf EditValue Is Date, CDate(EditValue), Date.MinValue)
             End Get
@@ -510,10 +408,6 @@ Namespace DevExpress.XtraEditors
         End Sub
     End Class
 
-    Partial Public Class ImageComboBoxEdit
-        Inherits ComboBoxEdit
-    End Class
-
     Partial Public Class ColorEdit
         Inherits ButtonEdit
         Public Property Color As Color
@@ -559,8 +453,6 @@ Namespace DevExpress.XtraEditors
             _popupWindow?.Close()
         End Sub
         Public Event Popup As EventHandler
-        Public Event CloseUp As CloseUpEventHandler
-        Public Event QueryPopUp As CancelEventHandler
 
         Public Sub New()
             Properties.Buttons.Add(New EditorButton(ButtonPredefines.Combo))
@@ -595,25 +487,12 @@ Namespace DevExpress.XtraEditors
         Protected Overridable Sub OnPopupClosed(closeMode As PopupCloseMode)
         End Sub
 
-        Protected ReadOnly Property PopupForm As Form
-            Get
-                Return _popupWindow
-            End Get
-        End Property
-
-        Public Function GetSelectedDataRow() As Object
-            Return CType(MyBase.Properties, RepositoryItemLookUpEditBase).GetRowByKeyValue(EditValue)
-        End Function
-
         Protected Overrides Sub OnClickButton(buttonInfo As Drawing.EditorButtonObjectInfoArgs)
             If buttonInfo.Button.Kind = ButtonPredefines.Combo Then ShowPopup()
         End Sub
 
         ''' <summary>Shows the rows in a small picker window; the chosen row's value member becomes EditValue.</summary>
         Public Overrides Sub ShowPopup()
-            Dim qe As New CancelEventArgs
-            RaiseEvent QueryPopUp(Me, qe)
-            If qe.Cancel Then Return
             Dim p = CType(MyBase.Properties, RepositoryItemLookUpEditBase)
             Using f As New Popup.PopupSearchLookUpEditForm With {.FormBorderStyle = FormBorderStyle.SizableToolWindow, .StartPosition = FormStartPosition.Manual,
                 .Location = PointToScreen(New Point(0, Height)), .Size = If(p.PopupFormSize.IsEmpty, New Size(Math.Max(Width, 300), 250), p.PopupFormSize),
@@ -631,9 +510,7 @@ Namespace DevExpress.XtraEditors
                 f.ShowDialog(Me)
                 _popupWindow = Nothing
                 OnPopupClosed(If(accepted, PopupCloseMode.Normal, PopupCloseMode.Cancel))
-                Dim ce As New CloseUpEventArgs(If(chosen Is Nothing, EditValue, p.GetMemberValue(If(TypeOf chosen Is DataRowView, CType(chosen, DataRowView).Row, chosen), p.ValueMember)), accepted)
-                RaiseEvent CloseUp(Me, ce)
-                If ce.AcceptValue AndAlso accepted Then EditValue = ce.Value
+                If accepted AndAlso chosen IsNot Nothing Then EditValue = p.GetMemberValue(If(TypeOf chosen Is DataRowView, CType(chosen, DataRowView).Row, chosen), p.ValueMember)
             End Using
         End Sub
     End Class
@@ -744,14 +621,6 @@ Namespace DevExpress.XtraEditors
 
     Partial Public Class ToggleSwitch
         Inherits CheckEdit
-        Public Property IsOn As Boolean
-            Get
-                Return Checked
-            End Get
-            Set(value As Boolean)
-                Checked = value
-            End Set
-        End Property
     End Class
 
     Partial Public Class RadioGroup
@@ -821,10 +690,6 @@ Namespace DevExpress.XtraEditors
         End Property
     End Class
 
-    Partial Public Class MarqueeProgressBarControl
-        Inherits ProgressBarControl
-    End Class
-
     ''' <summary>An image editor: shows EditValue (Image or image bytes) in a picture box.</summary>
     Partial Public Class PictureEdit
         Inherits BaseEdit
@@ -866,9 +731,6 @@ Namespace DevExpress.XtraEditors
             AutoSize = True
         End Sub
         Public ReadOnly Property Appearance As New LabelControlAppearanceObject
-        Public ReadOnly Property AppearanceHovered As New AppearanceObject
-        Public ReadOnly Property AppearancePressed As New AppearanceObject
-        Public ReadOnly Property AppearanceDisabled As New AppearanceObject
         Public Property AllowHtmlString As Boolean
         Public Property AutoSizeMode As LabelAutoSizeMode
         Public Property LineVisible As Boolean
@@ -877,15 +739,12 @@ Namespace DevExpress.XtraEditors
         Public Property LineColor As Color
         Public Property LineStyle As Drawing2D.DashStyle
         Public Property ShowLineShadow As Boolean
-        Public Property IndentBetweenImageAndText As Integer
         Public Property ImageAlignToText As ImageAlignToText
         Public Property SuperTip As SuperToolTip
         Public Property ToolTip As String
         Public Property ToolTipTitle As String
         Public Property ToolTipController As ToolTipController
-        Public Property ToolTipIconType As ToolTipIconType
         Public Property StyleController As Object
-        Public Property HtmlImages As Object
         Public ReadOnly Property LookAndFeel As New LookAndFeel.UserLookAndFeel(Me)
         Public Event HyperlinkClick As HyperlinkClickEventHandler
 
@@ -934,15 +793,9 @@ Namespace DevExpress.XtraEditors
     Partial Public Class SimpleButton
         Inherits Button
         Public ReadOnly Property Appearance As New AppearanceObject
-        Public ReadOnly Property AppearanceHovered As New AppearanceObject
-        Public ReadOnly Property AppearancePressed As New AppearanceObject
-        Public ReadOnly Property ImageOptions As New SimpleButtonImageOptions(Me)
         Public ReadOnly Property LookAndFeel As New LookAndFeel.UserLookAndFeel(Me)
         Public Property ButtonStyle As BorderStyles
-        Public Property AllowFocus As Boolean = True
         Public Property ImageLocation As ImageLocation
-        Public Property ImageToTextAlignment As ImageAlignToText
-        Public Property PaintStyle As Controls.PaintStyles
         Public Property SuperTip As SuperToolTip
         Public Property ToolTip As String
         Public Property ToolTipTitle As String
@@ -958,31 +811,6 @@ Namespace DevExpress.XtraEditors
         End Sub
     End Class
 
-    Partial Public Class SimpleButtonImageOptions
-        Private ReadOnly _owner As Button
-        Public Sub New(owner As Button)
-            _owner = owner
-        End Sub
-        Public Property Image As Image
-            Get
-                Return _owner.Image
-            End Get
-            Set(value As Image)
-                _owner.Image = value
-            End Set
-        End Property
-        Public Property Location As ImageLocation
-        Public Property ImageToTextAlignment As ImageAlignToText
-        Public Property SvgImage As Object
-        Public Property SvgImageSize As Size
-    End Class
-
-    Partial Public Class CheckButton
-        Inherits SimpleButton
-        Public Property Checked As Boolean
-        Public Property GroupIndex As Integer
-    End Class
-
     Partial Public Class PanelControl
         Inherits Panel
         Implements ISupportInitialize
@@ -994,7 +822,6 @@ Namespace DevExpress.XtraEditors
         Public ReadOnly Property LookAndFeel As New LookAndFeel.UserLookAndFeel(Me)
         Public Shadows Property BorderStyle As BorderStyles
         Public Property ContentImage As Image
-        Public Property ContentImageAlignment As ContentAlignment
         Public Property AllowTouchScroll As Boolean
         Protected Overrides Sub OnPaint(e As PaintEventArgs)
             If Not Appearance.BackColor.IsEmpty AndAlso Appearance.Options.UseBackColor Then BackColor = Appearance.BackColor
@@ -1006,9 +833,7 @@ Namespace DevExpress.XtraEditors
 
     Partial Public Class GroupControl
         Inherits PanelControl
-        Public ReadOnly Property AppearanceCaption As New AppearanceObject
         Public Property ShowCaption As Boolean = True
-        Public Property CaptionLocation As Locations
         Public Property CaptionImage As Image
         Public Sub New()
             Padding = New Padding(2, 20, 2, 2)
@@ -1032,18 +857,6 @@ Namespace DevExpress.XtraEditors
         End Property
     End Class
 
-    Public Enum SplitFixedPanel
-        None = 0
-        Panel1 = 1
-        Panel2 = 2
-    End Enum
-
-    Public Enum SplitPanelVisibility
-        Both = 0
-        Panel1 = 1
-        Panel2 = 2
-    End Enum
-
     Partial Public Class SplitGroupPanel
         Inherits GroupControl
         Public Sub New()
@@ -1060,10 +873,6 @@ Namespace DevExpress.XtraEditors
         Private ReadOnly _split As New SplitContainer With {.Dock = DockStyle.Fill}
         Public ReadOnly Property Panel1 As New SplitGroupPanel
         Public ReadOnly Property Panel2 As New SplitGroupPanel
-        Public Property FixedPanel As SplitFixedPanel
-        Public Property CollapsePanel As SplitCollapsePanel
-        Public Property ShowCaption As Boolean
-        Public Property AlwaysScrollActiveControlIntoView As Boolean
         Public ReadOnly Property LookAndFeel As New LookAndFeel.UserLookAndFeel(Me)
 
         Public Sub New()
@@ -1093,39 +902,10 @@ Namespace DevExpress.XtraEditors
             End Set
         End Property
 
-        Public Property PanelVisibility As SplitPanelVisibility
-            Get
-                Return If(_split.Panel1Collapsed, SplitPanelVisibility.Panel2, If(_split.Panel2Collapsed, SplitPanelVisibility.Panel1, SplitPanelVisibility.Both))
-            End Get
-            Set(value As SplitPanelVisibility)
-                _split.Panel1Collapsed = value = SplitPanelVisibility.Panel2
-                _split.Panel2Collapsed = value = SplitPanelVisibility.Panel1
-            End Set
-        End Property
-
-        Public Property Collapsed As Boolean
-            Get
-                Return _split.Panel1Collapsed OrElse _split.Panel2Collapsed
-            End Get
-            Set(value As Boolean)
-                If CollapsePanel = SplitCollapsePanel.Panel2 Then _split.Panel2Collapsed = value Else _split.Panel1Collapsed = value
-            End Set
-        End Property
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit
         End Sub
         Public Sub EndInit() Implements ISupportInitialize.EndInit
         End Sub
-    End Class
-
-    Public Enum SplitCollapsePanel
-        None = 0
-        Panel1 = 1
-        Panel2 = 2
-    End Enum
-
-    Partial Public Class XtraScrollableControl
-        Inherits ScrollableControl
-        Public ReadOnly Property Appearance As New AppearanceObject
     End Class
 
     Partial Public Class XtraUserControl
@@ -1137,7 +917,6 @@ Namespace DevExpress.XtraEditors
     Public Enum FormBorderEffect
         [Default] = 0
         None = 1
-        Shadow = 2
         Glow = 3
     End Enum
 
@@ -1146,114 +925,8 @@ Namespace DevExpress.XtraEditors
         Public ReadOnly Property Appearance As New AppearanceObject
         Public ReadOnly Property LookAndFeel As New LookAndFeel.UserLookAndFeel(Me)
         Public Property FormBorderEffect As FormBorderEffect
-        Public Property IconOptions As New FormIconOptions(Me)
-        Public Property AllowFormSkin As Boolean
-        Public Property ShowMdiChildCaptionInParentTitle As Boolean
     End Class
 
-    Partial Public Class FormIconOptions
-        Private ReadOnly _f As Form
-        Public Sub New(f As Form)
-            _f = f
-        End Sub
-        Public Property Icon As Icon
-            Get
-                Return _f.Icon
-            End Get
-            Set(value As Icon)
-                _f.Icon = value
-            End Set
-        End Property
-        Public Property Image As Image
-        Public Property ShowIcon As Boolean = True
-    End Class
-
-    Partial Public Class XtraDialogArgs
-        Public Property Caption As String
-        Public Property Content As Control
-        Public Property Buttons As DialogResult()
-        Public Property DefaultButtonIndex As Integer
-        Public Property Owner As IWin32Window
-    End Class
-
-    ''' <summary>Shows a control inside a modal dialog with OK/Cancel (or the given) buttons.</summary>
-    Partial Public Class XtraDialog
-        Public Shared Function Show(owner As IWin32Window, content As Control, caption As String) As DialogResult
-            Return Show(New XtraDialogArgs With {.Owner = owner, .Content = content, .Caption = caption, .Buttons = {DialogResult.OK, DialogResult.Cancel}})
-        End Function
-        Public Shared Function Show(owner As IWin32Window, content As Control, caption As String, buttons As MessageBoxButtons) As DialogResult
-            Dim b = If(buttons = MessageBoxButtons.OK, {DialogResult.OK}, If(buttons = MessageBoxButtons.YesNo, {DialogResult.Yes, DialogResult.No}, {DialogResult.OK, DialogResult.Cancel}))
-            Return Show(New XtraDialogArgs With {.Owner = owner, .Content = content, .Caption = caption, .Buttons = b})
-        End Function
-        Public Shared Function Show(content As Control, caption As String) As DialogResult
-            Return Show(Nothing, content, caption)
-        End Function
-        Public Shared Function Show(args As XtraDialogArgs) As DialogResult
-            Using f As New Form With {.Text = args.Caption, .StartPosition = FormStartPosition.CenterParent, .MinimizeBox = False, .MaximizeBox = False}
-                Dim bar As New FlowLayoutPanel With {.Dock = DockStyle.Bottom, .FlowDirection = FlowDirection.RightToLeft, .Height = 34}
-                For Each r In If(args.Buttons, {DialogResult.OK, DialogResult.Cancel})
-                    bar.Controls.Add(New Button With {.Text = r.ToString(), .DialogResult = r})
-                Next
-                args.Content.Dock = DockStyle.Fill
-                f.ClientSize = New Size(Math.Max(200, args.Content.Width), args.Content.Height + bar.Height)
-                f.Controls.Add(args.Content)
-                f.Controls.Add(bar)
-                Dim res = f.ShowDialog(args.Owner)
-                f.Controls.Remove(args.Content)
-                Return res
-            End Using
-        End Function
-    End Class
-
-    ''' <summary>Message boxes shown with the WinForms MessageBox.</summary>
-    Partial Public Class XtraMessageBox
-        Public Shared Property AllowHtmlText As Boolean
-        Public Shared Function Show(text As String) As DialogResult
-            Return MessageBox.Show(text)
-        End Function
-        Public Shared Function Show(text As String, caption As String) As DialogResult
-            Return MessageBox.Show(text, caption)
-        End Function
-        Public Shared Function Show(text As String, caption As String, buttons As MessageBoxButtons) As DialogResult
-            Return MessageBox.Show(text, caption, buttons)
-        End Function
-        Public Shared Function Show(text As String, caption As String, buttons As MessageBoxButtons, icon As MessageBoxIcon) As DialogResult
-            Return MessageBox.Show(text, caption, buttons, icon)
-        End Function
-        Public Shared Function Show(text As String, caption As String, buttons As MessageBoxButtons, icon As MessageBoxIcon, defaultButton As MessageBoxDefaultButton) As DialogResult
-            Return MessageBox.Show(text, caption, buttons, icon, defaultButton)
-        End Function
-        Public Shared Function Show(owner As IWin32Window, text As String) As DialogResult
-            Return MessageBox.Show(owner, text)
-        End Function
-        Public Shared Function Show(owner As IWin32Window, text As String, caption As String) As DialogResult
-            Return MessageBox.Show(owner, text, caption)
-        End Function
-        Public Shared Function Show(owner As IWin32Window, text As String, caption As String, buttons As MessageBoxButtons) As DialogResult
-            Return MessageBox.Show(owner, text, caption, buttons)
-        End Function
-        Public Shared Function Show(owner As IWin32Window, text As String, caption As String, buttons As MessageBoxButtons, icon As MessageBoxIcon) As DialogResult
-            Return MessageBox.Show(owner, text, caption, buttons, icon)
-        End Function
-    End Class
-
-    Partial Public Class XtraInputBox
-        Public Shared Function Show(prompt As String, title As String, defaultResponse As String) As String
-            Return Interaction.InputBox(prompt, title, defaultResponse)
-        End Function
-    End Class
-
-    Partial Public Class ChangingEventArgs
-        Inherits CancelEventArgs
-        Public Sub New(oldValue As Object, newValue As Object)
-            Me.OldValue = oldValue
-            Me.NewValue = newValue
-        End Sub
-        Public ReadOnly Property OldValue As Object
-        Public Property NewValue As Object
-    End Class
-
-    Public Delegate Sub ChangingEventHandler(sender As Object, e As ChangingEventArgs)
     ''' <summary>A list of items to pick one from.</summary>
     Partial Public Class ListBoxControl
         Inherits ListBox
@@ -1274,8 +947,6 @@ Namespace DevExpress.XtraEditors.Controls
         OK = 2
         Plus = 3
         Minus = 4
-        Redo = 5
-        Undo = 6
         Down = 7
         Up = 8
         Left = 9
@@ -1290,31 +961,11 @@ Namespace DevExpress.XtraEditors.Controls
     End Enum
 
     Public Enum TextEditStyles
-        Standard = 0
         DisableTextEditor = 1
-        HideTextEditor = 2
     End Enum
 
     Public Enum CheckStyles
-        Standard = 0
         Radio = 1
-        UserDefined = 2
-        Style1 = 3
-        Style2 = 4
-        Style3 = 5
-        Style4 = 6
-        Style5 = 7
-        Style6 = 8
-        Style7 = 9
-        Style8 = 10
-        Style9 = 11
-        Style10 = 12
-        Style11 = 13
-        Style12 = 14
-        Style13 = 15
-        Style14 = 16
-        Style15 = 17
-        Style16 = 18
     End Enum
 
     Public Enum ProgressKind
@@ -1324,7 +975,6 @@ Namespace DevExpress.XtraEditors.Controls
 
     Public Enum ProgressViewStyle
         [Default] = 0
-        Broken = 1
         Solid = 2
     End Enum
 
@@ -1332,37 +982,10 @@ Namespace DevExpress.XtraEditors.Controls
         DisplayError = 0
         ThrowException = 1
         NoAction = 2
-        Ignore = 3
-    End Enum
-
-    Public Enum PaintStyles
-        [Default] = 0
-        Light = 1
     End Enum
 
     Public Enum PictureSizeMode
-        Clip = 0
-        Stretch = 1
         Zoom = 2
-        StretchHorizontal = 3
-        StretchVertical = 4
-        Squeeze = 5
-    End Enum
-
-    Public Enum ShowDropDown
-        Never = 0
-        SingleClick = 1
-        DoubleClick = 2
-    End Enum
-
-    Public Enum BestFitMode
-        None = 0
-        BestFit = 1
-        BestFitResizePopup = 2
-    End Enum
-
-    Public Enum EditorButtonsStyle
-        [Default] = 0
     End Enum
 
     ''' <summary>A button of a ButtonEdit: kind, caption, image, tag.</summary>
@@ -1394,7 +1017,6 @@ Namespace DevExpress.XtraEditors.Controls
         Public Property Enabled As Boolean = True
         Public Property Visible As Boolean = True
         Public Property IsLeft As Boolean
-        Public Property IsDefaultButton As Boolean
         Public Property ImageLocation As XtraEditors.ImageLocation
         Public Property Image As Image
         Public Property Shortcut As KeyShortcut
@@ -1402,7 +1024,6 @@ Namespace DevExpress.XtraEditors.Controls
         Public Property Tag As Object
         Public Property SuperTip As SuperToolTip
         Public ReadOnly Property Appearance As New AppearanceObject
-        Public ReadOnly Property ImageOptions As New EditorButtonImageOptions
         Public Property Index As Integer
         Public ReadOnly Property DisplayText As String
             Get
@@ -1422,11 +1043,6 @@ Namespace DevExpress.XtraEditors.Controls
                 End Select
             End Get
         End Property
-    End Class
-
-    Partial Public Class EditorButtonImageOptions
-        Public Property Image As Image
-        Public Property Location As XtraEditors.ImageLocation
     End Class
 
     Partial Public Class EditorButtonCollection
@@ -1469,31 +1085,6 @@ Namespace DevExpress.XtraEditors.Controls
     End Class
 
     Public Delegate Sub OpenLinkEventHandler(sender As Object, e As OpenLinkEventArgs)
-
-    Partial Public Class CloseUpEventArgs
-        Inherits EventArgs
-        Public Sub New(value As Object, accept As Boolean)
-            Me.Value = value
-            AcceptValue = accept
-        End Sub
-        Public Property Value As Object
-        Public Property AcceptValue As Boolean
-        Public Property CloseMode As XtraEditors.PopupCloseMode
-    End Class
-
-    Public Delegate Sub CloseUpEventHandler(sender As Object, e As CloseUpEventArgs)
-
-    Partial Public Class ConvertEditValueEventArgs
-        Inherits EventArgs
-        Public Property Value As Object
-        Public Property Handled As Boolean
-    End Class
-
-    Partial Public Class CustomDisplayTextEventArgs
-        Inherits EventArgs
-        Public Property Value As Object
-        Public Property DisplayText As String
-    End Class
 
     Partial Public Class ExceptionEventArgs
         Inherits EventArgs
@@ -1610,8 +1201,18 @@ Namespace DevExpress.XtraEditors.Controls
         Public Property Tag As Object
     End Class
 
+    ''' <summary>The items of a radio group; its editor shows them again when items are added or cleared.</summary>
     Partial Public Class RadioGroupItemCollection
         Inherits System.Collections.ObjectModel.Collection(Of RadioGroupItem)
+        Friend Owner As RepositoryItemRadioGroup
+        Protected Overrides Sub InsertItem(index As Integer, item As RadioGroupItem)
+            MyBase.InsertItem(index, item)
+            Owner?.OwnerEdit?.OnPropertiesChanged()
+        End Sub
+        Protected Overrides Sub ClearItems()
+            MyBase.ClearItems()
+            Owner?.OwnerEdit?.OnPropertiesChanged()
+        End Sub
         Public Sub AddRange(items As RadioGroupItem())
             For Each i In items
                 Add(i)
@@ -1649,22 +1250,16 @@ Namespace DevExpress.XtraEditors.Mask
     Public Enum MaskType
         None = 0
         DateTime = 1
-        DateTimeAdvancingCaret = 2
         Numeric = 3
         RegEx = 4
-        Regular = 5
         Simple = 6
         Custom = 7
         TimeSpan = 8
-        DateOnly = 9
-        TimeOnly = 10
     End Enum
 
     Public Enum AutoCompleteType
         [Default] = 0
         None = 1
-        Strong = 2
-        Optimistic = 3
     End Enum
 
     ''' <summary>Edit mask settings of a text editor (kept; text is not masked while typing).</summary>
@@ -1704,25 +1299,17 @@ Namespace DevExpress.XtraEditors.Repository
         Public Property Tag As Object
         Public Property NullText As String = String.Empty
         Public Property AutoHeight As Boolean = True
-        Public Property AllowFocused As Boolean = True
         Public Property AllowHtmlDraw As DefaultBoolean
         Public Property BorderStyle As BorderStyles
-        Public Property ExportMode As Integer
-        Public Property AllowMouseWheel As Boolean = True
         Public ReadOnly Property Appearance As New AppearanceObject
         Public ReadOnly Property AppearanceFocused As New AppearanceObject
-        Public ReadOnly Property AppearanceReadOnly As New AppearanceObject
-        Public ReadOnly Property AppearanceDisabled As New AppearanceObject
         Public ReadOnly Property DisplayFormat As New FormatInfo
         Public ReadOnly Property EditFormat As New FormatInfo
         Public ReadOnly Property LookAndFeel As New LookAndFeel.UserLookAndFeel(Nothing)
         Public Event EditValueChanged As EventHandler
-        Public Event CustomDisplayText As CustomDisplayTextEventHandler
         Public Event Click As EventHandler
         Public Event DoubleClick As EventHandler
         Public Event Validating As CancelEventHandler
-        Public Event ParseEditValue As ConvertEditValueEventHandler
-        Public Event FormatEditValue As ConvertEditValueEventHandler
 
         Public Property [ReadOnly] As Boolean
             Get
@@ -1738,12 +1325,6 @@ Namespace DevExpress.XtraEditors.Repository
             Get
                 Dim n = Me.GetType().Name
                 Return If(n.StartsWith("RepositoryItem"), n.Substring("RepositoryItem".Length), n)
-            End Get
-        End Property
-
-        Public ReadOnly Property OwnerEditor As BaseEdit
-            Get
-                Return OwnerEdit
             End Get
         End Property
 
@@ -1776,9 +1357,7 @@ Namespace DevExpress.XtraEditors.Repository
 
         Public Overridable Function FormatValue(value As Object) As String
             If value Is Nothing OrElse value Is DBNull.Value Then Return NullText
-            Dim e As New CustomDisplayTextEventArgs With {.Value = value, .DisplayText = DisplayFormat.GetDisplayText(value)}
-            RaiseEvent CustomDisplayText(Me, e)
-            Return e.DisplayText
+            Return DisplayFormat.GetDisplayText(value)
         End Function
 
         Public Sub BeginUpdate()
@@ -1789,16 +1368,11 @@ Namespace DevExpress.XtraEditors.Repository
         End Sub
         Public Sub EndInit() Implements ISupportInitialize.EndInit
         End Sub
-        Public Sub CancelUpdate()
-        End Sub
 
         Protected Friend Sub RaiseClick(sender As Object)
             RaiseEvent Click(sender, EventArgs.Empty)
         End Sub
     End Class
-
-    Public Delegate Sub CustomDisplayTextEventHandler(sender As Object, e As CustomDisplayTextEventArgs)
-    Public Delegate Sub ConvertEditValueEventHandler(sender As Object, e As ConvertEditValueEventArgs)
 
     Partial Public Class RepositoryItemTextEdit
         Inherits RepositoryItem
@@ -1806,12 +1380,8 @@ Namespace DevExpress.XtraEditors.Repository
         Public Property CharacterCasing As CharacterCasing
         Public Property UseSystemPasswordChar As Boolean
         Public Property PasswordChar As Char
-        Public Property HideSelection As Boolean = True
-        Public Property ValidateOnEnterKey As Boolean
-        Public Property AutoComplete As Boolean
         Public Property NullValuePrompt As String
         Public ReadOnly Property Mask As New Mask.MaskProperties
-        Public ReadOnly Property MaskSettings As New Mask.MaskProperties
         Public Overrides Sub Assign(item As RepositoryItem)
             MyBase.Assign(item)
             Dim t = TryCast(item, RepositoryItemTextEdit)
@@ -1834,9 +1404,7 @@ Namespace DevExpress.XtraEditors.Repository
         Public Property TextEditStyle As TextEditStyles
         Public Property ButtonsStyle As BorderStyles
         Public Event ButtonClick As ButtonPressedEventHandler
-        Public Event ButtonPressed As ButtonPressedEventHandler
         Friend Sub RaiseButtonClick(sender As Object, e As ButtonPressedEventArgs)
-            RaiseEvent ButtonPressed(sender, e)
             RaiseEvent ButtonClick(sender, e)
         End Sub
         Public Overrides Sub Assign(item As RepositoryItem)
@@ -1859,18 +1427,11 @@ Namespace DevExpress.XtraEditors.Repository
     Partial Public Class RepositoryItemMemoEdit
         Inherits RepositoryItemTextEdit
         Public Property WordWrap As Boolean = True
-        Public Property ScrollBars As ScrollBars
-        Public Property AcceptsReturn As Boolean = True
-        Public Property LinesCount As Integer
         Public Overrides Function CreateEditor() As BaseEdit
             Dim e As New MemoEdit
             e.Properties.Assign(Me)
             Return e
         End Function
-    End Class
-
-    Partial Public Class RepositoryItemMemoExEdit
-        Inherits RepositoryItemButtonEdit
     End Class
 
     Partial Public Class RepositoryItemHyperLinkEdit
@@ -1882,8 +1443,6 @@ Namespace DevExpress.XtraEditors.Repository
         Public Property Image As Image
         Public Property ImageAlignment As HorzAlignment
         Public Property Caption As String
-        Public Property LinkColor As Color
-        Public Property BrowserWindowStyle As ProcessWindowStyle
         Public Event OpenLink As OpenLinkEventHandler
         Friend Sub RaiseOpenLink(sender As Object, e As OpenLinkEventArgs)
             RaiseEvent OpenLink(sender, e)
@@ -1896,27 +1455,10 @@ Namespace DevExpress.XtraEditors.Repository
         End Function
     End Class
 
-    Partial Public Class RepositoryItemSpinEdit
-        Inherits RepositoryItemButtonEdit
-        Public Property MinValue As Decimal
-        Public Property MaxValue As Decimal
-        Public Property Increment As Decimal = 1
-        Public Property IsFloatValue As Boolean = True
-    End Class
-
     Partial Public Class RepositoryItemDateEdit
         Inherits RepositoryItemButtonEdit
         Public Property MinValue As Date
         Public Property MaxValue As Date
-        Public Property VistaDisplayMode As DefaultBoolean
-        Public Property VistaEditTime As DefaultBoolean
-        Public Property CalendarView As Integer
-        Public Property VistaCalendarViewStyle As Integer
-    End Class
-
-    Partial Public Class RepositoryItemTimeEdit
-        Inherits RepositoryItemButtonEdit
-        Public Property TimeEditStyle As Integer
     End Class
 
     Partial Public Class RepositoryItemComboBox
@@ -1926,8 +1468,6 @@ Namespace DevExpress.XtraEditors.Repository
             Buttons.Add(New EditorButton(ButtonPredefines.Combo))
         End Sub
         Public ReadOnly Property Items As New ComboBoxItemCollection
-        Public Property DropDownRows As Integer = 7
-        Public Property Sorted As Boolean
         Public Overrides Function CreateEditor() As BaseEdit
             Dim e As New ComboBoxEdit
             e.Properties.Assign(Me)
@@ -1942,7 +1482,6 @@ Namespace DevExpress.XtraEditors.Repository
         Public Property SmallImages As Object
         Public Property LargeImages As Object
         Public Property GlyphAlignment As HorzAlignment
-        Public Property HighlightedItemStyle As Integer
         Public Overrides Function FormatValue(value As Object) As String
             Dim it = Items.GetItem(value)
             If it IsNot Nothing Then Return it.Description
@@ -1972,8 +1511,6 @@ Namespace DevExpress.XtraEditors.Repository
         Public Property PictureUnchecked As Image
         Public Property PictureGrayed As Image
         Public Property GlyphAlignment As HorzAlignment
-        Public Property NullStyle As Integer
-        Public Property ImageOptions As New CheckEditImageOptions
         Public Overrides Sub Assign(item As RepositoryItem)
             MyBase.Assign(item)
             Dim c = TryCast(item, RepositoryItemCheckEdit)
@@ -1994,12 +1531,6 @@ Namespace DevExpress.XtraEditors.Repository
         End Function
     End Class
 
-    Partial Public Class CheckEditImageOptions
-        Public Property ImageChecked As Image
-        Public Property ImageUnchecked As Image
-        Public Property ImageGrayed As Image
-    End Class
-
     Partial Public Class RepositoryItemToggleSwitch
         Inherits RepositoryItemCheckEdit
         Public Property OnText As String = "On"
@@ -2014,9 +1545,11 @@ Namespace DevExpress.XtraEditors.Repository
 
     Partial Public Class RepositoryItemRadioGroup
         Inherits RepositoryItem
+        Public Sub New()
+            Items.Owner = Me
+        End Sub
         Public ReadOnly Property Items As New RadioGroupItemCollection
         Public Property Columns As Integer
-        Public Property ItemsLayout As Integer
         Public Property GlyphAlignment As HorzAlignment
         Public Overrides Sub Assign(item As RepositoryItem)
             MyBase.Assign(item)
@@ -2048,10 +1581,8 @@ Namespace DevExpress.XtraEditors.Repository
         Public Property PercentView As Boolean = True
         Public Property ProgressKind As ProgressKind
         Public Property ProgressViewStyle As ProgressViewStyle
-        Public Property FlowAnimationEnabled As Boolean
         Public Property StartColor As Color
         Public Property EndColor As Color
-        Public Property ProgressPadding As Padding
         Public Property LookAndFeelStyle As Integer
         Public Overrides Sub Assign(item As RepositoryItem)
             MyBase.Assign(item)
@@ -2070,12 +1601,7 @@ Namespace DevExpress.XtraEditors.Repository
     Partial Public Class RepositoryItemPictureEdit
         Inherits RepositoryItem
         Public Property SizeMode As PictureSizeMode
-        Public Property PictureAlignment As ContentAlignment
-        Public Property ShowMenu As Boolean = True
-        Public Property ShowZoomSubMenu As DefaultBoolean
-        Public Property PictureStoreMode As Integer
         Public ReadOnly Property Buttons As New EditorButtonCollection
-        Public Property CustomHeight As Integer
         ''' <summary>An image from an Image value or image bytes.</summary>
         Public Shared Function ToImage(value As Object) As Image
             If TypeOf value Is Image Then Return CType(value, Image)
@@ -2099,19 +1625,6 @@ Namespace DevExpress.XtraEditors.Repository
         End Function
     End Class
 
-    Partial Public Class RepositoryItemImageEdit
-        Inherits RepositoryItemPictureEdit
-        Public Property PopupFormSize As Size
-        Public Property ShowIcon As Boolean
-        Public Property Buttons As New EditorButtonCollection
-    End Class
-
-    Partial Public Class RepositoryItemColorEdit
-        Inherits RepositoryItemButtonEdit
-        Public Property StoreColorAsInteger As Boolean
-        Public Property ShowSystemColors As Boolean = True
-    End Class
-
     ''' <summary>Lookup settings: the rows (DataSource), which member is shown and which is the value.</summary>
     Partial Public Class RepositoryItemLookUpEditBase
         Inherits RepositoryItemButtonEdit
@@ -2123,15 +1636,6 @@ Namespace DevExpress.XtraEditors.Repository
         Public Property DisplayMember As String = String.Empty
         Public Property ValueMember As String = String.Empty
         Public Property PopupFormSize As Size
-        Public Property PopupFormMinSize As Size
-        Public Property ShowFooter As Boolean = True
-        Public Property ImmediatePopup As Boolean
-        Public Property PopupSizeable As Boolean = True
-        Public Property ShowDropDown As ShowDropDown
-        Public Property BestFitMode As BestFitMode
-        Public Property AutoComplete As Boolean = True
-        Public Property CaseSensitiveSearch As Boolean
-        Public Property ThrowExceptionOnInvalidLookUpEditValueType As Boolean
 
         Public Function GetRows() As IEnumerable
             Dim ds = DataSource
@@ -2169,15 +1673,6 @@ Namespace DevExpress.XtraEditors.Repository
             Return If(r Is Nothing, keyValue, GetMemberValue(r, DisplayMember))
         End Function
 
-        Public Function GetKeyValueByDisplayValue(displayValue As Object) As Object
-            Dim rows = GetRows()
-            If rows Is Nothing Then Return Nothing
-            For Each r In rows
-                If Convert.ToString(GetMemberValue(r, DisplayMember)) = Convert.ToString(displayValue) Then Return GetMemberValue(r, ValueMember)
-            Next
-            Return Nothing
-        End Function
-
         Public Overrides Function FormatValue(value As Object) As String
             If value Is Nothing OrElse value Is DBNull.Value Then Return NullText
             Return Convert.ToString(GetDisplayValueByKeyValue(value))
@@ -2194,8 +1689,6 @@ Namespace DevExpress.XtraEditors.Repository
     Partial Public Class RepositoryItemLookUpEdit
         Inherits RepositoryItemLookUpEditBase
         Public ReadOnly Property Columns As New LookUpColumnInfoCollection
-        Public Property ShowHeader As Boolean = True
-        Public Property SearchMode As Integer
         Public Overrides Function CreateEditor() As BaseEdit
             Dim e As New LookUpEdit
             e.Properties.Assign(Me)
@@ -2210,20 +1703,11 @@ Namespace DevExpress.XtraEditors.Repository
     Partial Public Class RepositoryItemSearchLookUpEdit
         Inherits RepositoryItemGridLookUpEditBase
         Public Property View As XtraGrid.Views.Grid.GridView = New XtraGrid.Views.Grid.GridView
-        Public Property PopupFilterMode As Integer
-        Public Property ShowClearButton As Boolean = True
-        Public Property ShowAddNewButton As Boolean
-        Public Event AddNewValue As EventHandler
         Public Overrides Function CreateEditor() As BaseEdit
             Dim e As New SearchLookUpEdit
             e.Properties.Assign(Me)
             Return e
         End Function
-    End Class
-
-    Partial Public Class RepositoryItemGridLookUpEdit
-        Inherits RepositoryItemGridLookUpEditBase
-        Public Property View As XtraGrid.Views.Grid.GridView = New XtraGrid.Views.Grid.GridView
     End Class
 
     Partial Public Class RepositoryItemCollection
@@ -2249,10 +1733,6 @@ Namespace DevExpress.XtraEditors.Repository
         End Property
     End Class
 
-    Partial Public Class PersistentRepository
-        Inherits Component
-        Public ReadOnly Property Items As New RepositoryItemCollection
-    End Class
 End Namespace
 
 Namespace DevExpress.Utils
@@ -2279,9 +1759,6 @@ Namespace DevExpress.Utils
             Return Convert.ToString(value)
         End Function
 
-        Public Sub Reset()
-            FormatType = FormatType.None : FormatString = String.Empty
-        End Sub
     End Class
 End Namespace
 
@@ -2401,10 +1878,8 @@ Namespace DevExpress.XtraEditors.DXErrorProvider
     Public Enum ErrorType
         None = 0
         [Default] = 1
-        Information = 2
         Warning = 3
         Critical = 4
-        User1 = 5
     End Enum
 
     ''' <summary>Shows error icons beside controls; with a DataSource, the bound object's IDataErrorInfo supplies them.</summary>
@@ -2420,7 +1895,6 @@ Namespace DevExpress.XtraEditors.DXErrorProvider
         End Sub
 
         Public Property ContainerControl As ContainerControl
-        Public Property DataMember As String
 
         Public Property DataSource As Object
             Get
@@ -2445,35 +1919,10 @@ Namespace DevExpress.XtraEditors.DXErrorProvider
             Return _provider.GetError(ctrl)
         End Function
 
-        Public Function GetErrorType(ctrl As Control) As ErrorType
-            Return If(String.IsNullOrEmpty(GetError(ctrl)), ErrorType.None, ErrorType.Default)
-        End Function
-
-        Public ReadOnly Property HasErrors As Boolean
-            Get
-                Return _errors.Values.Any(Function(v) Not String.IsNullOrEmpty(v))
-            End Get
-        End Property
-
-        Public Sub ClearErrors()
-            For Each c In _errors.Keys.ToList()
-                _provider.SetError(c, "")
-            Next
-            _errors.Clear()
-        End Sub
-
-        Public Sub UpdateBinding()
-            _provider.UpdateBinding()
-        End Sub
-
         Public Shared Function GetErrorIconInternal(type As ErrorType) As Image
             Return SystemIcons.Error.ToBitmap()
         End Function
 
-        Public Sub BindToDataAndErrors(dataSource As Object, dataMember As String)
-            Me.DataSource = dataSource
-            Me.DataMember = dataMember
-        End Sub
     End Class
 End Namespace
 

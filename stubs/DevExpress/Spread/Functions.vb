@@ -11,7 +11,6 @@ Namespace DevExpress.Spreadsheet.Functions
     Public Enum ParameterAttributes
         Required
         [Optional]
-        OptionalUnlimited
     End Enum
 
     Public Class ParameterInfo
@@ -136,9 +135,4 @@ Namespace DevExpress.Spreadsheet.Functions
 End Namespace
 
 Namespace DevExpress.Export.Xl
-    Public Enum XlDocumentFormat
-        Xlsx
-        Xls
-        Csv
-    End Enum
 End Namespace

@@ -6,7 +6,6 @@ Imports DevExpress.Spreadsheet
 Namespace DevExpress.XtraSpreadsheet
 
     Public Enum SpreadsheetScrollbarVisibility
-        Auto = 0
         Visible = 1
         Hidden = 2
     End Enum
@@ -21,9 +20,6 @@ Namespace DevExpress.XtraSpreadsheet
         Cell
         Row
         Column
-        SheetTab
-        AutoFilter
-        PictureSelection
     End Enum
 
     Public Class SpreadsheetCellEventArgs

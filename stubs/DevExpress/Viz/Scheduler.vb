@@ -8,8 +8,6 @@ Namespace DevExpress.XtraScheduler
         Week
         Month
         Timeline
-        WorkWeek
-        Gantt
     End Enum
 
     ''' <summary>A period step of a timeline (a year, a month) with its caption.</summary>
@@ -47,15 +45,6 @@ Namespace DevExpress.XtraScheduler
         End Function
         Public Overrides Function FormatCaption(start As Date, [end] As Date) As String
             Return start.ToString("MMM yyyy")
-        End Function
-    End Class
-    Public Class TimeScaleDay
-        Inherits TimeScale
-        Public Overrides Function Floor(d As Date) As Date
-            Return d.Date
-        End Function
-        Public Overrides Function GetNextDate(d As Date) As Date
-            Return d.Date.AddDays(1)
         End Function
     End Class
 

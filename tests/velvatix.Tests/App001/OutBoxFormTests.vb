@@ -31,6 +31,9 @@ Namespace App001
                     box.Show()
                     Application.DoEvents()
                     Assert.Equal(3, box.TreeList1.AllNodesCount)
+                    ' The recipient choice shows its four items from the start, the designer's value chosen.
+                    Dim radios = box.RadioGroup1.Controls(0).Controls.OfType(Of RadioButton)()
+                    Assert.Equal({4, 1}, {radios.Count(), radios.Where(Function(r) r.Checked AndAlso r.Text = "Bittorent Sync").Count()})
                     If send Then box.SimpleButton3.PerformClick() Else box.SimpleButton4.PerformClick()
                     Assert.Equal(If(send, DialogResult.OK, DialogResult.Cancel), box.DialogResult)
                     box.Close()
@@ -47,6 +50,10 @@ Namespace App001
                 box.TreeList1.ExpandAll()
                 ClickMenuItem(box.TreeList1, HitInfoType.Empty, Nothing, "CollapseAll")
                 Assert.False(box.TreeList1.Nodes(0).Expanded)
+                ' Best Fit gives the column at least its caption's width.
+                Dim name = box.TreeList1.Columns.ColumnByFieldName("DocumentName")
+                ClickMenuItem(box.TreeList1, HitInfoType.Column, name, "BestFit")
+                Assert.InRange(name.Width, TextRenderer.MeasureText(name.GetCaption(), box.TreeList1.Font).Width, 400)
                 ClickMenuItem(box.TreeList1, HitInfoType.Column, box.TreeList1.Columns.ColumnByFieldName("DocRef"), "MemoEdit")
                 box.Close()
             End Using
