@@ -507,7 +507,18 @@ Namespace DevExpress.XtraGrid.Views.Base
     End Enum
 
     Partial Public Class ColumnViewOptionsBehavior
-        Public Property Editable As Boolean = True
+        Private _editable As Boolean = True
+        ''' <summary>Set while the grid shows its rows (a part's Amend), the grid takes it at once.</summary>
+        Public Property Editable As Boolean
+            Get
+                Return _editable
+            End Get
+            Set(value As Boolean)
+                _editable = value
+                RaiseEvent EditableChanged()
+            End Set
+        End Property
+        Friend Event EditableChanged()
         Public Property [ReadOnly] As Boolean
         Public Property AutoPopulateColumns As Boolean = True
         Public Property AllowAddRows As DefaultBoolean = DefaultBoolean.Default
@@ -895,6 +906,7 @@ Namespace DevExpress.XtraGrid.Views.Base
 
         Public Sub New()
             Columns = CreateColumnCollection()
+            AddHandler OptionsBehavior.EditableChanged, AddressOf RefreshData
         End Sub
 
         Protected Overridable Function CreateColumnCollection() As GridColumnCollection

@@ -140,8 +140,10 @@ Namespace DevExpress.XtraGrid.Views.Grid
         Inherits ColumnView
 
         Public Sub New()
+            AddHandler _behavior.EditableChanged, AddressOf RefreshData
         End Sub
         Public Sub New(grid As GridControl)
+            Me.New()
             GridControl = grid
         End Sub
 

@@ -128,8 +128,9 @@ Public Class AppsPartTests
         Dim _offered = _part.MyActions().Select(Function(a) a.Description).ToList()
         Assert.Subset(New HashSet(Of String)(_offered), New HashSet(Of String)({"Amend", "Delete", "TransferIn", "TransferOut"}.Select(Function(c) SatResourceProxy.ResStr(c))))
         _part.MyActions().Single(Function(a) a.Description = SatResourceProxy.ResStr("Amend")).Command.Execute(Nothing)
-        Dim _view = CType(_part.Controls.Find("GridControl1", True).OfType(Of DevExpress.XtraGrid.GridControl)().Single().MainView, DevExpress.XtraGrid.Views.Grid.GridView)
-        Assert.Equal(DevExpress.Utils.DefaultBoolean.True, _view.OptionsBehavior.AllowAddRows)
+        Dim _grid = _part.Controls.Find("GridControl1", True).OfType(Of DevExpress.XtraGrid.GridControl)().Single()
+        Assert.Equal(DevExpress.Utils.DefaultBoolean.True, CType(_grid.MainView, DevExpress.XtraGrid.Views.Grid.GridView).OptionsBehavior.AllowAddRows)
+        Assert.False(_grid.Controls.OfType(Of DataGridView)().Single().ReadOnly)
     End Sub
 
     <Fact> Public Sub Voca_transfers_in_an_xml_file_and_out_to_a_file()
