@@ -27,6 +27,8 @@ Namespace DevExpress.XtraLayout
         Private _root As LayoutControlGroup
         Private _updates As Integer
         Private _arranging As Boolean
+        ''' <summary>The form's autoscaling applied so far: items' bounds are in scaled pixels, saved layouts in designed ones.</summary>
+        Private _scale As New SizeF(1, 1)
         Private ReadOnly _captions As New List(Of Control)
         Friend ReadOnly HiddenItems As New List(Of BaseLayoutItem)
         Friend ReadOnly FixedItemTypes As New List(Of Type)
@@ -208,6 +210,30 @@ Namespace DevExpress.XtraLayout
             RefreshLayout()
         End Sub
 
+        ''' <summary>The items place the controls: autoscaling scales the items and the controls, then places them again.</summary>
+        Protected Overrides ReadOnly Property ScaleChildren As Boolean
+            Get
+                Return False
+            End Get
+        End Property
+
+        Protected Overrides Sub ScaleControl(factor As SizeF, specified As BoundsSpecified)
+            BeginUpdate()
+            _scale = New SizeF(_scale.Width * factor.Width, _scale.Height * factor.Height)
+            For Each _i In AllItems()
+                _i.Bounds = Scaled(_i.Bounds, factor)
+            Next
+            For Each _c As Control In Controls
+                _c.Scale(factor)
+            Next
+            MyBase.ScaleControl(factor, specified)
+            EndUpdate()
+        End Sub
+
+        Private Shared Function Scaled(r As Rectangle, factor As SizeF) As Rectangle
+            Return Rectangle.FromLTRB(CInt(r.Left * factor.Width), CInt(r.Top * factor.Height), CInt(r.Right * factor.Width), CInt(r.Bottom * factor.Height))
+        End Function
+
         Protected Overrides Sub OnControlAdded(e As ControlEventArgs)
             MyBase.OnControlAdded(e)
             If Not _arranging Then RefreshLayout()
@@ -372,11 +398,12 @@ Namespace DevExpress.XtraLayout
 
 #Region "Layout XML"
         Private Function ItemXml(item As BaseLayoutItem) As XElement
+            Dim _d = Scaled(item.Bounds, New SizeF(1 / _scale.Width, 1 / _scale.Height))
             Dim _x As New XElement(If(TypeOf item Is LayoutGroup, "Group", "Item"),
                 New XAttribute("Name", item.Name), New XAttribute("Type", item.GetType().FullName),
                 New XAttribute("Text", If(item.Text, "")), New XAttribute("TextVisible", item.TextVisible),
                 New XAttribute("CustomizationFormText", If(item.CustomizationFormText, "")), New XAttribute("ControlName", If(item.ControlName, "")),
-                New XAttribute("Visibility", item.Visibility), New XAttribute("Bounds", $"{item.Bounds.X},{item.Bounds.Y},{item.Bounds.Width},{item.Bounds.Height}"))
+                New XAttribute("Visibility", item.Visibility), New XAttribute("Bounds", $"{_d.X},{_d.Y},{_d.Width},{_d.Height}"))
             If TypeOf item Is LayoutGroup Then
                 _x.Add(New XAttribute("GroupBordersVisible", CType(item, LayoutGroup).GroupBordersVisible))
                 _x.Add(CType(item, LayoutGroup).Items.ToList().Select(AddressOf ItemXml))
@@ -505,7 +532,7 @@ Namespace DevExpress.XtraLayout
             item.CustomizationFormText = CStr(x.@CustomizationFormText)
             item.Visibility = [Enum].Parse(GetType(LayoutVisibility), If(x.@Visibility, "Always"))
             Dim _b = If(x.@Bounds, "0,0,0,0").Split(","c).Select(Function(v) CInt(v)).ToArray()
-            item.Bounds = New Rectangle(_b(0), _b(1), _b(2), _b(3))
+            item.Bounds = Scaled(New Rectangle(_b(0), _b(1), _b(2), _b(3)), _scale)
             item.HasBounds = _b(2) > 0 OrElse _b(3) > 0
         End Sub
 #End Region

@@ -87,6 +87,17 @@ Namespace App001
         End Sub
 
         <Fact>
+        Public Sub NewAuditFile_DesignedLayoutFitsTheAutoscaledWindow()
+            Using dlg As New NewAuditFileDialog
+                dlg.Show()
+                Application.DoEvents()
+                For Each _button In {dlg.btnOK, dlg.SimpleButton2}
+                    Assert.True(dlg.DataLayoutControl1.ClientRectangle.Contains(_button.Bounds), _button.Bounds.ToString())
+                Next
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub ShellOpensDocExplorerAndNewAuditFileByTypedCommand()
             Using shell As New StartForm
                 shell.Show()
