@@ -251,8 +251,8 @@ Namespace DevExpress.XtraLayout
                 Dim _h = DesignHeight(_root)
                 AutoScrollMinSize = New Size(0, If(_h > ClientSize.Height, _h, 0))
                 Dim _area = New Rectangle(AutoScrollPosition, ClientSize)
-                ' content taller than the view: the vertical scroll bar (shown after this layout) takes its width
-                If _h > ClientSize.Height AndAlso Not VerticalScroll.Visible Then _area.Width -= SystemInformation.VerticalScrollBarWidth
+                ' content taller than the view: the vertical scroll bar takes its width (Mono's client size keeps it)
+                If _h > ClientSize.Height AndAlso Width - ClientSize.Width < SystemInformation.VerticalScrollBarWidth Then _area.Width -= SystemInformation.VerticalScrollBarWidth
                 If _h > ClientSize.Height Then _area.Height = _h
                 Place(_root, _area)
                 For Each _i In AllItems().OfType(Of LayoutControlItem).Where(Function(i) i.Control IsNot Nothing AndAlso Not IsShown(i))

@@ -110,6 +110,17 @@ Public Class GadgetTests
     End Sub
 
     <Fact>
+    Public Sub Gadgets_taller_than_the_dashboard_scroll_it_down_only()
+        Dim d = Open(G(GetType(GridGadget)), G(GetType(TreeGadget)))
+        Dim root = CType(d.Controls.Find("root", True)(0), DevExpress.XtraLayout.LayoutControl)
+        ' The window made lower than the gadgets: they scroll down and keep the view's width.
+        d.FindForm().Height = 250
+        Application.DoEvents()
+        Assert.True(root.VerticalScroll.Visible)
+        Assert.False(root.HorizontalScroll.Visible)
+    End Sub
+
+    <Fact>
     Public Sub A_pivot_given_a_template_range_in_its_property_grid_offers_the_fields_of_the_range()
         Dim d = Open(G(GetType(GridGadget)))
         Dim root = CType(d.Controls.Find("root", True)(0), DevExpress.XtraLayout.LayoutControl)
