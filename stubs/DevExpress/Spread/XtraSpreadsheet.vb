@@ -6,6 +6,7 @@ Imports DevExpress.Spreadsheet
 Namespace DevExpress.XtraSpreadsheet
 
     Public Enum SpreadsheetScrollbarVisibility
+        Auto = 0
         Visible = 1
         Hidden = 2
     End Enum
