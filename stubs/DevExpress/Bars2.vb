@@ -142,6 +142,7 @@ End Namespace
 
 Namespace DevExpress.XtraBars.Ribbon.Gallery
     Public Enum ShowScrollBar
+        Auto = 0
         Show = 1
         Hide = 2
     End Enum
