@@ -145,6 +145,10 @@ Namespace DevExpress.XtraGrid
                 Table.MultiSelect = view.MultiSelectEnabled
                 Table.ColumnHeadersVisible = view.ShowColumnHeadersCore
                 Table.DataSource = rows
+                ' Mono's grid sizes an AllCells column when it is added (no rows yet), not again when the rows come
+                For Each dc As DataGridViewColumn In Table.Columns
+                    If dc.InheritedAutoSizeMode = DataGridViewAutoSizeColumnMode.AllCells Then Table.AutoResizeColumn(dc.Index)
+                Next
             Finally
                 _binding = False
             End Try
