@@ -61,6 +61,7 @@ Public Class Main
                         _helpReader = New HelpReader(fn)
                         Dim ds = _helpReader.GetTopics
                         Me.gridControl.DataSource = ds
+                        bsiRecordsCount.Caption = "RECORDS : " & ds.Count
                         Me.gridView.LayoutChanged()
                     End If
                 Case btnRefresh.Name

@@ -59,13 +59,14 @@ Public Class PublisherTests
     End Sub
 
     <Fact>
-    Public Sub OpenHelpFile_ListsTopicsNewestFirst_FitsThem_AndCancelKeepsThem()
+    Public Sub OpenHelpFile_ListsTopicsNewestFirst_CountsAndFitsThem_AndCancelKeepsThem()
         Dim _uploader As New ChosenFile With {.Name = TwoTopicFile()}
         Using _main = OpenMain(_uploader)
             Click(_main, "btnOpen")
             Dim _rows = GridRows(_main)
             Assert.Equal({"new.xml", "old.xml"}, _rows.Select(Function(t) t.ID).ToArray())
             Assert.Equal({"New topic", "Old topic"}, _rows.Select(Function(t) t.Name).ToArray())
+            Assert.Contains("RECORDS : 2", Items(_main).Select(Function(i) i.Text))
             Dim _table = _main.Controls.OfType(Of GridControl).Single().Controls.OfType(Of DataGridView).Single()
             Assert.InRange(_table.Columns("colName").Width, TextRenderer.MeasureText("New topic", _table.Font).Width, 400)
             _uploader.Name = String.Empty
