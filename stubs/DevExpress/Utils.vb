@@ -418,9 +418,11 @@ Namespace DevExpress.Utils
         Public Property Form As Form
     End Class
 
-    ''' <summary>A panel that shows itself in a borderless tool window beside or over its owner.</summary>
+    ''' <summary>A panel that shows itself in a borderless tool window beside or over its owner, within the owner's
+    ''' bounds on the screen; a click outside the window closes it when Options.CloseOnOuterClick is set.</summary>
     Partial Public Class FlyoutPanel
         Inherits Panel
+        Implements IMessageFilter
         Private _window As Form
 
         Public Property OwnerControl As Control
@@ -445,9 +447,11 @@ Namespace DevExpress.Utils
             Dim ownerForm = owner?.FindForm()
             If ownerForm IsNot Nothing Then _window.Owner = ownerForm
             Dim bounds = If(owner IsNot Nothing, owner.RectangleToScreen(owner.ClientRectangle), Screen.PrimaryScreen.WorkingArea)
+            bounds.Intersect(Screen.FromRectangle(bounds).WorkingArea)
+            _window.Size = New Size(Math.Min(Width, bounds.Width), Math.Min(Height, bounds.Height))
             Select Case Options.AnchorType
                 Case Win.PopupToolWindowAnchor.Right
-                    _window.Location = New Point(bounds.Right - Width, bounds.Top)
+                    _window.Location = New Point(bounds.Right - _window.Width, bounds.Top)
                     _window.Height = bounds.Height
                 Case Win.PopupToolWindowAnchor.Left
                     _window.Location = bounds.Location
@@ -455,13 +459,15 @@ Namespace DevExpress.Utils
                 Case Win.PopupToolWindowAnchor.Manual
                     _window.Location = Options.Location
                 Case Else
-                    _window.Location = New Point(bounds.Left + (bounds.Width - Width) \ 2, bounds.Top + (bounds.Height - Height) \ 2)
+                    _window.Location = New Point(bounds.Left + (bounds.Width - _window.Width) \ 2, bounds.Top + (bounds.Height - _window.Height) \ 2)
             End Select
             Dim oldParent = Parent
             Visible = True
             Dock = DockStyle.Fill
             _window.Controls.Add(Me)
             AddHandler _window.Deactivate, Sub() If Options.CloseOnOuterClick Then HidePopup()
+            ' Without a window manager no window is deactivated by a click: the click itself is watched.
+            Application.AddMessageFilter(Me)
             _window.Show(ownerForm)
             RaiseEvent Shown(Me, New FlyoutPanelEventArgs)
         End Sub
@@ -474,6 +480,7 @@ Namespace DevExpress.Utils
             If _window Is Nothing Then Return
             Dim w = _window
             _window = Nothing
+            Application.RemoveMessageFilter(Me)
             w.Controls.Remove(Me)
             w.Close()
             RaiseEvent Hidden(Me, New FlyoutPanelEventArgs)
@@ -481,6 +488,18 @@ Namespace DevExpress.Utils
 
         Public Function GetCurrentObjectInfo() As ToolFormObjectInfo
             Return New ToolFormObjectInfo With {.Form = _window}
+        End Function
+
+        ''' <summary>A mouse button pressed on another window than the flyout's, or a modal dialog's, closes it.</summary>
+        Private Function PreFilterMessage(ByRef m As Message) As Boolean Implements IMessageFilter.PreFilterMessage
+            Select Case m.Msg
+                Case &H201, &H204, &H207, &HA1, &HA4
+                    Dim form = Control.FromHandle(m.HWnd)?.FindForm()
+                    If Options.CloseOnOuterClick AndAlso form IsNot Nothing AndAlso form IsNot _window AndAlso Not form.Modal Then
+                        BeginInvoke(New MethodInvoker(AddressOf HidePopup))
+                    End If
+            End Select
+            Return False
         End Function
     End Class
 

@@ -104,6 +104,8 @@ Public Class DashOutputTests
         Application.DoEvents()
         Dim p = Popup(Of GadgetParameters)(d)
         Assert.True(p IsNot Nothing AndAlso p.Visible)
+        ' the panel, as wide as the screen is asked, stays within the dashboard with its close button
+        Assert.True(d.RectangleToScreen(d.ClientRectangle).Contains(p.FindForm().Bounds))
     End Sub
 
     <Fact>
