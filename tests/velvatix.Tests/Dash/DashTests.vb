@@ -299,6 +299,11 @@ Public Class DashTests
         Dim ui = CType(Open("phoebus://DDB?id=0001"), DDBUC)
         ui.LaunchAction("cmnResetLayout")
         Assert.Equal(2, ui.MyGadgets().Count)
+        ' the action's caption comes from the vocabulary seeded at the first start
+        SatResourceProxy.CurrentLanguage = "EN"
+        PS.VOCAs.InvalidateCache()
+        PS.VOCAs.GetVOCAs()
+        Assert.Contains("Reset layout", ui.MyContentContainerActions().Select(Function(a) a.Caption))
         Assert.NotEmpty(Directory.GetFiles(Path.GetDirectoryName(FileRepository.FullLayoutFileName("x")), "DDB_BE1_0001_*.dlo"))
     End Sub
 
