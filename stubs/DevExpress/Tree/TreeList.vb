@@ -257,6 +257,7 @@ Namespace DevExpress.XtraTreeList
         Private _parentFieldName As String = "ParentID"
         Private _updates As Integer
         Private _filling As Boolean
+        Private _endingEdit As Boolean
         Private _focusedNode As TreeListNode
         Private _borderStyle As XtraEditors.Controls.BorderStyles
 
@@ -353,7 +354,7 @@ Namespace DevExpress.XtraTreeList
         End Property
 
         Private Sub Source_ListChanged(sender As Object, e As ListChangedEventArgs)
-            If e.ListChangedType <> ListChangedType.ItemChanged Then RefreshDataSource() Else RefreshView()
+            If e.ListChangedType <> ListChangedType.ItemChanged Then RefreshDataSource() Else RefreshValues()
         End Sub
 
         ''' <summary>Number of nodes at all levels.</summary>
@@ -715,6 +716,18 @@ Namespace DevExpress.XtraTreeList
             End Try
         End Sub
 
+        ''' <summary>Shows changed values. While the grid edits a cell or ends its edit (and goes on to the next cell) the
+        ''' rows stay and their cells take the new texts; else the rows are built again.</summary>
+        Friend Sub RefreshValues()
+            If _updates > 0 OrElse _filling Then Return
+            If Not _endingEdit AndAlso Not Grid.IsCurrentCellInEditMode Then RefreshView() : Return
+            For Each _r As DataGridViewRow In Grid.Rows
+                For Each _c As DataGridViewCell In _r.Cells
+                    If TypeOf _c.OwningColumn.Tag Is TreeListColumn AndAlso Not _c.IsInEditMode Then _c.Value = CType(_r.Tag, TreeListNode).GetDisplayText(_c.OwningColumn.Tag)
+                Next
+            Next
+        End Sub
+
         ''' <summary>True when the node or one of its descendants shows the find panel's text.</summary>
         Private Function MatchesFind(node As TreeListNode) As Boolean
             Dim _text = FindBox.Text.Trim()
@@ -876,10 +889,22 @@ Namespace DevExpress.XtraTreeList
 
         Private Sub Grid_CellEndEdit(sender As Object, e As DataGridViewCellEventArgs)
             If _filling Then Return
+            _endingEdit = True
+            Try
+                StoreEditedValue(e)
+            Finally
+                _endingEdit = False
+            End Try
+        End Sub
+
+        Private Sub StoreEditedValue(e As DataGridViewCellEventArgs)
             Dim _n = TryCast(Grid.Rows(e.RowIndex).Tag, TreeListNode)
             Dim _tc = TryCast(Grid.Columns(e.ColumnIndex).Tag, TreeListColumn)
             If _n Is Nothing OrElse _tc Is Nothing Then Return
-            Dim _value = Grid.Rows(e.RowIndex).Cells(e.ColumnIndex).Value
+            Dim _cell = Grid.Rows(e.RowIndex).Cells(e.ColumnIndex)
+            ' The first column's editor starts from the shown text, the indent and expand mark included.
+            If IsFirstColumn(_cell.OwningColumn) AndAlso TypeOf _cell.Value Is String AndAlso CStr(_cell.Value).StartsWith(TreePrefix(_n)) Then _cell.Value = CStr(_cell.Value).Substring(TreePrefix(_n).Length)
+            Dim _value = _cell.Value
             If Equals(CStr(If(_n.GetValue(_tc), "").ToString()), CStr(If(_value, "").ToString())) Then Return
             RaiseEvent CellValueChanging(Me, New CellValueChangedEventArgs(_n, _tc, _value))
             Try

@@ -118,7 +118,7 @@ Namespace DevExpress.XtraTreeList.Nodes
         Public Sub SetValue(column As Object, value As Object)
             If TreeList Is Nothing Then Return
             TreeList.SetRecordValue(Record, FieldOf(column), value)
-            TreeList.RefreshView()
+            TreeList.RefreshValues()
         End Sub
 
         Default Public Property Item(column As Object) As Object

@@ -43,6 +43,23 @@ Namespace App001
         End Sub
 
         <Fact>
+        Public Sub RenamingAnEntryAboveTheLastRowWithEnter_StoresTheNameAndMovesDown()
+            Dim frm = OpenExplorerOn(_root)
+            frm.TreeList1.ExpandAll()
+            Dim grid = frm.TreeList1.Controls.OfType(Of DataGridView)().Single()
+            Dim col = grid.Columns.Cast(Of DataGridViewColumn)().Single(Function(c) c.Tag Is frm.colDocumentName)
+            grid.CurrentCell = grid.Rows(1).Cells(col.Index)
+            grid.BeginEdit(False)
+            grid.EditingControl.Text &= "2"
+            grid.GetType().GetMethod("ProcessDialogKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {Keys.Enter})
+            Dim docs = CType(frm.TreeList1.DataSource, List(Of DocEntry))
+            Assert.Equal("sub2", docs.Single(Function(d) d.RowId = Path.Combine(_root, "sub")).DocumentName)
+            Assert.Equal("sub2", grid.Rows(1).Cells(col.Index).Value)
+            Assert.Equal(2, grid.CurrentCell.RowIndex)
+            frm.Close()
+        End Sub
+
+        <Fact>
         Public Sub OutboxGetsTheCheckedEntriesAndCheckedFilesBecomeCarbon()
             Dim frm = OpenExplorerOn(_root)
             Dim ribbon = frm.Controls.OfType(Of RibbonControl).Single()
