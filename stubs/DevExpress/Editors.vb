@@ -961,11 +961,14 @@ Namespace DevExpress.XtraEditors.Controls
     End Enum
 
     Public Enum TextEditStyles
+        Standard = 0
         DisableTextEditor = 1
     End Enum
 
     Public Enum CheckStyles
+        Standard = 0
         Radio = 1
+        Style14 = 16
     End Enum
 
     Public Enum ProgressKind
@@ -985,6 +988,7 @@ Namespace DevExpress.XtraEditors.Controls
     End Enum
 
     Public Enum PictureSizeMode
+        Clip = 0
         Zoom = 2
     End Enum
 
