@@ -64,17 +64,6 @@ Namespace App001
             Return _root
         End Function
 
-        ''' <summary>Runs pAction on the first shown form of type T (matching pWhere), e.g. a modal dialog that blocks the caller.</summary>
-        Public Sub WhenShown(Of T As Form)(pAction As Action(Of T), Optional pWhere As Func(Of T, Boolean) = Nothing)
-            Dim timer As New Timer With {.Interval = 50}
-            AddHandler timer.Tick, Sub()
-                                       Dim f = Application.OpenForms.OfType(Of T).FirstOrDefault(Function(x) x.Visible AndAlso (pWhere Is Nothing OrElse pWhere(x)))
-                                       If f Is Nothing Then Return
-                                       timer.Stop()
-                                       pAction(f)
-                                   End Sub
-            timer.Start()
-        End Sub
 
         Public Sub DeleteFolder(pRoot As String)
             Try

@@ -69,7 +69,7 @@ Namespace App001
             frm.TreeList1.FindNodeByKeyID(Path.Combine(_root, "sub", "plan.xls")).Checked = True
             frm.TreeList1.FindNodeByKeyID(Path.Combine(_root, "sub")).Checked = True
             Dim sent As List(Of String) = Nothing
-            App001Env.WhenShown(Of OutBoxForm)(Sub(box)
+            FormsHost.WhenShown(Of OutBoxForm)(Sub(box)
                                                    sent = CType(box.TreeList1.DataSource, List(Of DocEntry)).Select(Function(d) d.DocumentName).ToList()
                                                    box.SimpleButton3.PerformClick()
                                                End Sub)
@@ -87,7 +87,7 @@ Namespace App001
                 dlg.Show()
                 dlg.PasswordTextBox1.Text = "a1" : dlg.PasswordTextBox2.Text = "b2"
                 Dim errorShown As Boolean
-                App001Env.WhenShown(Of Form)(Sub(box)
+                FormsHost.WhenShown(Of Form)(Sub(box)
                                                  errorShown = True
                                                  box.Close()
                                              End Sub, Function(f) f IsNot dlg AndAlso f.GetType.Name = "MessageBoxForm")
@@ -121,7 +121,7 @@ Namespace App001
                 shell.RunCommandText("DocExplorer")
                 Dim frm = Application.OpenForms.OfType(Of DocExplorer).Single()
                 Dim seen As Boolean
-                App001Env.WhenShown(Of NewAuditFileDialog)(Sub(d)
+                FormsHost.WhenShown(Of NewAuditFileDialog)(Sub(d)
                                                                seen = True
                                                                d.Close()
                                                            End Sub)

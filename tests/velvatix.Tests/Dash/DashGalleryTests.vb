@@ -26,13 +26,7 @@ Public Class DashGalleryTests
     End Sub
 
     Private Shared Function Gallery() As UCBase
-        Dim part = UCPartFactory.GetPart(velvatixCmdArgs.NewArgsFromURLLink("phoebus://DDBL?v45=1"))
-        Dim f As New Form With {.ShowInTaskbar = False}
-        part.Dock = DockStyle.Fill
-        f.Controls.Add(part)
-        f.Show()
-        Application.DoEvents()
-        Return part
+        Return FormsHost.ShowPart("phoebus://DDBL?v45=1")
     End Function
 
     Private Shared Function Shown(pGallery As UCBase) As String

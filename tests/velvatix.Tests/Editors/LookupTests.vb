@@ -40,16 +40,6 @@ Namespace Editors
             Return pPart.Controls.Find(pName, True).OfType(Of velvatixButtonEdit)().Single()
         End Function
 
-        Private Shared Sub WhenShown(Of T As Form)(pAction As Action(Of T), Optional pWhere As Func(Of T, Boolean) = Nothing)
-            Dim _timer As New Timer With {.Interval = 50}
-            AddHandler _timer.Tick, Sub()
-                                        Dim f = Application.OpenForms.OfType(Of T).FirstOrDefault(Function(x) x.Visible AndAlso (pWhere Is Nothing OrElse pWhere(x)))
-                                        If f Is Nothing Then Return
-                                        _timer.Stop()
-                                        pAction(f)
-                                    End Sub
-            _timer.Start()
-        End Sub
 
         <Fact>
         Public Sub GoButton_PicksFromTheLookupList_IntoTheRecord()
@@ -57,7 +47,7 @@ Namespace Editors
             Dim cur = Edit(part, "bedCurrency")
             cur.LookupCode = "CUR" ' as the form's layout sets it
             Dim go = cur.Properties.Buttons.Cast(Of EditorButton)().Single(Function(b) b.Kind = ButtonPredefines.Glyph)
-            WhenShown(Of ValueSelector)(Sub(s)
+            FormsHost.WhenShown(Of ValueSelector)(Sub(s)
                                             s.Code = "USD"
                                             s.DialogResult = DialogResult.OK
                                         End Sub)
@@ -73,7 +63,7 @@ Namespace Editors
             Dim part = OpenNA(New velvatixCmdArgs("velvatix.bo.LA.NA", "4000"))
             Dim ed = Edit(part, "bedAccntType")
             ed.LookupCode = "Date"
-            WhenShown(Of Form)(Sub(f)
+            FormsHost.WhenShown(Of Form)(Sub(f)
                                    f.Controls.OfType(Of MonthCalendar)().Single().SetDate(New Date(2026, 12, 24))
                                    f.DialogResult = DialogResult.OK
                                End Sub, Function(f) f.Controls.OfType(Of MonthCalendar)().Any())
@@ -109,7 +99,7 @@ Namespace Editors
             Dim ed = CType(item.Control, velvatix.UI.Controls.velvatixLookupEdit)
             _form.Controls.Add(ed) : _form.Show() : Application.DoEvents()
             Dim offered = 0
-            WhenShown(Of ValueSelector)(Sub(s)
+            FormsHost.WhenShown(Of ValueSelector)(Sub(s)
                                             offered = CType(s.GetType().GetField("_list", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(s), IEnumerable).Cast(Of Object)().Count()
                                             s.Code = "USD"
                                             s.DialogResult = DialogResult.OK

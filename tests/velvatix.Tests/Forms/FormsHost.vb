@@ -36,6 +36,18 @@ Public Class FormsHost
         Return part
     End Function
 
+    ''' <summary>Runs pAction on the first shown form of type T (matching pWhere), e.g. a modal dialog that blocks the caller.</summary>
+    Public Shared Sub WhenShown(Of T As Form)(pAction As Action(Of T), Optional pWhere As Func(Of T, Boolean) = Nothing)
+        Dim timer As New Timer With {.Interval = 50}
+        AddHandler timer.Tick, Sub()
+                                   Dim f = Application.OpenForms.OfType(Of T).FirstOrDefault(Function(x) x.Visible AndAlso (pWhere Is Nothing OrElse pWhere(x)))
+                                   If f Is Nothing Then Return
+                                   timer.Stop()
+                                   pAction(f)
+                               End Sub
+        timer.Start()
+    End Sub
+
     ''' <summary>The first control of type T under the parent (depth first).</summary>
     Public Shared Function Find(Of T As Control)(pParent As Control) As T
         For Each c As Control In pParent.Controls

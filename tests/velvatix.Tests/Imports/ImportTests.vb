@@ -83,23 +83,13 @@ Namespace ImportParts
 
         ''' <summary>Answers the next message box (Confirm) with OK.</summary>
         Private Shared Sub OkNextMessageBox()
-            WhenShown(Of Form)(Sub(f) f.DialogResult = DialogResult.OK, Function(f) f.GetType.Name = "MessageBoxForm")
+            FormsHost.WhenShown(Of Form)(Sub(f) f.DialogResult = DialogResult.OK, Function(f) f.GetType.Name = "MessageBoxForm")
         End Sub
 
-        Private Shared Sub WhenShown(Of T As Form)(pAction As Action(Of T), Optional pWhere As Func(Of T, Boolean) = Nothing)
-            Dim _timer As New Timer With {.Interval = 50}
-            AddHandler _timer.Tick, Sub()
-                                        Dim f = Application.OpenForms.OfType(Of T).FirstOrDefault(Function(x) x.Visible AndAlso (pWhere Is Nothing OrElse pWhere(x)))
-                                        If f Is Nothing Then Return
-                                        _timer.Stop()
-                                        pAction(f)
-                                    End Sub
-            _timer.Start()
-        End Sub
 
         ''' <summary>Picks the file in the AskDataSource dialog the Import action opens.</summary>
         Private Shared Sub PickFileNextDialog(pFile As String)
-            WhenShown(Of AskDataSource)(Sub(d)
+            FormsHost.WhenShown(Of AskDataSource)(Sub(d)
                                             d._fileName = pFile
                                             d.DialogResult = DialogResult.OK
                                         End Sub)
@@ -213,7 +203,7 @@ Namespace ImportParts
             PickFileNextDialog(Workbook("ut3.xlsx", New Object() {"K", "c"}, New Object() {"V", "9"}))
             _uc.LaunchAction("Import")
             Assert.Equal(1, CType(GridData(_uc), List(Of Object)).Count)
-            WhenShown(Of AskDataSource)(Sub(d)
+            FormsHost.WhenShown(Of AskDataSource)(Sub(d)
                                             d._dt = _clip
                                             d.DialogResult = DialogResult.OK
                                         End Sub)
@@ -247,7 +237,7 @@ Namespace ImportParts
             _uc.LaunchAction("Import")
             Assert.Equal(2, _uc._ADHList.Count)
             Dim _marked As Integer = -1
-            WhenShown(Of PreviewDataTable)(Sub(f)
+            FormsHost.WhenShown(Of PreviewDataTable)(Sub(f)
                                                _marked = f.Controls.Count
                                                f.Close()
                                            End Sub)
@@ -310,7 +300,7 @@ Namespace ImportParts
             Assert.Equal("Work order 3 is not stored", _uc._WOList.Single().BrokenRules)
             Dim _seen As New List(Of String)
             For _i = 1 To 2
-                WhenShown(Of PreviewDataTable)(Sub(f)
+                FormsHost.WhenShown(Of PreviewDataTable)(Sub(f)
                                                    _seen.Add(f.Text)
                                                    f.Close()
                                                End Sub, Function(f) _seen.Count < 2)
