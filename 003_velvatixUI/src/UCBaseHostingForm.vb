@@ -71,6 +71,8 @@ Public Class UCBaseHostingForm : Inherits DevExpress.XtraEditors.XtraForm : Impl
             .AddUIPart(part)
 
             .Text = part.PartTitle
+            ' The part's first show, as the shell's OnShow call when it brings an open part forward.
+            AddHandler .Shown, Sub() part.OnShow()
             If DialogMode Then
                 ._dialogMode = True
                 ' ShowDialog blocks until the window closes while Show returns at once, so the

@@ -82,7 +82,7 @@ Namespace BO
             End Get
         End Property
 
-        Public Function PostRevision(pAll As Boolean) As Integer Implements IQueryWorkSheet.PostRevision
+        Public Overridable Function PostRevision(pAll As Boolean) As Integer Implements IQueryWorkSheet.PostRevision
             Save()
             Return Count
         End Function
@@ -213,6 +213,12 @@ Namespace BO.PS
             Next
             SatResourceProxy.InvalidateCache()
         End Sub
+
+        ''' <summary>Posting the vocabulary's edits saves it as SaveVocabulary does.</summary>
+        Public Overrides Function PostRevision(pAll As Boolean) As Integer
+            SaveVocabulary()
+            Return Count
+        End Function
 
         ''' <summary>The vocabulary as XML (one element per item with its translations).</summary>
         Public ReadOnly Property ToXML As String

@@ -80,10 +80,11 @@ Public Class VOCAQUC
     End Sub
     Public Overrides Function MyActions() As List(Of DevExpress.XtraBars.Docking2010.Views.WindowsUI.DocumentAction)
         Dim acts = MyBase.MyActions
-        ' The vocabulary's own commands (RouteCommand), before the base actions: Amend, Delete, TransferIn, TransferOut.
+        ' The vocabulary's own commands (RouteCommand), before the base actions: Amend, Post, Delete, TransferIn, TransferOut.
         acts.Insert(0, NewDocumentAction("TransferOut", "-", "", 32))
         acts.Insert(0, NewDocumentAction("TransferIn", "-", "", 32))
         acts.Insert(0, NewDocumentAction("Delete", "-", "", 32))
+        acts.Insert(0, NewDocumentAction("Post", "-", "", 32))
         acts.Insert(0, NewDocumentAction("Amend", "-", "", 32))
         Return acts
     End Function
@@ -195,6 +196,11 @@ Public Class VOCAQUC
     Public Overrides Sub SaveLayout()
         ' Saved under the same "VOCAQUI" code that GetIdValue returns.
         Extensions.GridExtentions.SaveLayout(GridView1, Me.GetLayoutCode)
+    End Sub
+
+    Protected Overrides Sub RestoreLayout()
+        ' Read back from where SaveLayout writes it.
+        Extensions.GridExtentions.RestoreLayout(GridView1, Me.GetLayoutCode)
     End Sub
 End Class
 End Namespace

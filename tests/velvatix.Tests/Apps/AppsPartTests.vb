@@ -126,11 +126,34 @@ Public Class AppsPartTests
     <Fact> Public Sub Voca_offers_its_commands_as_actions_and_Amend_opens_the_rows_to_editing()
         Dim _part = Open("VOCA")
         Dim _offered = _part.MyActions().Select(Function(a) a.Description).ToList()
-        Assert.Subset(New HashSet(Of String)(_offered), New HashSet(Of String)({"Amend", "Delete", "TransferIn", "TransferOut"}.Select(Function(c) SatResourceProxy.ResStr(c))))
+        Assert.Subset(New HashSet(Of String)(_offered), New HashSet(Of String)({"Amend", "Post", "Delete", "TransferIn", "TransferOut"}.Select(Function(c) SatResourceProxy.ResStr(c))))
         _part.MyActions().Single(Function(a) a.Description = SatResourceProxy.ResStr("Amend")).Command.Execute(Nothing)
         Dim _grid = _part.Controls.Find("GridControl1", True).OfType(Of DevExpress.XtraGrid.GridControl)().Single()
         Assert.Equal(DevExpress.Utils.DefaultBoolean.True, CType(_grid.MainView, DevExpress.XtraGrid.Views.Grid.GridView).OptionsBehavior.AllowAddRows)
         Assert.False(_grid.Controls.OfType(Of DataGridView)().Single().ReadOnly)
+    End Sub
+
+    Private Shared Function View(pPart As UCBase) As DevExpress.XtraGrid.Views.Grid.GridView
+        Return CType(pPart.Controls.Find("GridControl1", True).OfType(Of DevExpress.XtraGrid.GridControl)().Single().MainView, DevExpress.XtraGrid.Views.Grid.GridView)
+    End Function
+
+    <Fact> Public Sub Voca_posts_an_amended_translation_to_the_store_and_the_language_texts()
+        Dim _part = Open("VOCA")
+        Dim _view = View(_part)
+        _part.LaunchAction("Amend")
+        _view.SetRowCellValue(Enumerable.Range(0, _view.RowCount).Single(Function(h) CStr(_view.GetRowCellValue(h, "VocaItem")) = "Vocabulary"), "Translation3", "Glossary")
+        _part.LaunchAction("Post")
+        PS.VOCAs.InvalidateCache()
+        Assert.Equal("Glossary", PS.VOCAs.GetVOCAs().Single(Function(v) v.VocaItem = "Vocabulary").Translation3)
+        Assert.Equal("Glossary", SatResourceProxy.ResStr("Vocabulary"))
+    End Sub
+
+    <Fact> Public Sub Voca_reopens_with_the_columns_its_saved_layout_hides()
+        Dim _part = Open("VOCA")
+        View(_part).Columns("Translation4").Visible = False
+        _part.SaveLayout()
+        _host.Controls.Remove(_part)
+        Assert.False(View(Open("VOCA")).Columns("Translation4").Visible)
     End Sub
 
     <Fact> Public Sub Voca_transfers_in_an_xml_file_and_out_to_a_file()

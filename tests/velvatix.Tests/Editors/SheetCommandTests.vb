@@ -87,6 +87,7 @@ Namespace Editors
                                       End Sub)
             Assert.Equal({"P1"}, captions)
             Assert.Equal({"", "VN"}, list.Select(Function(e) e.Nationality).ToArray())
+            Assert.Equal({"", "VN"}, BO.HR.EMPInfoList.GetEMPInfoList().Select(Function(e) e.Nationality).ToArray())
         End Sub
 
         <Fact>
