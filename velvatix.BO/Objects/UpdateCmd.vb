@@ -35,19 +35,16 @@ Namespace BO
         ''' <summary>Sets pName to pValue on each object of the list (the rows a command amends) and stores the business
         ''' objects in their table, matched by their key (one not stored yet is not added); returns how many.</summary>
         Public Shared Function Update(pData As IEnumerable, pName As String, pValue As String) As Integer
-            Dim n = 0
-            Dim objs As New List(Of Object)
-            For Each o In pData
+            Dim objs = pData.Cast(Of Object)().ToList()
+            For Each o In objs
                 UpdateObj(o, pName, pValue)
-                objs.Add(o)
-                n += 1
             Next
             For Each g In objs.Where(Function(o) Not TypeOf o Is DataRow AndAlso Not TypeOf o Is DataRowView).GroupBy(Function(o) o.GetType().FullName)
                 RefDataImporter.InvalidateCache(g.Key)
                 Dim imp As New RefDataImporter(g.Key) With {._insert = False}
                 imp.TransferIn(g.ToList())
             Next
-            Return n
+            Return objs.Count
         End Function
 
         Private Shared Function ConvertTo(pValue As String, pType As Type) As Object
