@@ -65,6 +65,7 @@ Imports velvatix.Helper.spcExtensions
 
     Public Shared Function NewDocEntry(ByVal DocType As String, DocName As String, DocRef As String) As DocEntry
         Return New DocEntry() With {._docType = DocType,
+                                     .DocumentName = DocName,
                                      ._systemFileId = Guid.NewGuid.ToString,
                                      .DocRef = DocRef,
                                      ._status = "Master"}
@@ -114,7 +115,7 @@ Imports velvatix.Helper.spcExtensions
         Return New DocEntry() With {.DocumentName = fi.Name.ShortFileName,
                     .RowId = fi.FullName, .ParentRowId = fi.DirectoryName,
                        ._docType = fi.Extension.Replace(".", String.Empty),
-                       ._systemFileId = String.Format("{0}.{1}", System.Guid.NewGuid.ToString, fi.Extension),
+                       ._systemFileId = String.Format("{0}{1}", System.Guid.NewGuid.ToString, fi.Extension),
                        ._status = "Master"}
     End Function
 
@@ -122,7 +123,7 @@ Imports velvatix.Helper.spcExtensions
         ' RowId and ParentRowId are full paths, and they link rows into a tree. The starting
         ' folder's ParentRowId names a folder that is not in the list.
         Return New DocEntry() With {.DocumentName = di.Name,
-                   .RowId = di.FullName, .ParentRowId = di.Parent.FullName,
+                   .RowId = di.FullName, .ParentRowId = If(di.Parent Is Nothing, Nothing, di.Parent.FullName),
                       ._docType = "Folder"}
     End Function
 
