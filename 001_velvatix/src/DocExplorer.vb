@@ -40,7 +40,7 @@ Public Class DocExplorer
         ' An empty or missing folder leaves the current tree data in place.
         If Not String.IsNullOrEmpty(_currentfolder) AndAlso My.Computer.FileSystem.DirectoryExists(_currentfolder) Then
             Dim DocList As New List(Of DocEntry)
-            DocEntry.Folder2DocEntries(_currentfolder, DocList, "doc,xls,xlsx,pptx")
+            DocEntry.Folder2DocEntries(_currentfolder, DocList, "doc,docx,xls,xlsx,pptx")
             Me.TreeList1.DataSource = DocList
             Me.TreeList1.Update()
         End If
