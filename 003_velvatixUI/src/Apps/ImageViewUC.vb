@@ -74,7 +74,7 @@ Public Class ImageViewUC
             _imgList = RESInfoList.GetRESInfoList.ToList
             _explorer.DataSource = _imgList
         Catch ex As Exception
-
+            SendMsg(ex)
         End Try
     End Sub
 
@@ -116,10 +116,11 @@ Public Class ImageViewUC
     ''' </summary>
     Private Sub UploadOneImage(ByVal fname As String)
         Try
-            Dim img As Image = Image.FromFile(fname)
-            If img IsNot Nothing Then
-                ResourceRepository.UploadImage(fname.ShortFileName, img)
-            End If
+            Using img As Image = Image.FromFile(fname)
+                If img IsNot Nothing Then
+                    ResourceRepository.UploadImage(fname.ShortFileName, img)
+                End If
+            End Using
         Catch ex As Exception
             TextLogger.Log("File {0} is not an image file, suppoted by Phoebus", fname)
         End Try
@@ -143,7 +144,7 @@ Public Class ImageViewUC
                         For Each fname In arr
                             ' Names ending in .shp or .dbf go to the shape store; every other file
                             ' is tried as an image.
-                            If fname.EndsWith(".shp") OrElse fname.EndsWith(".dbf") Then
+                            If fname.EndsWith(".shp", StringComparison.OrdinalIgnoreCase) OrElse fname.EndsWith(".dbf", StringComparison.OrdinalIgnoreCase) Then
                                 UploadOneMapFile(fname)
                             Else
                                 UploadOneImage(fname)
@@ -162,13 +163,14 @@ Public Class ImageViewUC
                         For Each img In lst
                             ' The same suffix rule as for upload decides which store a selected
                             ' item is deleted from.
-                            If img.Code.EndsWith(".shp") OrElse img.Code.EndsWith(".dbf") Then
+                            If img.Code.EndsWith(".shp", StringComparison.OrdinalIgnoreCase) OrElse img.Code.EndsWith(".dbf", StringComparison.OrdinalIgnoreCase) Then
                                 ShapeRepository.DeleteShape(img.Code)
                             Else
                                 RES.DeleteRES(img.ResourceType, img.Code)
                                 FileRepository.RemoveImageFromLocalFolder(img.Code)
                             End If
                         Next
+                        RESInfoList.InvalidateCache()
                         RefreshUCPart()
                     End If
                     Return
@@ -185,11 +187,11 @@ Public Class ImageViewUC
                         Dim img = RES.GetRES(ch.ResourceType, ch.Code)
                         img.Suspend = "S"
                         ' The suspend flag is saved only when the object reports it is savable,
-                        ' but the message is sent either way.
+                        ' and the message is sent only after it is saved.
                         If img.IsSavable Then
                             img.Save()
+                            SendMsg("Resource {0} has been suspended", img.UploadFrom)
                         End If
-                        SendMsg("Resource {0} has been suspended", img.UploadFrom)
                     Next
                     ' The list is reloaded only if something was selected.
                     If lst.Count > 0 Then RefreshUCPart()
