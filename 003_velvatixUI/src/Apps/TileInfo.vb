@@ -111,9 +111,11 @@ Namespace Apps
         End Function
 
 
+        Private Shared ReadOnly _sharedRnd As New Random()
+
         <Obsolete()> _
         Sub Update(pTile As Tile)
-            Dim rnd As New Random()
+            Dim rnd As Random = _sharedRnd
             pTile.Name = Id
             pTile.Group = TileGroup
             pTile.Tag = Me
