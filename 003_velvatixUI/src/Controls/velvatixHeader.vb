@@ -97,6 +97,7 @@ Public Class velvatixHeader
         Dim est As String = Nz(settingXML.Descendants("SuperTip").Value, String.Empty)
         Dim st As DevExpress.Utils.SuperToolTip = est.RestoreToolTipFromString
         If st IsNot Nothing Then
+            If LabelControl1.SuperTip Is Nothing Then LabelControl1.SuperTip = New DevExpress.Utils.SuperToolTip()
             LabelControl1.SuperTip.Assign(st)
         End If
         LabelControl1.ImageAlignToText = DevExpress.XtraEditors.ImageAlignToText.LeftCenter
