@@ -61,6 +61,7 @@ Public Class BandGridGadget
             Try
                 RenderGadget()
             Catch ex As Exception
+                TextLogger.Log(ex)
                 BandedGridView1.OptionsView.ShowGroupPanel = False
             End Try
 
@@ -287,7 +288,7 @@ Public Class BandGridGadget
         ' The Y/Selected pattern is tested first. Any value matching neither pattern sends every
         ' row, flagged "1" if selected and "0" otherwise.
         Dim range As String = pArgs.GetValueByKey("range", String.Empty)
-        If range.MatchesRegExp("Y|Selected", True) Then
+        If range.MatchesRegExp("Y|(?<!Un)Selected", True) Then
             Dim rIdxes As Integer() = BandedGridView1.GetSelectedRows()
             For Each rIdx As Integer In rIdxes
                 If rIdx >= 0 Then
@@ -298,7 +299,7 @@ Public Class BandGridGadget
                 End If
             Next
         ElseIf range.MatchesRegExp("N|UnSelected", True) Then
-            For rIdx As Integer = 0 To BandedGridView1.RowCount - 1
+            For rIdx As Integer = 0 To BandedGridView1.DataRowCount - 1
                 If Not BandedGridView1.IsRowSelected(rIdx) Then
                     Dim r As DataRow = BandedGridView1.GetDataRow(rIdx)
                     sel.ImportRow(r)
@@ -306,7 +307,7 @@ Public Class BandGridGadget
                 End If
             Next
         ElseIf 1 = 1 Then
-            For rIdx As Integer = 0 To BandedGridView1.RowCount - 1
+            For rIdx As Integer = 0 To BandedGridView1.DataRowCount - 1
                 If BandedGridView1.IsRowSelected(rIdx) Then
                     Dim r As DataRow = BandedGridView1.GetDataRow(rIdx)
                     sel.ImportRow(r)
