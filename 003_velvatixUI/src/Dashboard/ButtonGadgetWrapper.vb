@@ -111,11 +111,11 @@ Public Class ButtonGadgetLayoutItemProperties
         Set(value As Size)
             Dim cs = GadgetLayoutItem.SizeConstraintsType
             ' The sizes are assigned while the constraint type is Custom, and the previous type is
-            ' put back afterwards, so a designer edit does not leave the item switched to Custom.
+            ' put back afterwards unless it was Default, which would discard the custom sizes.
             GadgetLayoutItem.SizeConstraintsType = SizeConstraintsType.Custom
             GadgetLayoutItem.ControlMinSize = value
             GadgetLayoutItem.MinSize = value
-            GadgetLayoutItem.SizeConstraintsType = cs
+            If cs <> SizeConstraintsType.Default Then GadgetLayoutItem.SizeConstraintsType = cs
         End Set
     End Property
 
