@@ -56,7 +56,7 @@ Public Class DashboardGalleryUC : Inherits velvatix.UI.UCBase
             Me.RestoreLayout()
             Me._gallery.UpdateItems(lstdata, _currentGroups)
         Catch ex As Exception
-
+            SendMsg(ex)
         End Try
     End Sub
 
@@ -70,7 +70,7 @@ Public Class DashboardGalleryUC : Inherits velvatix.UI.UCBase
             Next
             Me._gallery.UpdateItems(lstdata, _currentGroups)
         Catch ex As Exception
-
+            SendMsg(ex)
         End Try
 
     End Sub
@@ -149,10 +149,12 @@ Public Class DashboardGalleryUC : Inherits velvatix.UI.UCBase
                     For Each selectedItem In _gallery.GetSelectedItems
                         Dim pageInfo = DDB.GetDDB(selectedItem, Helper.Context.velvatixContext.CurrentBECode)
                         pageInfo.Suspend = "S"
-                        ' Saving is skipped when the object is not savable, but the message is
-                        ' still sent.
-                        If pageInfo.IsSavable Then pageInfo.Save()
-                        SendMsg("Dashboard {0} has been suspended", pageInfo.Description)
+                        ' Saving is skipped when the object is not savable, and the message is
+                        ' sent only after it is saved.
+                        If pageInfo.IsSavable Then
+                            pageInfo.Save()
+                            SendMsg("Dashboard {0} has been suspended", pageInfo.Description)
+                        End If
                     Next
                     ' The selection is read again here to decide whether to reload.
                     If _gallery.GetSelectedItems.Count > 0 Then RefreshUCPart()
@@ -179,8 +181,10 @@ Public Class DashboardGalleryUC : Inherits velvatix.UI.UCBase
                     For Each selectedItem In _gallery.GetSelectedItems
                         Dim pageInfo = DDB.GetDDB(selectedItem, Helper.Context.velvatixContext.CurrentBECode)
                         pageInfo.Group = newGroup
-                        If pageInfo.IsSavable Then pageInfo.Save()
-                        SendMsg("Dashboard {0} has been moved to new group {1}", pageInfo.Description, newGroup)
+                        If pageInfo.IsSavable Then
+                            pageInfo.Save()
+                            SendMsg("Dashboard {0} has been moved to new group {1}", pageInfo.Description, newGroup)
+                        End If
                     Next
                     If _gallery.GetSelectedItems.Count > 0 Then RefreshUCPart()
                 Case Else
