@@ -259,8 +259,10 @@ Partial Public Class ExcelGadget
                 ' The navigation is already cancelled, so an error only leaves the page as it was.
                 MsgBox.ShowError(ex)
             End Try
+            Me.Cursor = Cursors.Arrow
 
         ElseIf hlink.Scheme = "me" Then
+            e.Cancel = True
             RouteCommand(hlink.Host)
         ElseIf hlink.Scheme = "about" Then
             ' about: pages such as about:blank load in place.
@@ -412,6 +414,7 @@ Partial Public Class ExcelGadget
         Dim theTemplate As String = MyTemplate()
         If String.IsNullOrEmpty(theTemplate) Then Return
         If _xls Is Nothing Then Run()
+        If _xls Is Nothing Then Return
         Dim pd = New FlexCel.Render.FlexCelPrintDocument(_xls)
         pd.AllVisibleSheets = False
         pd.Print()
