@@ -198,10 +198,14 @@ Public Class GadgetLayoutItem
     Private Function CreateControl() As Control
         ' A blank id or the literal "Gadget" loads a gadget without an id. Any other id loads that
         ' specific gadget.
+        Dim previousCore As UCGadget = controlCore
         If String.IsNullOrWhiteSpace(_gadgetId) OrElse _gadgetId = "Gadget" Then
             controlCore = GadgetLoader.CreateGadget(Me.GetType.ToString, String.Empty, Nothing)
         Else
             controlCore = GadgetLoader.CreateGadget(Me.GetType.ToString, _gadgetId)
+        End If
+        If previousCore IsNot Nothing AndAlso previousCore IsNot controlCore Then
+            previousCore.Dispose()
         End If
 
         ' This replaces the control made at construction, so later property changes act on the
