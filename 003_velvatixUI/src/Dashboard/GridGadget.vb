@@ -55,6 +55,7 @@ Public Class GridGadget
             Try
                 RenderGadget()
             Catch ex As Exception
+                TextLogger.Log(ex)
                 GridView1.BorderStyle = BorderStyles.NoBorder
                 GridView1.OptionsView.ShowGroupPanel = False
             End Try
@@ -237,7 +238,7 @@ Public Class GridGadget
             Next
         ElseIf selectorValue.MatchesRegExp("^N$|^UnSelected$|^0$", True) Then
             TextLogger.Debug("Select only unchecked lines from grid")
-            For i = 0 To Me.GridView1.RowCount - 1
+            For i = 0 To Me.GridView1.DataRowCount - 1
                 If Not GridView1.IsRowSelected(i) Then
                     Dim nRow = GridView1.GetDataRow(i)
                     _dt.ImportRow(nRow)
@@ -246,7 +247,7 @@ Public Class GridGadget
             Next
         Else
             TextLogger.Debug("Select all lines from grid")
-            For i = 0 To Me.GridView1.RowCount - 1
+            For i = 0 To Me.GridView1.DataRowCount - 1
                 If GridView1.IsRowSelected(i) Then
                     Dim nRow = GridView1.GetDataRow(i)
                     _dt.ImportRow(nRow)
@@ -393,7 +394,7 @@ Public Class GridGadget
             Dim confirmed As Boolean = False
             Dim bNeedRefresh As Boolean = False
             ' Runs the command once per selected row; negative handles are skipped. Confirmation
-            ' is asked at most once, at the first row that needs it, and cancelling returns at
+            ' is asked at most once, at the first row that needs it, and cancelling stops at
             ' once, so rows already run stay run and no refresh or acknowledgement follows.
             For Each rowId In Me.GridView1.GetSelectedRows
                 If rowId < 0 Then
@@ -417,7 +418,7 @@ Public Class GridGadget
                     If Not confirmed Then
                         If Not MsgBox.Confirm(_pCmd.GetConfirmationText) = DialogResult.OK Then
                             ' cancel everything
-                            Return
+                            Exit Try
                         End If
                     End If
                     confirmed = True
