@@ -99,10 +99,10 @@ Public Class MapGadget
         _predefinedColorSchema = CType(Nz(_settings.Descendants("_predefinedColorSchema").Value, CStr(0)).ToInteger, PredefinedColorSchema)
         ' A missing center restores to latitude 15, longitude 106, and a missing zoom restores to
         ' level 5.
-        Dim latitude As Double = CDbl(Nz(_settings.Descendants("CenterPoint_Latitude").Value, "15"))
-        Dim longitude As Double = CDbl(Nz(_settings.Descendants("CenterPoint_Longitude").Value, "106"))
+        Dim latitude As Double = Double.Parse(Nz(_settings.Descendants("CenterPoint_Latitude").Value, "15"), System.Globalization.CultureInfo.InvariantCulture)
+        Dim longitude As Double = Double.Parse(Nz(_settings.Descendants("CenterPoint_Longitude").Value, "106"), System.Globalization.CultureInfo.InvariantCulture)
         MapControl1.SetCenterPoint(New GeoPoint(latitude, longitude), True)
-        MapControl1.ZoomLevel = CDbl(Nz(_settings.Descendants("ZoomLevel").Value, "5"))
+        MapControl1.ZoomLevel = Double.Parse(Nz(_settings.Descendants("ZoomLevel").Value, "5"), System.Globalization.CultureInfo.InvariantCulture)
         ' This replaces any table built earlier; MapColorTable rebuilds the preset only if this
         ' leaves the field Nothing.
         _mapColorTable = MapExtentions.RestoreHeatPointsFromString(Nz(_settings.Descendants("MapColorTable").Value, String.Empty))
@@ -187,15 +187,16 @@ Public Class MapGadget
         Dim shpDataBytes As Byte() = ShapeRepository.GetShapeData(_mapFile)
         If shpCodeBytes IsNot Nothing Then
             ' The handler keeps the data table of this call; each load replaces the cache with the
-            ' new shapes and reapplies that data. Any exception raised here is dropped inside the
-            ' handler.
+            ' new shapes and reapplies that data. Any exception raised here is logged and reported
+            ' inside the handler.
             AddHandler f.FileLoaded, Sub(sender As Object, e As FileLoadedEventArgs)
                                          Try
                                              _cachedShaped = New List(Of MapItem)
                                              _cachedShaped.AddRange(e.Shapes)
                                              PopulateDTtoShapes(data)
                                          Catch ex As Exception
-
+                                             TextLogger.Log(ex)
+                                             SendMsg(ex)
                                          End Try
                                      End Sub
             ' The first stream holds the shape geometry and the second holds the attribute table
