@@ -426,6 +426,7 @@ Public Class ColumnNameNameConverter_ForListGadget
 
     Public Overrides Function GetStandardValues(ByVal context As ITypeDescriptorContext) As TypeConverter.StandardValuesCollection
         Dim propertyGridObject As ListGadgetLayoutItemProperties = TryCast(context.Instance, ListGadgetLayoutItemProperties)
+        If propertyGridObject Is Nothing Then Return New StandardValuesCollection({})
         Dim gadget As ListGadget = propertyGridObject.GadgetLayoutItem.GetGadget()
 
         '----Get column from gadget, not from xtragrid
@@ -465,6 +466,7 @@ Public Class ColumnNameNameConverter_ForTreeGadget
 
     Public Overrides Function GetStandardValues(ByVal context As ITypeDescriptorContext) As TypeConverter.StandardValuesCollection
         Dim propertyGridObject As TreeGadgetLayoutItemProperties = TryCast(context.Instance, TreeGadgetLayoutItemProperties)
+        If propertyGridObject Is Nothing Then Return New StandardValuesCollection({})
         Dim gadget As TreeGadget = propertyGridObject.GadgetLayoutItem.GetGadget()
 
         '----Get column from gadget, not from xtragrid
@@ -501,6 +503,7 @@ Public Class ColumnNameNameConverter_ForGridLVGadget
 
     Public Overrides Function GetStandardValues(ByVal context As ITypeDescriptorContext) As TypeConverter.StandardValuesCollection
         Dim propertyGridObject As GridLVGadgetLayoutItemProperties = TryCast(context.Instance, GridLVGadgetLayoutItemProperties)
+        If propertyGridObject Is Nothing Then Return New StandardValuesCollection({})
         Dim gadget As GridLVGadget = propertyGridObject.GadgetLayoutItem.GetGadget()
 
         '----Get column from gadget, not from xtragrid
