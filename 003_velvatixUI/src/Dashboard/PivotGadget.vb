@@ -108,40 +108,43 @@ Partial Public Class PivotGadget
             ' cursor reset.
             If dt Is Nothing Then Exit Try
             _pivot.BeginUpdate()
-            _pivot.DataSource = dt
-            _pivot.RetrieveFields()
-            ' The data's field names are captured before RestoreLayoutFromString replaces the
-            ' field collection with the saved one.
-            Dim fields() As String = _pivot.GetFieldList()
-            _pivot.RestoreLayoutFromString(_pivotLayout)
+            Try
+                _pivot.DataSource = dt
+                _pivot.RetrieveFields()
+                ' The data's field names are captured before RestoreLayoutFromString replaces the
+                ' field collection with the saved one.
+                Dim fields() As String = _pivot.GetFieldList()
+                _pivot.RestoreLayoutFromString(_pivotLayout)
 
-            Dim fds = (From f As PivotGridField In _pivot.Fields Select f.FieldName).ToList()
+                Dim fds = (From f As PivotGridField In _pivot.Fields Select f.FieldName).ToList()
 
-            ' The saved layout is reconciled with the current columns. With columns A, B, C and
-            ' layout A, D: C is added to the filter area and D is removed.
-            Dim mvfs = fields.Except(fds)
-            If mvfs.Count <> 0 Then
-                For Each fieldname As String In mvfs
-                    _pivot.Fields.Add(fieldname, PivotArea.FilterArea)
-                Next
-            End If
+                ' The saved layout is reconciled with the current columns. With columns A, B, C and
+                ' layout A, D: C is added to the filter area and D is removed.
+                Dim mvfs = fields.Except(fds)
+                If mvfs.Count <> 0 Then
+                    For Each fieldname As String In mvfs
+                        _pivot.Fields.Add(fieldname, PivotArea.FilterArea)
+                    Next
+                End If
 
-            Dim rvfs = fds.Except(fields)
-            If rvfs.Count <> 0 Then
-                For Each fieldname As String In rvfs
-                    ' The index is looked up again for each name because RemoveAt shifts the
-                    ' fields after it.
-                    Dim idx As Integer = (From pf As PivotGridField In _pivot.Fields Where pf.FieldName = fieldname Select pf.Index).First
-                    _pivot.Fields.RemoveAt(idx)
-                Next
-            End If
+                Dim rvfs = fds.Except(fields)
+                If rvfs.Count <> 0 Then
+                    For Each fieldname As String In rvfs
+                        ' The index is looked up again for each name because RemoveAt shifts the
+                        ' fields after it.
+                        Dim idx As Integer = (From pf As PivotGridField In _pivot.Fields Where pf.FieldName = fieldname Select pf.Index).First
+                        _pivot.Fields.RemoveAt(idx)
+                    Next
+                End If
 
-            ' The collapsed state is applied only after the field set matches, since it refers to
-            ' those fields.
-            _pivotState = StrUtilities.Nz(_settings...<_pivotState>.Value, String.Empty)
-            _pivot.RestoreCollapsedStateFromString(_pivotState)
-            _pivot.Translate()
-            _pivot.EndUpdate()
+                ' The collapsed state is applied only after the field set matches, since it refers to
+                ' those fields.
+                _pivotState = StrUtilities.Nz(_settings...<_pivotState>.Value, String.Empty)
+                _pivot.RestoreCollapsedStateFromString(_pivotState)
+                _pivot.Translate()
+            Finally
+                _pivot.EndUpdate()
+            End Try
 
         Catch ex As Exception
             TextLogger.Log(ex)
