@@ -106,7 +106,7 @@ Public Class SpreadGadget
     Private Sub _Spread_HyperlinkClick(sender As Object, e As DevExpress.XtraSpreadsheet.HyperlinkClickEventArgs) Handles _Spread.HyperlinkClick
         If e.TargetRange Is Nothing Then
             e.Handled = True
-            If e.TargetUri.StartsWith("http://") Then
+            If e.TargetUri.StartsWith("http://", StringComparison.OrdinalIgnoreCase) OrElse e.TargetUri.StartsWith("https://", StringComparison.OrdinalIgnoreCase) Then
                 Process_Launcher.Process_Start(e.TargetUri)
             Else
                 PrepareAndRunCommand(e.TargetUri, Nothing)
