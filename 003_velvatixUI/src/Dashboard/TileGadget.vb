@@ -149,6 +149,7 @@ Public Class TileGadget
         TileControl1.BackgroundImage = Nz(_settings.Descendants("BackgroundImage").Value, String.Empty).ToImg
         Dim layoutStr As String = Nz(_settings.Descendants("_tileLayout").Value, String.Empty)
         layoutStr = Compressor.Decompress(layoutStr)
+        _tileLayout = layoutStr
 
     End Sub
     Public Overrides Sub ResetLayout()

@@ -210,10 +210,15 @@ Public Class GadgetTests
 
     <Fact>
     Public Sub Tiles_show_a_tile_per_row_with_the_mapped_columns()
-        Dim d = Open(G(GetType(TileGadget), "_text=Region", "_textA1=Amount"))
+        Dim d = Open(G(GetType(TileGadget), "_code=Region", "_text=Region", "_textA1=Amount"))
         Dim tiles = FormsHost.Find(Of DevExpress.XtraEditors.TileControl)(Gadget(Of TileGadget)(d))
         Dim items = tiles.Groups.Cast(Of DevExpress.XtraEditors.TileGroup)().SelectMany(Function(grp) grp.Items.Cast(Of DevExpress.XtraEditors.TileItem)()).ToList()
         Assert.Equal({"EAST 10", "WEST 20", "NORTH 30", "ALL 5"}, items.Select(Function(i) String.Join(" ", i.Elements.Cast(Of DevExpress.XtraEditors.TileItemElement)().Select(Function(e) e.Text))).ToArray())
+        ' a tile made large is large again when the saved arrangement is opened
+        items(1).ItemSize = DevExpress.XtraEditors.TileItemSize.Large
+        Dim saved = Compressor.Compress(Extensions.TileControlExtentions.SaveLayoutToString(tiles))
+        tiles = FormsHost.Find(Of DevExpress.XtraEditors.TileControl)(Gadget(Of TileGadget)(Open(G(GetType(TileGadget), "_code=Region", "_text=Region", "_textA1=Amount", "_tileLayout=" & saved))))
+        Assert.Equal(DevExpress.XtraEditors.TileItemSize.Large, tiles.Groups.Cast(Of DevExpress.XtraEditors.TileGroup)().SelectMany(Function(grp) grp.Items.Cast(Of DevExpress.XtraEditors.TileItem)())(1).ItemSize)
     End Sub
 
     <Fact>
