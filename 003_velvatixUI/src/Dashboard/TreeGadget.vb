@@ -285,10 +285,10 @@ Public Class TreeGadget
         End If
 
         Dim range As String = pArgs.GetValueByKey("range", String.Empty)
-        ' "Y", "Selected" or "0" send only checked rows, with Selector "1". Because "0" is tested
-        ' here first, it always chooses checked rows. Any other value, including empty, sends
+        ' "Y" or "Selected" send only checked rows, with Selector "1". "N", "UnSelected" or "0"
+        ' send only unchecked rows, with Selector "0". Any other value, including empty, sends
         ' every row, with Selector "1" or "0".
-        If range.MatchesRegExp("^Y$|^Selected$|^0$", True) Then
+        If range.MatchesRegExp("^Y$|^Selected$", True) Then
             TextLogger.Debug("Select only checked nodes from grid")
             For Each aNode As DevExpress.XtraTreeList.Nodes.TreeListNode In TreeList1.GetAllCheckedNodes
                 Dim dataRowView As DataRowView = TryCast(TreeList1.GetDataRecordByNode(aNode), DataRowView)
@@ -490,7 +490,7 @@ Public Class TreeGadget
     Private Sub TreeList1_DoubleClick(sender As Object, e As MouseEventArgs) Handles TreeList1.MouseDoubleClick
         If Not String.IsNullOrWhiteSpace(_doubleClickCommand) Then
             Dim hitInfo As DevExpress.XtraTreeList.TreeListHitInfo = TreeList1.CalcHitInfo(e.Location)
-            If hitInfo.Node IsNot Nothing Then
+            If hitInfo.Node IsNot Nothing AndAlso hitInfo.HitInfoType <> DevExpress.XtraTreeList.HitInfoType.Cell Then
                 Dim focusedRow = TreeList1.GetDataRecordByNode(hitInfo.Node)
                 If focusedRow Is Nothing Then Return
                 Dim aDict As Dictionary(Of String, String) = BO.BOFactory.Obj2Dictionary(focusedRow)
