@@ -475,6 +475,8 @@ Public Class UCGadget
         _settings.SetElementValue("P9", UseP9)
         _settings.SetElementValue("P10", UseP10)
         _settings.SetElementValue("L1", UseL1)
+        ' The flags are saved above, so only the template's own variables are kept here.
+        _settings.SetElementValue("_monitoringVariables", String.Join(",", _monitoringVariables.Split(","c, ";"c, "|"c).Where(Function(s) Not s.MatchesRegExp("^P[1-9]$|^P10$|^L1$", True))))
 
         _settings.Add(ContextMenuURLCommand.SaveCommandsToXML(DrillDownCommands))
         Return _settings
