@@ -195,6 +195,7 @@ Public Class GridLVGadgetLayoutItem
     Public Property ShowNavigator() As Boolean
         Get
             Dim gg = GetGadget()
+            If gg Is Nothing Then Return False
             Return gg._ShowNavigator
         End Get
         Set(ByVal value As Boolean)
