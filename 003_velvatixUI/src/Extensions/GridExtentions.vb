@@ -953,7 +953,7 @@ Namespace Extensions
                     End If
 
                     If riR IsNot Nothing Then
-                        riR.RestoreSettings(xele)
+                        riR.RestoreSettings(riRadio)
                     End If
                 End If
             Next
@@ -1202,6 +1202,16 @@ Namespace Extensions
                 TextLogger.Log(ex)
             End Try
         End Sub
+        Private ReadOnly _rowFonts As New Dictionary(Of Tuple(Of String, Single, FontStyle), Font)
+        Private Function GetRowFont(baseFont As Font, style As FontStyle) As Font
+            Dim key = Tuple.Create(baseFont.FontFamily.Name, baseFont.Size, style)
+            Dim f As Font = Nothing
+            If Not _rowFonts.TryGetValue(key, f) Then
+                f = New Font(baseFont.FontFamily, baseFont.Size, style)
+                _rowFonts.Add(key, f)
+            End If
+            Return f
+        End Function
         Public Sub GridView1_RowStyle(ByVal sender As Object, ByVal e As DevExpress.XtraGrid.Views.Grid.RowStyleEventArgs)
             Dim View As DevExpress.XtraGrid.Views.Grid.GridView = CType(sender, DevExpress.XtraGrid.Views.Grid.GridView)
 
@@ -1235,12 +1245,12 @@ Namespace Extensions
                             Case Info_Status.Critical
                                 Dim critColor As Color = cSkin.Colors("Warning")
                                 Dim normFont = e.Appearance.GetFont
-                                e.Appearance.Font = New Font(normFont.FontFamily, normFont.Size, FontStyle.Bold)
+                                e.Appearance.Font = GetRowFont(normFont, FontStyle.Bold)
                                 e.Appearance.ForeColor = critColor
                             Case Info_Status.Locked
                                 Dim lockColor As Color = cSkin.Colors("DisabledText")
                                 Dim normFont = e.Appearance.GetFont
-                                e.Appearance.Font = New Font(normFont.FontFamily, normFont.Size, FontStyle.Bold)
+                                e.Appearance.Font = GetRowFont(normFont, FontStyle.Bold)
                                 e.Appearance.ForeColor = lockColor
                         End Select
                     ElseIf TypeOf col Is LQ Then
@@ -1249,7 +1259,7 @@ Namespace Extensions
                                 'exec, auth, pend, discontinued
                                 Dim critColor As Color = cSkin.Colors("Critical")
                                 Dim normFont = e.Appearance.GetFont
-                                e.Appearance.Font = New Font(normFont.FontFamily, normFont.Size, FontStyle.Strikeout Or FontStyle.Italic)
+                                e.Appearance.Font = GetRowFont(normFont, FontStyle.Strikeout Or FontStyle.Italic)
                                 e.Appearance.ForeColor = critColor
                             Case "A", "P"
                                 'exec, auth, pend, discontinued
@@ -1261,7 +1271,7 @@ Namespace Extensions
                             Case 0
                                 Dim lockColor As Color = cSkin.Colors("Critical")
                                 Dim normFont = e.Appearance.GetFont
-                                e.Appearance.Font = New Font(normFont.FontFamily, normFont.Size, FontStyle.Bold)
+                                e.Appearance.Font = GetRowFont(normFont, FontStyle.Bold)
                                 e.Appearance.ForeColor = lockColor
                         End Select
                     End If
@@ -1607,7 +1617,7 @@ Namespace Extensions
                         Case "ImageListColumn"
                             If col1.ColumnEdit Is Nothing AndAlso col1.ColumnType.ToString.MatchesRegExp("String|Integer", True) Then
                                 Dim ImageCombo As New DevExpress.XtraEditors.Repository.RepositoryItemImageComboBox
-                                ImageCombo.SmallImages = velvatixImageList.GetStatusImageList(col1.Name)
+                                ImageCombo.SmallImages = velvatixImageList.GetStatusImageList(col1.FieldName)
                                 col1.View.GridControl.RepositoryItems.Add(ImageCombo)
                                 col1.ColumnEdit = ImageCombo
 
