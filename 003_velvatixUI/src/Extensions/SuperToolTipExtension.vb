@@ -88,7 +88,7 @@ Namespace Extensions
         tti.Font = Nz(ele.Descendants("Font").Value, String.Empty).ToFont()
         ' A missing distance defaults to 10, and a missing AllowHtmlText defaults to 0.
         tti.ImageToTextDistance = Nz(ele.Descendants("ImageToTextDistance").Value, 10).ToInteger()
-        tti.AllowHtmlText = CType(Nz(ele.Descendants("AllowHtmlText").Value, 0).ToInteger(), DevExpress.Utils.DefaultBoolean)
+        tti.AllowHtmlText = CType([Enum].Parse(GetType(DevExpress.Utils.DefaultBoolean), Nz(ele.Descendants("AllowHtmlText").Value, 0).ToString(), True), DevExpress.Utils.DefaultBoolean)
         Return tti
       ElseIf Nz(ele.@type, String.Empty) = "body" Then
         Dim tti As New ToolTipItem()
@@ -96,7 +96,7 @@ Namespace Extensions
         tti.Image = Nz(ele.Descendants("Image").Value, String.Empty).ToImg()
         tti.Font = Nz(ele.Descendants("Font").Value, String.Empty).ToFont()
         tti.ImageToTextDistance = Nz(ele.Descendants("ImageToTextDistance").Value, 10).ToInteger()
-        tti.AllowHtmlText = CType(Nz(ele.Descendants("AllowHtmlText").Value, 0).ToInteger(), DevExpress.Utils.DefaultBoolean)
+        tti.AllowHtmlText = CType([Enum].Parse(GetType(DevExpress.Utils.DefaultBoolean), Nz(ele.Descendants("AllowHtmlText").Value, 0).ToString(), True), DevExpress.Utils.DefaultBoolean)
         Return tti
       ElseIf Nz(ele.@type, String.Empty) = "seperator" Then
         Dim tti As New ToolTipSeparatorItem()
