@@ -179,7 +179,7 @@ Public Class XlsUserForm
             Dim currCell = New TXlsCellRange(Sample.Row, Sample.Col, Sample.Row, Sample.Col)
             Dim cSheetIdx = _xls.ActiveSheet
             _xls.ActiveSheet = sIdx
-            _xls.InsertAndCopyRange(currCell, rIdx, cIdx, 1, TFlxInsertMode.ShiftRangeDown, TRangeCopyMode.Formulas, _xls, Sample.Sheet)
+            _xls.InsertAndCopyRange(currCell, rIdx, cIdx, 1, TFlxInsertMode.NoneDown, TRangeCopyMode.Formulas, _xls, Sample.Sheet)
             _xls.ActiveSheet = cSheetIdx
         Catch ex As Exception
             TextLogger.Log(ex)
@@ -220,7 +220,7 @@ Public Class XlsUserForm
             Dim rIdx = pGridInfo.GetExcelRowIndex(rowhandle)
             Dim newVal = e.Value
             If StrUtilities.DNz(newVal, String.Empty) = String.Empty Then
-                If Not String.IsNullOrEmpty(colInfo.SampleCellInfo.Formula) Then
+                If colInfo.SampleCellInfo IsNot Nothing AndAlso Not String.IsNullOrEmpty(colInfo.SampleCellInfo.Formula) Then
                     Grid.ReloadRowFromXls(_xls, rowhandle)
                     Return
                 End If
@@ -328,7 +328,10 @@ Public Class XlsUserForm
                         gv.DeleteRow(rowhandle)
 
                         Dim ExcelRow = pGridInfo.GetExcelRowIndex(rowhandle)
+                        Dim cSheetIdx = _xls.ActiveSheet
+                        _xls.ActiveSheet = pGridInfo.SheetIdx
                         _xls.DeleteRows(ExcelRow)
+                        _xls.ActiveSheet = cSheetIdx
                     End If
 
                 Next
