@@ -213,6 +213,7 @@ Public Class velvatixButtonEdit
 
     Protected Overrides Sub OnValidated(e As EventArgs)
         Me.SubmitValue()
+        MyBase.OnValidated(e)
     End Sub
 
     Protected Overrides Sub OnKeyDown(e As KeyEventArgs)
