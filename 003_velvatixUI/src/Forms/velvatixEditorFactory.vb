@@ -119,9 +119,8 @@ Public Class velvatixEditorFactory
                     If info.Format.Locked Then
                         editor = velvatixLabel.CreateLable(info)
                     Else
-                        ' LookupCode is read here, so it must not be Nothing for an unlocked
-                        ' single-line field. The "Month" match ignores case.
-                        If info.LookupCode.Equals("Month", StringComparison.OrdinalIgnoreCase) Then
+                        ' The "Month" match ignores case; a field with no LookupCode gets a button edit.
+                        If String.Equals(info.LookupCode, "Month", StringComparison.OrdinalIgnoreCase) Then
                             editor = velvatixMonthEdit.CreateMonthEdit(info)
                         Else
                             editor = velvatixButtonEdit.CreateButtonEdit(info)
@@ -174,7 +173,7 @@ Public Class velvatixEditorFactory
                     ' A plain text edit is used only when the cell has neither a lookup code nor
                     ' an item list.
                     If Not String.IsNullOrEmpty(info.LookupCode) OrElse info.Items IsNot Nothing Then
-                        If info.LookupCode.Equals("Month", StringComparison.OrdinalIgnoreCase) Then
+                        If String.Equals(info.LookupCode, "Month", StringComparison.OrdinalIgnoreCase) Then
                             result = New riMonthEdit(info)
                         Else
                             result = New riButtonEdit(info)
