@@ -89,6 +89,7 @@ Public Class MultiValueSelector
             sl._list = infoList
             sl.Text = prompt
             sl.InfoListShortCommand = Shortcommand
+            sl.oldValue = oldValues
             Dim res As String = oldValues
             If sl.ShowDialog = Windows.Forms.DialogResult.OK Then
                 res = sl._codes
