@@ -4,8 +4,8 @@ Imports DevExpress.XtraScheduler
 Imports velvatix.Helper
 
 Public Class PeriodSelector
-    Public FromPeriod As New Helper.SmartPeriod
-    Public ToPeriod As New Helper.SmartPeriod
+    Public FromPeriod As New Helper.SmartPeriod("T")
+    Public ToPeriod As New Helper.SmartPeriod("T")
 
     Public Function RetValue() As String
         ' A range expression is built only when the end differs from the start and has text.
@@ -31,8 +31,8 @@ Public Class PeriodSelector
     Dim schedule = New SchedulerControl
 
     Private Sub PeriodSelector_Load(sender As Object, e As EventArgs) Handles Me.Load
-        FromPeriod = New Helper.SmartPeriod("T")
-        ToPeriod = New Helper.SmartPeriod("T")
+        If FromPeriod Is Nothing Then FromPeriod = New Helper.SmartPeriod("T")
+        If ToPeriod Is Nothing Then ToPeriod = New Helper.SmartPeriod("T")
 
         Me.KeyPreview = True
 
@@ -79,18 +79,19 @@ Public Class PeriodSelector
         ' A "!" or blank default opens the dialog on "C", but Cancel still returns the caller's
         ' DefaultValue unchanged.
         If val = "!" OrElse String.IsNullOrWhiteSpace(DefaultValue) Then val = "C"
-        Dim dlg As New PeriodSelector
-        dlg.FromPeriod.Text = val
-        dlg.ToPeriod.Text = val
-        ' Builds day 5 of the period's month, e.g. Year 2024 and Period 3 give "2024-03-05".
-        ' Period must be 1 to 12 or CDate throws. Maximum equal to Minimum starts with a
-        ' single-period selection.
-        dlg.RangeControl1.SelectedRange.Minimum = CDate(String.Format("{1:0000}-{0:00}-05", dlg.FromPeriod.Period, dlg.FromPeriod.Year))
-        dlg.RangeControl1.SelectedRange.Maximum = dlg.RangeControl1.SelectedRange.Minimum
+        Using dlg As New PeriodSelector
+            dlg.FromPeriod.Text = val
+            dlg.ToPeriod.Text = val
+            ' Builds day 5 of the period's month, e.g. Year 2024 and Period 3 give "2024-03-05".
+            ' Period must be 1 to 12 or CDate throws. Maximum equal to Minimum starts with a
+            ' single-period selection.
+            dlg.RangeControl1.SelectedRange.Minimum = CDate(String.Format("{1:0000}-{0:00}-05", dlg.FromPeriod.Period, dlg.FromPeriod.Year))
+            dlg.RangeControl1.SelectedRange.Maximum = dlg.RangeControl1.SelectedRange.Minimum
 
-        If dlg.ShowDialog = Windows.Forms.DialogResult.OK Then
-            Return dlg.RetValue
-        End If
+            If dlg.ShowDialog = Windows.Forms.DialogResult.OK Then
+                Return dlg.RetValue
+            End If
+        End Using
         Return DefaultValue
     End Function
 

@@ -99,8 +99,9 @@ Public Class AppsDialogTests
         End Using
     End Sub
 
-    <Fact> Public Sub PeriodSelector_cancel_keeps_the_default()
+    <Fact> Public Sub PeriodSelector_cancel_or_ok_on_the_unmoved_range_keeps_the_default()
         Assert.Equal("2024-3", Answering(Of PeriodSelector, String)(Sub(f) f.DialogResult = DialogResult.Cancel, Function() PeriodSelector.SelectValue("2024-3")))
+        Assert.Equal("003/2024", Answering(Of PeriodSelector, String)(Sub(f) f.DialogResult = DialogResult.OK, Function() PeriodSelector.SelectValue("2024-3")))
     End Sub
 
     <Fact> Public Sub AskDataSource_reads_an_existing_file()
