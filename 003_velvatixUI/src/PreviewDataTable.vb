@@ -166,8 +166,8 @@ Public Class PreviewDataTable
                 If lRow IsNot Nothing Then
                     If TypeOf lRow Is DataRowView Then
                         If KeyColumns.Length = 0 Then
-                            ' With no key columns the ID is just the row's ToString text.
-                            _ReturnID = DirectCast(lRow, DataRowView).Row.ToString
+                            ' With no key columns the ID is all of the row's values joined by ":".
+                            _ReturnID = String.Join(":", DirectCast(lRow, DataRowView).Row.ItemArray)
                             _ReturnBO = DirectCast(lRow, DataRowView).Row
                         Else
                             Try
