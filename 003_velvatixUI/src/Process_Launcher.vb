@@ -11,10 +11,16 @@ Friend Module Process_Launcher
     Else
       Process.Start(filename)
     End If
-    ' An .xlt file is deleted as soon as the launch call returns. Process.Start does not wait
+    ' An .xlt file is deleted when this program exits. Process.Start does not wait
     ' for the opened program.
     If filename.MatchesRegExp("xlt$", True) Then
-      My.Computer.FileSystem.DeleteFile(filename)
+      AddHandler AppDomain.CurrentDomain.ProcessExit,
+        Sub(sender, e)
+          Try
+            My.Computer.FileSystem.DeleteFile(filename)
+          Catch ex As Exception
+          End Try
+        End Sub
     End If
   End Sub
 
