@@ -60,7 +60,9 @@ Public Class TileElementDialog
         End If
         Dim loTileItem As DevExpress.XtraEditors.TileItem = _tileXml.RestoreTileItemFromXML(Nothing)
         ' Sets the border to the back colour so the loaded tile shows no separate border.
-        loTileItem.AppearanceItem.Normal.BorderColor = loTileItem.AppearanceItem.Normal.BackColor
+        If loTileItem IsNot Nothing Then
+            loTileItem.AppearanceItem.Normal.BorderColor = loTileItem.AppearanceItem.Normal.BackColor
+        End If
         ' The Group axis value is Nothing when the element is absent, so it falls back to an empty
         ' group.
         _group = DNz(_tileXml.Descendants("Group").Value, String.Empty)
