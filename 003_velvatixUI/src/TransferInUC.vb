@@ -64,7 +64,7 @@ Public Class TransferInUC : Inherits UCBase
                 GridControl1.DataSource = _list
                 ' The sample object only lets the grid build its columns. Clearing the bound list
                 ' leaves the grid empty and keeps Post disabled until real data is read.
-                _list.Clear()
+                If Not _list Is Nothing Then _list.Clear()
                 GridControl1.RefreshDataSource()
             End If
             Me.RestoreLayout()
@@ -268,8 +268,7 @@ Public Class TransferInUC : Inherits UCBase
                 ElseIf Not frm._dt Is Nothing Then
                     msg = ResStr("Clipboard data")
                     _importDataTable = frm._dt
-                    Dim importer As New velvatix.BO.RefDataImporter(_dataName)
-                    _list = importer.ReadDataTable(_importDataTable)
+                    ReadDataTable()
                 End If
             End If
 
@@ -357,7 +356,8 @@ Public Class TransferInUC : Inherits UCBase
             Else
                 For Each row As DataRow In pTable.Rows
                     Dim s As String = DNz(row(_autoIndexColumn).ToString, 0)
-                    If s.Trim = 0 Then
+                    Dim v As Double
+                    If String.IsNullOrWhiteSpace(s) OrElse (Double.TryParse(s.Trim, v) AndAlso v = 0) Then
                         row(_autoIndexColumn) = lastIdx
                         lastIdx += _seed
                     End If

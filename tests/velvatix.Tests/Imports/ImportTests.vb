@@ -181,6 +181,20 @@ Namespace ImportParts
         End Sub
 
         <Fact>
+        Public Sub TransferInUC_NumbersTheClipboardRowsWithoutAKeyAndKeepsTheOthers()
+            Dim _clip As New DataTable
+            _clip.Columns.Add("EmplCode") : _clip.Columns.Add("FirstName")
+            _clip.Rows.Add("", "Cleo") : _clip.Rows.Add("E2", "Ben")
+            Dim _uc = Shown(New TransferInUC(New velvatixCmdArgs With {._ID = "velvatix.BO.HR.EMPInfo", ._RelatedData = Nothing}) With {._autoIndexColumn = "EmplCode", ._start = 100, ._seed = 1})
+            FormsHost.WhenShown(Of AskDataSource)(Sub(d)
+                                            d._dt = _clip
+                                            d.DialogResult = DialogResult.OK
+                                        End Sub)
+            _uc.LaunchAction("Import")
+            Assert.Equal({"100", "E2"}, CType(GridData(_uc), List(Of Object)).Select(Function(o) CStr(o.EmplCode)).ToArray())
+        End Sub
+
+        <Fact>
         Public Sub TransferInUC_PreviewOnlyShowsAndDoesNotPost()
             Dim _dt As New DataTable
             _dt.Columns.Add("EmplCode") : _dt.Columns.Add("FirstName")
