@@ -48,6 +48,7 @@ Public Class UCSheet
             GridView1.BeginUpdate()
             If _List Is Nothing Then
                 SendMsg(SatResourceProxy.ResStr("NoDataFound"))
+                GridView1.EndUpdate()
                 Exit Sub
             End If
             GridControl1.DataSource = _List
