@@ -78,18 +78,16 @@ Public Module ExportInfoExtrension
 
 
                                                     End Sub
-        ' Each page is updated once per entry. With no list that means total times, using
-        ' PrintInfo(1) to PrintInfo(total); otherwise it is once per list item.
+        ' Each page is updated once with its own entry. With no list the n-th page uses
+        ' PrintInfo(n); otherwise it uses the list item whose Pageindex is n.
+        Dim pageNo As Integer = 0
         Dim pghandler As Action(Of Pages, Page, Integer) = Sub(pgs As Pages, pg As Page, total As Integer)
-
+                                                               pageNo += 1
                                                                If (PrintInfoList Is Nothing) Then
-                                                                   For i = 1 To total
-                                                                       addPage(pg, New PrintInfo(i))
-                                                                   Next
+                                                                   addPage(pg, New PrintInfo(pageNo))
                                                                Else
-                                                                   For Each info In PrintInfoList
-                                                                       addPage(pg, info)
-                                                                   Next
+                                                                   Dim info = PrintInfoList.FirstOrDefault(Function(x) x.Pageindex = pageNo)
+                                                                   If info IsNot Nothing Then addPage(pg, info)
                                                                End If
                                                            End Sub
 
