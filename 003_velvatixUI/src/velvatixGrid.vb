@@ -294,9 +294,9 @@ Public Class CustomRangeClient
 
     Protected Sub RaiseRangeChanged()
         ' Handlers receive a new, unset range rather than the current selection.
-        Dim handler As RangeChangedEventHandler = TryCast(Events(rangeChangedCore), RangeChangedEventHandler)
+        Dim handler As ClientRangeChangedEventHandler = TryCast(Events(rangeChangedCore), ClientRangeChangedEventHandler)
         If handler IsNot Nothing Then
-            Dim e = New RangeControlRangeEventArgs()
+            Dim e = New RangeControlClientRangeEventArgs()
             e.Range = New RangeControlRange()
             handler(Me, e)
         End If
@@ -411,11 +411,9 @@ Public Class CustomRangeClient
         If _data.Count < 1 Then
             Return String.Empty
         Else
-            ' The step here uses the value count, not BarCount, and CInt rounds half to even: with
-            ' five values the step is 0.2, so 0.5 gives 2.5 and rounds to 2, while 1.0 gives index
-            ' 5 and an empty label.
-            Dim stepSize As Double = 1.0 / _data.Count
-            Dim index As Integer = CInt(normalizedValue / stepSize)
+            ' Positions map to keys the same way GetValue maps them to bar indices: with five
+            ' values BarCount is 4, so 0.5 gives index 2 and 1.0 gives index 4, the last key.
+            Dim index As Integer = CInt(Fix(normalizedValue * BarCount))
             If index < _data.Count Then
                 Return _data.Keys.ElementAtOrDefault(index)
             Else
@@ -507,7 +505,8 @@ Public Class CustomRangeClient
         ' A zero-width selection is widened to two bars: with BarCount 4, 0.3 and 0.4 both give
         ' index 1, so the range becomes 0.25 to 0.75.
         If maxIndex = minIndex Then
-            maxIndex = minIndex + 2
+            maxIndex = Math.Min(minIndex + 2, BarCount)
+            minIndex = Math.Max(0, maxIndex - 2)
         End If
         info.Range.Minimum = minIndex / BarCount
         info.Range.Maximum = maxIndex / BarCount
