@@ -310,7 +310,7 @@ Partial Public Class ListGadget
                     End If
                 Next
             ElseIf selRange.MatchesRegExp("^N$|^UnSelected$", True) Then
-                For i As Integer = 0 To WinExplorerView1.RowCount - 1
+                For i As Integer = 0 To WinExplorerView1.DataRowCount - 1
                     If Not (WinExplorerView1.IsRowSelected(i)) Then
                         Dim dr As DataRow = WinExplorerView1.GetDataRow(i)
                         dt.ImportRow(dr)
