@@ -113,7 +113,7 @@ Public Class WorkSheetUserForm
     Private Sub _Spread_HyperlinkClick(sender As Object, e As DevExpress.XtraSpreadsheet.HyperlinkClickEventArgs) Handles _workSheet.HyperlinkClick
         If (e.TargetRange Is Nothing) Then
             e.Handled = True
-            If e.TargetUri.StartsWith("http://") Then
+            If e.TargetUri.StartsWith("http://", StringComparison.OrdinalIgnoreCase) OrElse e.TargetUri.StartsWith("https://", StringComparison.OrdinalIgnoreCase) Then
                 Process_Launcher.Process_Start(e.TargetUri)
 
 
