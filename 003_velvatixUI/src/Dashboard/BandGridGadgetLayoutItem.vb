@@ -29,6 +29,7 @@ Public Class BandGridGadgetLayoutItem
     Public Property ShowFindPanel As Boolean
         Get
             Dim gd As BandGridGadget = GetGadget()
+            If gd Is Nothing Then Return False
             Return gd._ShowFindPanel
         End Get
         Set(ByVal value As Boolean)
@@ -44,6 +45,7 @@ Public Class BandGridGadgetLayoutItem
     Public Property ShowNavigator As Boolean
         Get
             Dim gd As BandGridGadget = GetGadget()
+            If gd Is Nothing Then Return False
             Return gd._ShowNavigator
         End Get
         Set(ByVal value As Boolean)
