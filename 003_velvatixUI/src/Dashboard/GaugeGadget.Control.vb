@@ -97,7 +97,9 @@ found:
         Protected Overrides Sub RestoreSettingFromXML(ByVal xmlStr As String)
             MyBase.RestoreSettingFromXML(xmlStr)
             _gaugeType = StrUtilities.Nz(_settings...<_gaugeType>.Value, "CircularGauge")
-            Dim read = Function(n As String, d As Decimal) If(IsNumeric(_settings.Descendants(n).FirstOrDefault()?.Value), CDec(_settings.Descendants(n).First().Value), d)
+            ' The values are written as invariant text, so they are read back the same way.
+            Dim v As Decimal
+            Dim read = Function(n As String, d As Decimal) If(Decimal.TryParse(_settings.Descendants(n).FirstOrDefault()?.Value, Globalization.NumberStyles.Number, Globalization.CultureInfo.InvariantCulture, v), v, d)
             _minValue = read("_minValue", _minValue) : _maxValue = read("_maxValue", _maxValue)
             _lowStartValue = read("_lowStartValue", _lowStartValue) : _lowEndValue = read("_lowEndValue", _lowEndValue)
             _midStartValue = read("_midStartValue", _midStartValue) : _midEndValue = read("_midEndValue", _midEndValue)
