@@ -40,7 +40,7 @@ Public Class SkinHelper
     ''' <remarks></remarks>
     Public Shared Function Header_Height() As Integer
         Dim el As SkinElement = GetMetroUISkin()("ActionsBar")
-        Return CInt(el.ContentMargins.Height)
+        Return el.ContentMargins.Height
     End Function
 
     Private Shared Function GetMetroUISkin() As Skin
