@@ -115,7 +115,6 @@ Namespace Apps
 
         <Obsolete()> _
         Sub Update(pTile As Tile)
-            Dim rnd As Random = _sharedRnd
             pTile.Name = Id
             pTile.Group = TileGroup
             pTile.Tag = Me
@@ -136,11 +135,11 @@ Namespace Apps
                     itm2.Elements.Add(CreateTileItemElement(fra.TextA2, TileItemContentAlignment.TopRight, Point.Empty, 9))
                     ' Each frame gets a random interval of 1000 to 6999 ms, so tiles on one
                     ' dashboard do not change frames in step.
-                    itm2.Interval = rnd.Next(1000, 7000)
+                    itm2.Interval = _sharedRnd.Next(1000, 7000)
                     itm2.AnimateText = True
                     itm2.AnimateBackgroundImage = True
                     itm2.AnimateImage = True
-                    itm2.Animation = CType(rnd.Next(7), DevExpress.XtraEditors.TileItemContentAnimationType)
+                    itm2.Animation = CType(_sharedRnd.Next(7), DevExpress.XtraEditors.TileItemContentAnimationType)
 
                     pTile.Frames.Add(itm2)
                 Next
