@@ -635,7 +635,6 @@ Namespace DevExpress.XtraGrid.Views.Layout
         Public Property TemplateCard As LayoutViewCard = New LayoutViewCard
         Public Property CardMinSize As Size
         Public ReadOnly Property Items As New List(Of Object)
-        Public Event PopupMenuShowing As EventHandler(Of LayoutViewPopupMenuShowingEventArgs)
         Public Overrides Function CreateColumn() As GridColumn
             Return New LayoutViewColumn
         End Function
@@ -648,12 +647,6 @@ Namespace DevExpress.XtraGrid.Views.Layout
 
     Partial Public Class LayoutViewHitInfo
         Inherits Base.ViewInfo.BaseHitInfo
-    End Class
-
-    Partial Public Class LayoutViewPopupMenuShowingEventArgs
-        Inherits EventArgs
-        Public Property Menu As DXPopupMenu
-        Public Property HitInfo As LayoutViewHitInfo
     End Class
 
 End Namespace
