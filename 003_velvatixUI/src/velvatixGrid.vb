@@ -411,9 +411,9 @@ Public Class CustomRangeClient
         If _data.Count < 1 Then
             Return String.Empty
         Else
-            ' Positions map to keys the same way GetValue maps them to bar indices: with five
-            ' values BarCount is 4, so 0.5 gives index 2 and 1.0 gives index 4, the last key.
-            Dim index As Integer = CInt(Fix(normalizedValue * BarCount))
+            ' A position's key is the one at GetValue's bar index: with five values BarCount is 4,
+            ' so 0.5 gives index 2 and 1.0 gives index 4, the last key.
+            Dim index As Integer = CInt(GetValue(normalizedValue))
             If index < _data.Count Then
                 Return _data.Keys.ElementAtOrDefault(index)
             Else
