@@ -32,6 +32,8 @@ Public Class UCGadget
     ''' </summary>
     Private _chkP1, _chkP2, _chkP3, _chkP4, _chkP5, _chkP6, _chkP7, _chkP8, _chkP9, _chkP10, _chkL1 As Boolean
     Protected _monitoringVariables As String = String.Empty
+    ''' <summary>The names of the P1..P10/L1 flags, which are saved as flags, not as extra variables.</summary>
+    Private Const FlagNamesPattern As String = "^P[1-9]$|^P10$|^L1$"
     Protected _settings As XElement
     Friend _borderStyle As BorderStyles = BorderStyles.NoBorder
     Public _displayRange As String = String.Empty
@@ -476,7 +478,7 @@ Public Class UCGadget
         _settings.SetElementValue("P10", UseP10)
         _settings.SetElementValue("L1", UseL1)
         ' The flags are saved above, so only the template's own variables are kept here.
-        _settings.SetElementValue("_monitoringVariables", String.Join(",", _monitoringVariables.Split(","c, ";"c, "|"c).Where(Function(s) Not s.MatchesRegExp("^P[1-9]$|^P10$|^L1$", True))))
+        _settings.SetElementValue("_monitoringVariables", String.Join(",", _monitoringVariables.Split(","c, ";"c, "|"c).Where(Function(s) Not s.MatchesRegExp(FlagNamesPattern, True))))
 
         _settings.Add(ContextMenuURLCommand.SaveCommandsToXML(DrillDownCommands))
         Return _settings
@@ -611,7 +613,7 @@ Public Sub SaveGadgetSettings()
                 _TemplateDefinedVariables.Add(itm.Key, itm.Value)
             End If
 
-            If itm.Key.MatchesRegExp("^P[1-9]$|^P10$|^L1$", True) OrElse varLst.Contains(itm.Key) Then Continue For
+            If itm.Key.MatchesRegExp(FlagNamesPattern, True) OrElse varLst.Contains(itm.Key) Then Continue For
             varLst.Add(itm.Key)
         Next
 
