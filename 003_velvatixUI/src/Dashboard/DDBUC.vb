@@ -30,10 +30,10 @@ Public Class DDBUC
 
     Public Overrides Property SecurityKey() As String
         Get
-            Return GetType(DDB).ToString
+            Return If(String.IsNullOrEmpty(MyBase.SecurityKey), GetType(DDB).ToString, MyBase.SecurityKey)
         End Get
         Set(ByVal value As String)
-
+            MyBase.SecurityKey = value
         End Set
     End Property
     Public Overrides Function GetIdValue() As Object
@@ -53,8 +53,8 @@ Public Class DDBUC
         _DTB = velvatixContext.CurrentBECode
         _LDG = velvatixContext.CurrentLDG
         _layoutCode = "DDB"
-        Dim DdbOid As String = Args.GetDefaultParameter()
-        Dim BE As String = Args.GetEntityCode()
+        Dim DdbOid As String = _args.GetDefaultParameter()
+        Dim BE As String = _args.GetEntityCode()
         _DDB = DDBInfoList.GetDDB_ByLinkText(DdbOid, BE)
         If _DDB Is Nothing Then
             ' Fallback when no dashboard matches the link text: the part after the last ":"

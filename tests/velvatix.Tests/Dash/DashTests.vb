@@ -57,11 +57,30 @@ Public Class DashTests
     End Sub
 
     <Fact>
-    Public Sub Dashboard_opens_blank_when_the_page_does_not_exist()
+    Public Sub Dashboard_opens_blank_when_the_page_does_not_exist_and_refuses_a_hidden_one()
         Dim d = Assert.IsType(Of DDBUC)(Open("phoebus://DDB?id=0007"))
         Assert.True(d.MyDDB.IsNew)
         Assert.Equal("BE1", d.MyDDB._DTB)
         Assert.Empty(d.MyGadgets())
+        Using noArgs As New DDBUC(Nothing)
+            Assert.True(noArgs.MyDDB.IsNew)
+        End Using
+        ' Page 0012 of two other entities is hidden from BE3; a user refused all but dashboards may not open it.
+        Page("0012", "Sales", "G")
+        velvatixContext.CurrentBECode = "BE2"
+        Page("0012", "Stock", "G")
+        velvatixContext.CurrentBECode = "BE3"
+        Directory.CreateDirectory(Folder)
+        File.WriteAllText(Path.Combine(Folder, "USRPERM.xml"), "<USRPERMs><USRPERM><UserCode>*</UserCode><SecurityKey>*</SecurityKey><Granted>N</Granted></USRPERM>" &
+            "<USRPERM><UserCode>ANNA</UserCode><SecurityKey>velvatix.BO.Gadget.*</SecurityKey><Granted>Y</Granted></USRPERM></USRPERMs>")
+        UsrMan.Permission.InvalidateCache()
+        Try
+            Assert.True(Open("phoebus://DDB?id=0007").isPermited())
+            Assert.False(Open("phoebus://DDB?id=0012").isPermited())
+        Finally
+            File.Delete(Path.Combine(Folder, "USRPERM.xml"))
+            UsrMan.Permission.InvalidateCache()
+        End Try
     End Sub
 
     ''' <summary>A dashboard with no combined layout: its gadgets come from DDB._gadgets through GadgetLoader (layout fallback).</summary>
