@@ -407,9 +407,11 @@ Partial Public Class UCBase
 
 #Region "Hyperlink tooltip event"
 
-    Private Sub DefaultTooltipController_HyperlinkClick(sender As Object, e As HyperlinkClickEventArgs)
+    Private Shared Sub DefaultTooltipController_HyperlinkClick(sender As Object, e As HyperlinkClickEventArgs)
         Dim uc As Control = TryCast(DirectCast(sender, ToolTipController).ActiveObject, Control)
-        ToolTip_HyperlinkCommand(uc, e.Link)
+        ' The one shared handler runs the link in the part that holds the tooltip's control.
+        Dim part As UCBase = uc.GetParent(Of UCBase)()
+        If part IsNot Nothing Then part.ToolTip_HyperlinkCommand(uc, e.Link)
     End Sub
 
     Protected Overridable Sub ToolTip_HyperlinkCommand(ToolTipOwner As Control, LinkUrl As String)

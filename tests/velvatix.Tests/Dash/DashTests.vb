@@ -178,6 +178,15 @@ Public Class DashTests
         Assert.Equal("B", d.MyDDB.L1)
         d.RunURLCommand("unselectall", "")
         Assert.Equal("", d.MyDDB.L1)
+        ' a tooltip's link runs in the dashboard that holds the control under the tooltip
+        Page("0002", "Stock", "G")
+        Dim host As New FormsHost
+        Dim other = FormsHost.ShowPart("phoebus://DDB?id=0002", host)
+        Dim tip = DevExpress.Utils.ToolTipController.DefaultController
+        tip.ActiveObject = other.Controls(0)
+        Dim clicked = CType(tip.GetType().GetField("HyperlinkClickEvent", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(tip), [Delegate])
+        clicked.DynamicInvoke(tip, New DevExpress.Utils.HyperlinkClickEventArgs With {.Link = "phoebus://EMPQ?emp=E1"})
+        Assert.Equal("E1", host.Commands.Single().GetValueByKey("emp"))
     End Sub
 
 
