@@ -1173,7 +1173,7 @@ Partial Public Class UCBase
 
 #Region " Form Flagging "
     Protected Sub RunFormFlaggingAfterPosting(Optional dic As Dictionary(Of String, String) = Nothing)
-        Dim pfa_dic As Dictionary(Of String, String) = _args.GetNonEmptyDictionary()
+        Dim pfa_dic As Dictionary(Of String, String) = If(_args Is Nothing, Nothing, _args.GetNonEmptyDictionary())
         If pfa_dic Is Nothing Then
             pfa_dic = dic
         Else

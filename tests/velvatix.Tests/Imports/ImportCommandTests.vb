@@ -58,6 +58,13 @@ Namespace ImportParts
             Assert.Equal({"E1", "E2"}, Column("EMP", "EmplCode"))
             Assert.Single(Column("ALOG", "Text"))
             Assert.True(Alerted("1 records of type velvatix.BO.HR.EMPInfo has been imported"))
+            ' a part built without arguments posts and reports the same way
+            Using _img As New UI.Apps.ImageViewUC(Nothing)
+                _img.WireUpTo(_host)
+                _img.RunURLCommand(New velvatixCmdArgs("import?id=velvatix.BO.HR.EMPInfo&show=N") With {._bo = Table("X", "EmplCode,FirstName", "E3|Cy")})
+            End Using
+            Assert.Equal({"E1", "E2", "E3"}, Column("EMP", "EmplCode"))
+            Assert.Equal(2, _host.Alerts.Where(Function(a) a._AlertText.Contains("has been imported")).Count())
             ' without show=N the rows open in the transfer-in part, titled by the user table's description
             _part.RunURLCommand(New velvatixCmdArgs("transferin?id=PRICE&key=ItemCode") With {._bo = Table("X", "ItemCode,Price", "A1|3")})
             Dim _open = _host.Alerts.Last()
