@@ -1907,7 +1907,7 @@ Partial Public Class UCBase
                 Dim col As New DataColumn(pair.Key, GetType(String))
                 Dim val As String = pair.Value
                 For Each m As Match In mat
-                    If params.ContainsKey(m.Value.ToUpper) Then
+                    If params IsNot Nothing AndAlso params.ContainsKey(m.Value.ToUpper) Then
                         val = val.Replace(m.Value.ToUpper, params(m.Value.ToUpper)).Trim()
                     End If
 

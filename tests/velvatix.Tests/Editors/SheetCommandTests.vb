@@ -46,6 +46,13 @@ Namespace Editors
             Dim sent = _host.Commands.Single()
             Assert.Equal("EMPQ", sent.ShortCut)
             Assert.Equal("E2", sent.GetValueByKey("emp"))
+            ' an update whose value holds a P placeholder, without asking the user, sends the row with the value as it is
+            Dim c = DataStore.Load("CMD")
+            c.Rows.Add("C6", GetType(BO.HR.EMPInfo).FullName, "", "Update?Grade=P1", "6", "0", "Grade")
+            DataStore.Save(c)
+            RunPickedCommand(part, 2)
+            Assert.Equal("Update", _host.Commands.Last().ShortCut)
+            Assert.Equal("P1", CType(_host.Commands.Last().BO, DataTable).Rows.Cast(Of DataRow)().Single()("Grade"))
         End Sub
 
         ''' <summary>Launches Command and picks the command at pIndex of the picker; pDialog answers the dialog it opens.</summary>
