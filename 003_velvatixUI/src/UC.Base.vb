@@ -241,7 +241,7 @@ Partial Public Class UCBase
         Else
             InstanceId = GetIdValue()
             'Do not we check for id value, we end up with a form that can not be closed.
-            If Me.GetType.Equals(obj.GetType) AndAlso InstanceId IsNot Nothing Then
+            If obj IsNot Nothing AndAlso Me.GetType.Equals(obj.GetType) AndAlso InstanceId IsNot Nothing Then
                 Return CType(obj, UCBase).GetIdValue.Equals(InstanceId)
             Else
                 Return False
