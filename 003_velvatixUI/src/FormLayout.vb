@@ -86,14 +86,14 @@ Public Class FormLayout
     Public Shared Sub ResetLayout(ByVal pView As LayoutControl, ByVal pLayoutCode As String)
         Try
             Select Case _layoutRepository
-                Case LayoutKeeper.Entity
-                    DeleteLayoutEntityDB(pLayoutCode)
+                Case LayoutKeeper.LocalFile
+                    DeleteLayoutFile(pLayoutCode)
 
                 Case LayoutKeeper.Registry
                     DeleteLayoutRegistry(pLayoutCode)
 
                 Case Else
-                    DeleteLayoutFile(pLayoutCode)
+                    DeleteLayoutEntityDB(pLayoutCode)
 
             End Select
         Catch ex As Exception
@@ -144,8 +144,9 @@ Public Class FormLayout
     End Sub
 
     Private Shared Sub SaveLayoutToRegistry(ByVal pView As LayoutControl, ByVal pLayoutCode As String)
-        Dim RegPath = GetRegistryPath_Base(pLayoutCode)
-        pView.SaveLayoutToRegistry(RegPath)
+        ' Kept as text under the layout code, where RestoreLayoutFromRegistry and DeleteLayoutRegistry look.
+        Dim rr As New RegRepository
+        rr.SaveToRepository(pLayoutCode, SaveLayoutToString(pView), False)
     End Sub
 
     ''' <summary>
