@@ -83,7 +83,7 @@ Partial Public Class RangeSelector
     End Sub
     Private Sub RangeSelector_Load(sender As System.Object, e As EventArgs) Handles MyBase.Load
         If _List Is Nothing Then Exit Sub
-        FormTerritory.SaveMyTerritory(Me, GetMyLayoutCode())
+        FormTerritory.RestoreMyTerritory(Me, GetMyLayoutCode())
         Localization.LocalizeUI(ConfirmPanel, "")
         GridEX1.DataSource = _List
         Localization.LocalizeUI(GridEX1, "")

@@ -85,6 +85,18 @@ Public Class AppsDialogTests
                                                           Return True
                                                       End Function)
         Assert.Equal({"E001", "E002"}, {_from, _to})
+        ' the size the window was left at is the size it opens at next time
+        Dim _size As Size
+        For Each _act As Action(Of RangeSelector) In {Sub(f As RangeSelector) f.Size = New Size(720, 480), Sub(f As RangeSelector) _size = f.Size}
+            Answering(Of RangeSelector, Boolean)(Sub(f)
+                                                     _act(f)
+                                                     Click(Find(Of Control)(f, "btnCancel"))
+                                                 End Sub, Function()
+                                                              RangeSelector.SelectRange("EMP", _from, _to)
+                                                              Return True
+                                                          End Function)
+        Next
+        Assert.Equal(New Size(720, 480), _size)
     End Sub
 
     <Fact> Public Sub PreviewDataTable_gives_the_selected_rows()
