@@ -18,11 +18,11 @@ Public Class PeriodSelector
     End Function
 
     Private Sub PeriodSelector_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
-        ' With KeyPreview on, every key except F7 moves focus to the next control, including keys
-        ' typed into the text boxes.
+        ' With KeyPreview on, F7 confirms and Enter moves focus to the next control; other keys
+        ' reach the text boxes.
         If e.KeyCode = Windows.Forms.Keys.F7 Then
             Me.DialogResult = Windows.Forms.DialogResult.OK
-        Else
+        ElseIf e.KeyCode = Windows.Forms.Keys.Enter Then
             Me.SelectNextControl(Me.ActiveControl, True, True, False, True)
         End If
 

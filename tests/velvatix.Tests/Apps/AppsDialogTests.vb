@@ -114,6 +114,18 @@ Public Class AppsDialogTests
     <Fact> Public Sub PeriodSelector_cancel_or_ok_on_the_unmoved_range_keeps_the_default()
         Assert.Equal("2024-3", Answering(Of PeriodSelector, String)(Sub(f) f.DialogResult = DialogResult.Cancel, Function() PeriodSelector.SelectValue("2024-3")))
         Assert.Equal("003/2024", Answering(Of PeriodSelector, String)(Sub(f) f.DialogResult = DialogResult.OK, Function() PeriodSelector.SelectValue("2024-3")))
+        ' a digit typed into a period box stays there; Enter moves on
+        Dim _focus As New List(Of String)
+        Answering(Of PeriodSelector, String)(Sub(f)
+                                                 f.ActiveControl = Find(Of Control)(f, "txtFrom")
+                                                 For Each _key In {Keys.D2, Keys.Enter}
+                                                     GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {New KeyEventArgs(_key)})
+                                                     _focus.Add(f.ActiveControl.Name)
+                                                 Next
+                                                 f.DialogResult = DialogResult.Cancel
+                                             End Sub, Function() PeriodSelector.SelectValue("2024-3"))
+        Assert.Equal("txtFrom", _focus(0))
+        Assert.NotEqual("txtFrom", _focus(1))
     End Sub
 
     <Fact> Public Sub AskDataSource_reads_an_existing_file()
