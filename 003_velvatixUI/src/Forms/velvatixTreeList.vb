@@ -617,29 +617,23 @@ Partial Public Class velvatixTreeList
 
     ''' <summary>
     ''' SelectCommand runs for the newly focused node first. InsertUpdateCommand then runs for the
-    ''' node that was left.
+    ''' node that was left, whether or not there is a SelectCommand.
     ''' </summary>
     Private Sub GridView1_SelectionChanged(ByVal sender As Object, ByVal e As DevExpress.XtraTreeList.FocusedNodeChangedEventArgs) Handles TreeList1.FocusedNodeChanged
         If e.Node Is Nothing Then Exit Sub
-        If SelectCommand Is Nothing OrElse String.IsNullOrWhiteSpace(SelectCommand.CommandText) OrElse MyUserForm() Is Nothing OrElse TreeList1.Nodes.Count = 0 Then
-            Exit Sub
+        If Not (SelectCommand Is Nothing OrElse String.IsNullOrWhiteSpace(SelectCommand.CommandText) OrElse MyUserForm() Is Nothing OrElse TreeList1.Nodes.Count = 0) Then
+            Try
+                Dim rowview As Object = TreeList1.GetDataRecordByNode(e.Node)
+                ' A new node without a data record runs no SelectCommand.
+                If rowview IsNot Nothing Then
+                    Dim record As Dictionary(Of String, String) = BOFactory.Obj2Dictionary(rowview)
+                    MyUserForm().PrepareAndRunCommand(SelectCommand.CommandText, record)
+                End If
 
+            Catch ex As Exception
+                ControlExtensions.AlertError(Me, ex)
+            End Try
         End If
-
-        Try
-            Dim rowview As Object = TreeList1.GetDataRecordByNode(e.Node)
-            ' A new node without a data record exits here, which also skips InsertUpdateCommand
-            ' for the old node.
-            If rowview Is Nothing Then
-                Exit Sub
-            End If
-
-            Dim record As Dictionary(Of String, String) = BOFactory.Obj2Dictionary(rowview)
-            MyUserForm().PrepareAndRunCommand(SelectCommand.CommandText, record)
-
-        Catch ex As Exception
-            ControlExtensions.AlertError(Me, ex)
-        End Try
 
         If e.OldNode Is Nothing Then
             Exit Sub

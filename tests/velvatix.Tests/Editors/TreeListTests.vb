@@ -95,6 +95,12 @@ Namespace Editors
             Tree.FocusedNode = Tree.FindNodeByKeyID(3)
             Assert.Equal({"EMPQ", "SaveLine"}, _host.Commands.Select(Function(c) c.ShortCut).ToArray())
             Assert.Equal("Rent", _host.Commands(1).GetValueByKey("Account"))
+            ' without a select command the node that was left is saved all the same
+            _tree.SelectCommand = New URLCommand
+            _host.Commands.Clear()
+            Tree.FocusedNode = Tree.FindNodeByKeyID(2)
+            Assert.Equal({"SaveLine"}, _host.Commands.Select(Function(c) c.ShortCut).ToArray())
+            Assert.Equal("Power", _host.Commands(0).GetValueByKey("Account"))
         End Sub
     End Class
 End Namespace
