@@ -245,6 +245,7 @@ Public Class WorkSheetUserForm
         Dim vars As List(Of String) = retCmd.GetBoxedVariables
 
         If vars.Count > 0 Then
+            _xls = Me.SpreadToXls() 'the variables come from the edited sheet
             Dim eReader As New velvatix.BO.ExcelReader(Me.GetXLS)
 
             Dim dic As Dictionary(Of String, Object) = eReader.ReadToDictionary_LowerCaseNameRange(vars)

@@ -139,6 +139,9 @@ Public Class TemplateFormTests
         Dim form = Find(Of UI.Forms.WorkSheetUserForm)(part).Single()
         Dim sheet = Find(Of DevExpress.XtraSpreadsheet.SpreadsheetControl)(form).Single()
         sheet.Document.Worksheets(0).Cells(2, 1).SetValue("Bob")
+        ' a link command of the sheet takes the form's variables as edited
+        form.GetType().GetMethod("PrepareAndRunCommand", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form, {"phoebus://VOCA?to=[Customer]", Nothing})
+        Assert.Equal("Bob", _host.Cmds.Last().GetValueByKey("to"))
         Dim a = DataStore.Load("PFA")
         For Each c In {"PbfCode", "ActionCode", "Descriptn", "MyCommand", "MyArgs"}
             a.Columns.Add(c)
