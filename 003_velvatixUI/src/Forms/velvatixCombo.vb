@@ -489,6 +489,10 @@ Namespace Forms
             If Not String.IsNullOrEmpty(MyCellinfo.CurrentLookupTag) AndAlso MyCellinfo.CurrentLookupTag <> _currentLookupTag Then
                 _currentLookupTag = MyCellinfo.CurrentLookupTag
                 Dim dt As DataTable = ReadDataTableFrom_XLB_EB_Tag(MyCellinfo.CurrentLookupTag)
+                ' The members follow the new query's columns, as in SetupDisplayMember.
+                Dim _cols As Dictionary(Of String, Integer) = dt.MyColumnHeaders()
+                Properties.DisplayMember = Nz(MyCellinfo.GetParamValue("DisplayMember"), _cols.Keys(Math.Min(1, _cols.Count - 1)))
+                Properties.ValueMember = Nz(MyCellinfo.GetParamValue("ValueMember"), _cols.Keys(0))
                 ' Trimming happens before binding, so the control only ever sees trimmed values.
                 TrimColumn(dt, Properties.ValueMember) ''remove trailing space to avoid error
                 Properties.DataSource = dt

@@ -112,6 +112,11 @@ Namespace Editors
             Assert.Equal("CUR", again.LookupCode)
             Assert.Equal("velvatix.bo.LA.NA", again.NewCommand)
             Assert.Equal(2, CType(again.Properties.DataSource, IEnumerable).Cast(Of Object)().Count())
+            ' the cell's lookup query becomes one with other columns: the combo lists it by its columns
+            info.CurrentLookupTag = "LOOKUP|{Description}"
+            combo.UpdateControlValue()
+            Assert.Equal("Description", combo.Properties.ValueMember)
+            Assert.Equal(2, CType(combo.Properties.DataSource, DataTable).Rows.Count)
         End Sub
     End Class
 End Namespace
