@@ -7,7 +7,7 @@ Imports CellInfo = velvatix.BO.Forms.CellInfo
 Imports ValidationError = velvatix.BO.Forms.CellErrorState
 
 Namespace Extensions
-Public Module FormControlExtrension
+Partial Public Module FormControlExtrension
     ''' <summary>
     ''' Returns ctr itself when it is already a T. Otherwise it returns the nearest ancestor of type
     ''' T, or Nothing when none exists.
