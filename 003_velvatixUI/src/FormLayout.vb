@@ -159,10 +159,6 @@ Public Class FormLayout
         Return My.Computer.FileSystem.CombinePath(FileRepository.GetLayOutFolder(), String.Format("{0}\{1}.layout", RF_BaseCode, pLayoutCode))
     End Function
 
-    Private Shared Function GetRegistryPath_Base(ByVal pLayoutCode As String) As String
-        Return String.Format("SPC Technology\Phoebus\Layouts\{0}\{1}", RF_BaseCode, pLayoutCode)
-    End Function
-
     Private Shared Function Get_RFMSC_Key_Base(ByVal pLayoutCode As String) As String
         ' E.g. code "Orders" gives "Form_Orders".
         Return String.Format("{0}_{1}", RF_BaseCode, pLayoutCode)
